@@ -1,0 +1,4 @@
+Partial Class AboutMainForm
+    Inherits System.Windows.Forms.Form
+
+End Class

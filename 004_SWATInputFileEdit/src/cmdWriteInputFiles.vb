@@ -1,0 +1,100 @@
+Imports System.Runtime.InteropServices
+Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.ADF.CATIDs
+
+Namespace SWAT_InputFileEdit
+<ComClass("69B2C972-FBCB-41D4-9EF2-49D5F5249838", "33E965C4-D225-4419-923D-F8ADFACF19D5", "A1551876-E640-4A3D-8E2C-069DDE1645B8")> _
+<ProgId("SWAT_InputFileEdit.cmdWriteInputFiles")> _
+Public Class cmdWriteInputFiles
+    Implements ICommand
+
+#Region "Component Category Registration"
+    <System.Runtime.InteropServices.ComRegisterFunction()> _
+    Public Shared Sub Reg(ByVal regKey As String)
+        MxCommands.Register(regKey)
+
+    End Sub
+    <System.Runtime.InteropServices.ComUnregisterFunction()> _
+    Public Shared Sub Unreg(ByVal regKey As String)
+        MxCommands.Unregister(regKey)
+    End Sub
+#End Region
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    Public ReadOnly Property Bitmap As Integer Implements ICommand.Bitmap
+        Get
+
+        End Get
+    End Property
+
+    Public ReadOnly Property Caption As String Implements ICommand.Caption
+        Get
+            Return "Rewrite SWAT Input Files"
+        End Get
+    End Property
+
+    Public ReadOnly Property Category As String Implements ICommand.Category
+        Get
+            Return "SWAT Tools"
+        End Get
+    End Property
+
+    Public ReadOnly Property Checked As Boolean Implements ICommand.Checked
+        Get
+
+        End Get
+    End Property
+
+    Public ReadOnly Property Name As String Implements ICommand.Name
+        Get
+            Return "Rewrite SWAT Input Files"
+        End Get
+    End Property
+
+    Public ReadOnly Property Enabled As Boolean Implements ICommand.Enabled
+        Get
+            If bSetup = True Then Return True
+        End Get
+    End Property
+
+    Public ReadOnly Property HelpContextID As Integer Implements ICommand.HelpContextID
+        Get
+
+        End Get
+    End Property
+
+    Public ReadOnly Property HelpFile As String Implements ICommand.HelpFile
+        Get
+
+        End Get
+    End Property
+
+    Public ReadOnly Property Message As String Implements ICommand.Message
+        Get
+
+        End Get
+    End Property
+
+    Public Sub OnClick() Implements ICommand.OnClick
+
+        frmWriteInputFilesForm = New frmWriteInputFiles
+        frmWriteInputFilesForm.ShowDialog()
+
+
+    End Sub
+
+    Public Sub OnCreate(ByVal hook As Object) Implements ICommand.OnCreate
+
+    End Sub
+
+    Public ReadOnly Property Tooltip As String Implements ICommand.Tooltip
+        Get
+
+        End Get
+    End Property
+
+End Class
+End Namespace

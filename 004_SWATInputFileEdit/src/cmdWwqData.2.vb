@@ -1,0 +1,101 @@
+Imports System.Runtime.InteropServices
+Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.ADF.CATIDs
+
+Namespace SWAT_InputFileEdit
+<ComClass("931F1FDD-072F-402F-B76C-9767669F6142", "07FCD9EC-FE24-4447-9143-3E761CD251B9", "789C6CAE-FF47-453A-A5E9-60AFB1F5A37A")> _
+<ProgId("SWAT_InputFileEdit.cmdWwqData")> _
+Public Class cmdWwqData
+    Implements ICommand
+
+#Region "Component Category Registration"
+    <System.Runtime.InteropServices.ComRegisterFunction()> _
+    Public Shared Sub Reg(ByVal regKey As String)
+        MxCommands.Register(regKey)
+
+    End Sub
+    <System.Runtime.InteropServices.ComUnregisterFunction()> _
+    Public Shared Sub Unreg(ByVal regKey As String)
+        MxCommands.Unregister(regKey)
+    End Sub
+#End Region
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+    Public ReadOnly Property Bitmap As Integer Implements ICommand.Bitmap
+        Get
+
+        End Get
+    End Property
+
+    Public ReadOnly Property Caption As String Implements ICommand.Caption
+        Get
+            Return "Water Quality Data (.WWQ)"
+        End Get
+    End Property
+
+    Public ReadOnly Property Category As String Implements ICommand.Category
+        Get
+            Return "SWAT Tools"
+        End Get
+    End Property
+
+    Public ReadOnly Property Checked As Boolean Implements ICommand.Checked
+        Get
+
+        End Get
+    End Property
+
+    Public ReadOnly Property Name As String Implements ICommand.Name
+        Get
+            Return "Water Quality Data (.WWQ)"
+        End Get
+    End Property
+
+    Public ReadOnly Property Enabled As Boolean Implements ICommand.Enabled
+        Get
+            If bSetup = True Then Return True
+
+
+        End Get
+    End Property
+
+    Public ReadOnly Property HelpContextID As Integer Implements ICommand.HelpContextID
+        Get
+
+        End Get
+    End Property
+
+    Public ReadOnly Property HelpFile As String Implements ICommand.HelpFile
+        Get
+
+        End Get
+    End Property
+
+    Public ReadOnly Property Message As String Implements ICommand.Message
+        Get
+
+        End Get
+    End Property
+
+    Public Sub OnClick() Implements ICommand.OnClick
+
+        frmWwqEditForm = New frmWwqEdit
+        frmWwqEditForm.ShowDialog()
+
+    End Sub
+
+    Public Sub OnCreate(ByVal hook As Object) Implements ICommand.OnCreate
+
+    End Sub
+
+    Public ReadOnly Property Tooltip As String Implements ICommand.Tooltip
+        Get
+
+        End Get
+    End Property
+
+End Class
+End Namespace

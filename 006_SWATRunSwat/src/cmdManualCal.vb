@@ -1,0 +1,89 @@
+Option Strict Off
+Option Explicit On
+Imports System.Runtime.InteropServices
+Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.Framework
+
+Namespace SWAT_RunSwat
+''' <summary>
+''' The Guid attribute must equal the first ComClass GUID, the class ID. The ProgId is the string
+''' mnuSimulation uses to place this command. Changing either breaks the menu entry until the add-in
+''' is registered again.
+''' </summary>
+<Guid("D506F63F-C054-4E1B-B0D4-3B10D4B232CC"), _
+ClassInterface(ClassInterfaceType.None), _
+ComClass("D506F63F-C054-4E1B-B0D4-3B10D4B232CC", "7555D3DB-5E55-48CD-A3E2-C75C1382A6B8", "AE296043-CA30-49C8-83D0-7E3E5B5BC41B"), _
+ProgId("SWAT_RunSWAT.cmdManualCal")> Public Class cmdManualCal
+    Implements ICommand
+
+
+    Public ReadOnly Property Bitmap() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.Bitmap
+        Get
+
+        End Get
+    End Property
+    Public ReadOnly Property Caption() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Caption
+        Get
+            Caption = "Manual Calibration Helper"
+        End Get
+    End Property
+    Public ReadOnly Property Category() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Category
+        Get
+            Category = "SWAT Tools"
+        End Get
+    End Property
+    Public ReadOnly Property Checked() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Checked
+        Get
+
+        End Get
+    End Property
+    Public ReadOnly Property Enabled() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Enabled
+        Get
+
+            ' bSwatRun is set only by cmdRunSwat.Enabled, from the DoneModelRun field in
+            ' MasterProgress. It stays at its previous value until that getter has read a project.
+            If bSwatRun = True Then
+                Enabled = True
+            Else
+                Enabled = False
+            End If
+        End Get
+    End Property
+    Public ReadOnly Property HelpContextID() As Integer Implements ESRI.ArcGIS.SystemUI.ICommand.HelpContextID
+        Get
+
+        End Get
+    End Property
+    Public ReadOnly Property HelpFile() As String Implements ESRI.ArcGIS.SystemUI.ICommand.HelpFile
+        Get
+
+        End Get
+    End Property
+    Public ReadOnly Property Message() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Message
+        Get
+
+        End Get
+    End Property
+    Public ReadOnly Property Name() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Name
+        Get
+            Name = "Manual Calibration Helper"
+        End Get
+    End Property
+        Public Sub OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
+            ' A new form is built on every click. ShowDialog keeps it modal, so the map window is
+            ' blocked until it closes.
+            frmManualCalForm = New frmManualCal
+            frmManualCalForm.ShowDialog()
+        End Sub
+        Public Sub OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
+            ' Every command stores the same application hook in the shared m_pApp.
+            ' cmdRunSwat.Enabled reads its Caption.
+            m_pApp = hook
+        End Sub
+        Public ReadOnly Property Tooltip() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Tooltip
+            Get
+
+            End Get
+        End Property
+    End Class
+End Namespace
