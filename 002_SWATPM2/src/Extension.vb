@@ -16,13 +16,20 @@ Imports System.Runtime.InteropServices.Marshal
 Imports System.Runtime.InteropServices
 
 Imports System.Data.ODBC
-Imports System.Data.OleDb
+Imports OleDb
 
 <ComClass("F3E7388B-5E07-4878-9C90-05C94FEB0261", "CEABD626-354F-415C-866D-B5A5D368CD47", "89E02A89-38EF-48FD-A2A4-371D8A8A81F8")> <System.Runtime.InteropServices.ProgIdAttribute("SWAT_PM2.Extension")> Partial Public Class Extension
     Implements ESRI.ArcGIS.esriSystem.IExtension
     Implements ESRI.ArcGIS.esriSystem.IExtensionConfig
     Implements ESRI.ArcGIS.esriSystem.IPersistVariant
 
+    Const c_sModuleFileName As String = "SWAT PM"
+    Private m_ipApp As IApplication
+    Private m_ipMxDoc As IMxDocument
+    Private m_state As esriExtensionState
+    Private m_bDirty As Boolean
+    Private m_bLoadedSettings As Boolean
+    Private m_ParentHWND As Integer
 
     Private Sub Class_Initialize_Renamed()
         On Error GoTo ErrorHandler
@@ -124,6 +131,8 @@ ErrorHandler:
         Dim thePath1 As String = asmExecuting.Location
         ' strSWATAppPath is the folder holding this assembly and always ends with a backslash.
         strSWATAppPath = System.IO.Path.GetDirectoryName(thePath1) & "\"
+        'set the SWAT app folder in the registry - it is used by various other SWAT processes
+        System.Windows.Forms.Application.UserAppDataRegistry.SetValue("SwatAppPath", strSWATAppPath)
 
         m_ipApp = initializationData
         m_state = esriExtensionState.esriESEnabled

@@ -60,8 +60,7 @@ Imports System.Runtime.InteropServices
             ' The object created from this CLSID is late-bound and used only for its FileExists
             ' checks.
             Dim ProgID As Guid = New Guid("0D43FE01-F093-11CF-8940-00A0C9054228")
-            ns = Marshal.GetTypeFromCLSID(ProgID)
-            fileobject = Activator.CreateInstance(ns)
+            fileobject = CreateObject("Scripting.FileSystemObject")
             Dim executingAssemblyFilePath As String = Assembly.GetExecutingAssembly.Location
             ' The trailing backslash lets the DLL name be appended directly. The DLL must sit
             ' beside this assembly.
@@ -105,8 +104,7 @@ Imports System.Runtime.InteropServices
             Dim fileobject As Scripting.FileSystemObject
             Dim ns As Type
             Dim ProgID As Guid = New Guid("0D43FE01-F093-11CF-8940-00A0C9054228")
-            ns = Marshal.GetTypeFromCLSID(ProgID)
-            fileobject = Activator.CreateInstance(ns)
+            fileobject = CreateObject("Scripting.FileSystemObject")
             Dim executingAssemblyFilePath As String = Assembly.GetExecutingAssembly.Location
             Dim asmFolder As String = System.IO.Path.GetDirectoryName(executingAssemblyFilePath) + "\"
             Dim ESRIRegAsm As String

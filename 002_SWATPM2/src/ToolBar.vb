@@ -7,6 +7,7 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 <ProgId("SWAT_PM2.Toolbar")> _
 Public Class ToolBar
     Implements IToolBarDef
+    Private m_ParentHWND As Integer
 
     Public Sub New()
         MyBase.New()

@@ -4,8 +4,6 @@ Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.ADF.CATIDs
 Imports System.Windows.Forms
 <ComClass("D17A360A-DB07-4D3B-B5DC-46DAD75B4659", "AAD52F27-03F5-41F2-AC81-7F2AC5195FB5", "353C89D2-D7F1-42DF-B63D-22F711DAC76C"), _
-Guid("D17A360A-DB07-4D3B-B5DC-46DAD75B4659"), _
-ClassInterface(ClassInterfaceType.None), _
 ProgId("SWAT_PM2.cmdHelp")> _
 Public Class cmdHelp
     Implements ESRI.ArcGIS.SystemUI.ICommand

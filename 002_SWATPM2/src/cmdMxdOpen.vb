@@ -4,8 +4,6 @@ Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.ADF.CATIDs
 
 <ComClass("9F1968B9-8CEA-43D6-9ABF-8C836F465901", "4EFFB6FF-F561-431C-AD76-3888024D8775", "F5B3B090-71E4-4CBD-BB64-397F52A33729"), _
-Guid("9F1968B9-8CEA-43D6-9ABF-8C836F465901"), _
-ClassInterface(ClassInterfaceType.None), _
 ProgId("SWAT_PM2.comMxdOpen")> _
 Partial Public Class cmdMxdOpen
     Implements ESRI.ArcGIS.SystemUI.ICommand
@@ -90,6 +88,14 @@ Partial Public Class cmdMxdOpen
     ''' <summary>
     ''' CType throws if the hook does not implement IApplication.
     ''' </summary>
+    ''' <summary>
+    ''' Browses for a map document and opens it; opening runs the Extension's Load, which restores
+    ''' the project the document belongs to.
+    ''' </summary>
+    Public Sub OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
+        Dim sMapDoc As String = GetFileToOpen(GetLastBrowseLocation(), "ArcMap Document (*.mxd)" & Chr(0) & "*.mxd" & Chr(0))
+        If sMapDoc <> "" Then m_pApp.OpenDocument(sMapDoc)
+    End Sub
     Public Sub OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
         m_pApp = CType(hook, ESRI.ArcGIS.Framework.IApplication)
     End Sub

@@ -10,8 +10,6 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 ''' be registered again.
 ''' </summary>
 <ComClass("16E8F878-FAF5-4E4C-9744-2A31352E52BD", "0F4A7248-E572-47AE-8317-157B9E76968E", "403285CF-68E7-4237-919E-4E42A4A2B21F"), _
-Guid("16E8F878-FAF5-4E4C-9744-2A31352E52BD"), _
-ClassInterface(ClassInterfaceType.None), _
 ProgId("SWAT_PM2.comAbout")> _
 Public Class comAbout
     Implements ESRI.ArcGIS.SystemUI.ICommand

@@ -5,8 +5,6 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 Imports System.Windows.Forms
 
 <ComClass("F6CE3E32-718D-4AAF-8299-AC61E66BCD7A", "A277D533-0257-4B4E-A599-2A93B0933634", "65CB8E84-51AE-4EF6-A298-9EA5E9522805"), _
-Guid("F6CE3E32-718D-4AAF-8299-AC61E66BCD7A"), _
-ClassInterface(ClassInterfaceType.None), _
 ProgId("SWAT_PM2.comProjectCopy")> _
 Public Class comProjectCopy
     Implements ESRI.ArcGIS.SystemUI.ICommand

@@ -14,9 +14,7 @@ Imports ESRI.ArcGIS.ArcMapUI
 ''' The Guid attribute and the first ComClass id are the same value. Changing either gives the
 ''' command a new COM identity in the registry.
 ''' </summary>
-<Runtime.InteropServices.Guid("1E915214-A619-4CF5-A072-E0CCCF932D58"), _
- ProgId("SWAT_PM2.comProjectDelete"), _
- ClassInterface(ClassInterfaceType.None), ComClass("1E915214-A619-4CF5-A072-E0CCCF932D58", "99A08507-560D-406B-883A-3D28D5456FA6", "8A8A24C6-CD2F-4900-9873-A5E136E682E5")> _
+<ProgId("SWAT_PM2.comProjectDelete"), ComClass("1E915214-A619-4CF5-A072-E0CCCF932D58", "99A08507-560D-406B-883A-3D28D5456FA6", "8A8A24C6-CD2F-4900-9873-A5E136E682E5")> _
 Public Class comProjectDelete
 	Implements ICommand
     Private m_pApp As IApplication

@@ -8,10 +8,8 @@ Imports ESRI.ArcGIS.SystemUI
 Imports Microsoft.VisualBasic.Compatibility
 Imports ESRI.ArcGIS.ArcMapUI
 
-<Runtime.InteropServices.Guid("9997B9C9-92EF-4085-BC37-CB43F59C7D77"), _
- ProgId("SWAT_PM2.comProjectNew"), _
- ComClass("9997B9C9-92EF-4085-BC37-CB43F59C7D77", "E53368EF-7232-4C34-8D70-BCB04D8317B1", "4E4E4107-7795-4A4D-BC4D-2E2496B3A200"), _
- ClassInterface(ClassInterfaceType.None)> _
+<ProgId("SWAT_PM2.comProjectNew"), _
+ ComClass("9997B9C9-92EF-4085-BC37-CB43F59C7D77", "E53368EF-7232-4C34-8D70-BCB04D8317B1", "4E4E4107-7795-4A4D-BC4D-2E2496B3A200")> _
 Public Class comProjectNew
 	Implements ICommand
 	

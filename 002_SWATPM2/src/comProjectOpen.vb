@@ -8,10 +8,8 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.SystemUI
 Imports Microsoft.VisualBasic.Compatibility
 
-<Runtime.InteropServices.Guid("FFF0712E-F179-44B2-8E7F-DAC211C57DAE"), _
- ProgId("SWAT_PM2.comProjectOpen"), _
- ComClass("FFF0712E-F179-44B2-8E7F-DAC211C57DAE", "BAE8F76B-008C-4918-802E-A7766833E7F9", "6BFE3867-FE65-49E2-BA02-59B00A5D29B8"), _
- ClassInterface(ClassInterfaceType.None)> _
+<ProgId("SWAT_PM2.comProjectOpen"), _
+ ComClass("FFF0712E-F179-44B2-8E7F-DAC211C57DAE", "BAE8F76B-008C-4918-802E-A7766833E7F9", "6BFE3867-FE65-49E2-BA02-59B00A5D29B8")> _
 Partial Public Class comProjectOpen
 	Implements ICommand
 	
@@ -95,6 +93,17 @@ Partial Public Class comProjectOpen
 			Return "Browse to an existing SWAT project and open it"
 		End Get
 	End Property
+	
+	''' <summary>
+	''' A SWAT project is its geodatabase with the map document saved beside it (comSaveProj), so
+	''' the chosen geodatabase's document is opened, as Open SWAT Map Document does.
+	''' </summary>
+	Sub ICommand_OnClick() Implements ICommand.OnClick
+		Dim sProjectGDB As String = GetLastBrowseLocation()
+		If Dialogs_BrowseToPickData(sProjectGDB, mshDATATYPE_OPENLAYER.eGDB_mshDATATYPE_OPENLAYER) Then
+			m_pApp.OpenDocument(Left(sProjectGDB, Len(sProjectGDB) - 3) & "mxd")
+		End If
+	End Sub
 	
 	Sub ICommand_OnCreate(ByVal hook As Object) Implements ICommand.OnCreate
 		' Option Strict Off lets the Object hook be assigned directly. A hook that is not an

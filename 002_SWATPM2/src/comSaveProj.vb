@@ -7,10 +7,8 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.SystemUI
 Imports Microsoft.VisualBasic.Compatibility
 
-<Runtime.InteropServices.Guid("CFD78E5E-CF43-45CA-84A2-30F116A78CDC"), _
- ComClass("CFD78E5E-CF43-45CA-84A2-30F116A78CDC", "6D522C53-E3AB-457C-A9D4-8F324B01C536", "B4242F81-B68E-461C-BBF3-578BC519E55B"), _
- ProgId("SWAT_PM2.comSaveProj"), _
- ClassInterface(ClassInterfaceType.None)> _
+<ComClass("CFD78E5E-CF43-45CA-84A2-30F116A78CDC", "6D522C53-E3AB-457C-A9D4-8F324B01C536", "B4242F81-B68E-461C-BBF3-578BC519E55B"), _
+ ProgId("SWAT_PM2.comSaveProj")> _
 Public Class comSaveProj
 	Implements ICommand
 	Private m_pApp As IApplication

@@ -12,7 +12,7 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 
 Imports Microsoft.VisualBasic.Compatibility.VB6
 Imports System.Runtime.InteropServices
-Imports System.Data.OleDb
+Imports OleDb
 Module mSetupCode
 
     ''' <summary>

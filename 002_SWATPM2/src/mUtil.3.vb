@@ -471,8 +471,7 @@ errorhandler:
             End If
         End If
 
-        pType = Type.GetTypeFromProgID("esriDataSourcesGDB.AccessWorkspaceFactory")
-        i = Activator.CreateInstance(pType)
+        i = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
         pWSFact = i
         pWSName = pWSFact.Create(sDir, sDBName, Nothing, 0)
 

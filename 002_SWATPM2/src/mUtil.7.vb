@@ -619,7 +619,7 @@ ErrorHandler:
         ' The object created from this class ID is used through Scripting.IDictionary, with
         ' consecutive integer keys starting at 0.
         Dim pccid As New System.Guid("EE09B103-97E0-11CF-978F-00A02463E06F")
-        pDict = Activator.CreateInstance(System.Runtime.InteropServices.Marshal.GetTypeFromCLSID(pccid))
+        pDict = CreateObject("Scripting.Dictionary")
         'Step 1
         For i = 0 To pMap.LayerCount - 1
             If pMap.Layer(i).Valid = False Then

@@ -443,6 +443,73 @@ ERR_Handler:
         Resume Next
     End Function
 
+    ''' <summary>Browses for a folder, starting at sPath; on OK sPath holds the chosen folder.</summary>
+    ''' <returns>Boolean flag indicating whether a folder was selected</returns>
+    Function Dialogs_BrowseForBasicFolder(ByRef sPath As String, Optional ByVal lParentWindow As Integer = 0) As Boolean
+        On Error GoTo ERR_Handler
+        Dim pGxDialog As IGxDialog
+        Dim pEnumGxObject As IEnumGxObject
+
+        pGxDialog = New GxDialogClass
+        With pGxDialog
+            .AllowMultiSelect = False
+            .Title = "Select Folder"
+            .ObjectFilter = New GxFilterContainersClass
+            .StartingLocation = sPath
+            If .DoModalOpen(lParentWindow, pEnumGxObject) Then
+                pEnumGxObject.Reset()
+                sPath = pEnumGxObject.Next.FullName
+                Dialogs_BrowseForBasicFolder = True
+            End If
+        End With
+        Exit Function
+
+ERR_Handler:
+        Dialogs_BrowseForBasicFolder = False
+    End Function
+
+    ''' <summary>Browses for a folder, starting at sPath, and returns it ("" when cancelled).</summary>
+    Function Dialogs_BrowseForBasicFolder_Path(ByVal sPath As String, Optional ByVal lParentWindow As Integer = 0) As String
+        If Dialogs_BrowseForBasicFolder(sPath, lParentWindow) Then Return sPath
+        Return ""
+    End Function
+
+    ''' <summary>Browses for a dataset of the given type, starting at sPath; on OK sPath holds its
+    ''' full path.</summary>
+    ''' <returns>Boolean flag indicating whether a dataset was selected</returns>
+    Function Dialogs_BrowseToPickData(ByRef sPath As String, ByVal eSelectionType As mshDATATYPE_OPENLAYER) As Boolean
+        On Error GoTo ERR_Handler
+        Dim pGxDialog As IGxDialog
+        Dim pGxObjectFilter As IGxObjectFilter
+        Dim pEnumGxObject As IEnumGxObject
+        Dim sThisTitle As String
+
+        Select Case eSelectionType
+            Case mshDATATYPE_OPENLAYER.eGDB_mshDATATYPE_OPENLAYER
+                pGxObjectFilter = New GxFilterPersonalGeodatabasesClass
+                sThisTitle = "Select Geodatabase"
+            Case Else
+                Exit Function
+        End Select
+
+        pGxDialog = New GxDialogClass
+        With pGxDialog
+            .AllowMultiSelect = False
+            .Title = sThisTitle
+            .ObjectFilter = pGxObjectFilter
+            .StartingLocation = sPath
+            If .DoModalOpen(0, pEnumGxObject) Then
+                pEnumGxObject.Reset()
+                sPath = pEnumGxObject.Next.FullName
+                Dialogs_BrowseToPickData = True
+            End If
+        End With
+        Exit Function
+
+ERR_Handler:
+        Dialogs_BrowseToPickData = False
+    End Function
+
     ''' <summary>This function brouses to the folder in which the new geodatabase is to be placed, then
     ''' on successful browse, concatenates path and then returns the new geodatabase path (weather has been created)</summary>
     ''' <param name="sPath">Path in which creating new database, string variable</param>
