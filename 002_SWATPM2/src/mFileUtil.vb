@@ -53,7 +53,22 @@ Module mFileUtil
         <VBFixedString(14), MarshalAs(UnmanagedType.ByValTStr, SizeConst:=14)> Public cAlternate As String
     End Structure
 
-    Private Declare Function GetOpenFileName Lib "comdlg32.dll" Alias "GetOpenFileNameA" (ByRef pOPENFILENAME As OPENFILENAME) As Integer
+    ''' <summary>
+    ''' The .NET form of comdlg32's GetOpenFileNameA: shows the dialog the structure describes and
+    ''' writes the chosen file (in the Windows form the paths here use) into lpstrFile; 0 when cancelled.
+    ''' </summary>
+    Private Function GetOpenFileName(ByRef pOPENFILENAME As OPENFILENAME) As Integer
+        Using dlg As New OpenFileDialog
+            dlg.Filter = Replace(pOPENFILENAME.lpstrFilter.TrimEnd(Chr(0)), Chr(0), "|")
+            dlg.FilterIndex = pOPENFILENAME.nFilterIndex
+            dlg.InitialDirectory = pOPENFILENAME.lpstrInitialDir
+            dlg.Title = pOPENFILENAME.lpstrTitle
+            dlg.Multiselect = (pOPENFILENAME.FLAGS And OFN_ALLOWMULTISELECT) <> 0
+            If dlg.ShowDialog() <> DialogResult.OK Then Return 0
+            pOPENFILENAME.lpstrFile = Replace(dlg.FileName, "/", "\") & Chr(0)
+            Return 1
+        End Using
+    End Function
     Private Declare Function GetSaveFileName Lib "comdlg32.dll" Alias "GetSaveFileNameA" (ByRef pOPENFILENAME As OPENFILENAME) As Integer
     Public Declare Function FindFirstFile Lib "kernel32" Alias "FindFirstFileA" (ByVal lpFileName As String, ByRef lpFindFileData As WIN32_FIND_DATA) As Integer
     Public Declare Function FindNextFile Lib "kernel32.dll" Alias "FindNextFileA" (ByVal hFindFile As Integer, ByRef lpFindFileData As WIN32_FIND_DATA) As Integer
@@ -62,7 +77,11 @@ Module mFileUtil
     Private Declare Function SetEnvironmentVariable Lib "kernel32" Alias "SetEnvironmentVariableA" (ByVal lpName As String, ByVal lpValue As String) As Integer
     Private Declare Function EnableWindow Lib "user32" (ByVal hwnd As Integer, ByVal fEnable As Integer) As Integer
     Private Declare Function GetEnvironmentVariable Lib "kernel32" Alias "GetEnvironmentVariableA" (ByVal lpName As String, ByVal lpBuffer As String, ByVal nSize As Integer) As Integer
-    Public Declare Function GetTempPath Lib "kernel32" Alias "GetTempPathA" (ByVal nBufferLength As Integer, ByVal lpBuffer As String) As Integer
+    ''' <summary>The .NET form of kernel32's GetTempPathA: writes the temp folder into lpBuffer.</summary>
+    Public Function GetTempPath(ByVal nBufferLength As Integer, ByRef lpBuffer As String) As Integer
+        lpBuffer = System.IO.Path.GetTempPath() & Chr(0)
+        Return Len(lpBuffer) - 1
+    End Function
     Public Declare Function LockWindowUpdate Lib "user32" (ByVal hwndLock As Integer) As Integer
     Public Declare Function GetWindowsDirectory Lib "kernel32" Alias "GetWindowsDirectoryA" (ByVal lpBuffer As String, ByVal nSize As Integer) As Integer
     Public Declare Function GetSystemDirectory Lib "kernel32" Alias "GetSystemDirectoryA" (ByVal lpBuffer As String, ByVal nSize As Integer) As Integer

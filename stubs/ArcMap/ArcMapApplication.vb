@@ -157,7 +157,7 @@ Public Class ArcMapApplication
             End Using
         End If
         Dim streams As Dictionary(Of String, VariantStream) = MxdFile.Read(path, Doc)
-        Doc.Path = path
+        Doc.Path = Parts.WindowsPath(path)
         Doc.UpdateContents()
         For Each ext As Object In Extensions
             Dim pv As IPersistVariant = TryCast(ext, IPersistVariant)
@@ -183,7 +183,7 @@ Public Class ArcMapApplication
             End Using
         End If
         MxdFile.Write(path, Doc, Extensions)
-        Doc.Path = path
+        Doc.Path = Parts.WindowsPath(path)
     End Sub
 
     ''' <summary>Shuts the extensions down and closes the main window.</summary>

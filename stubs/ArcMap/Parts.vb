@@ -141,4 +141,10 @@ Public Module Parts
         MessageBox.Show(Inner(ex).ToString(), "ArcMap", MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
+    ''' <summary>A document's path as ArcMap gives it to the parts: in the Windows form (backslashes),
+    ''' which the parts' own path code expects and MONO_IOMAP maps back.</summary>
+    Public Function WindowsPath(ByVal sPath As String) As String
+        Return sPath.Replace("/"c, "\"c)
+    End Function
+
 End Module

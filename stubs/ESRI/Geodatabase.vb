@@ -19,6 +19,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Class
 
     Public Class WorkspaceNameClass
+        Inherits WorkspaceName
     End Class
 
     Public Enum esriDatasetType
