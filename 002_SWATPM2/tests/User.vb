@@ -1,0 +1,52 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+
+''' <summary>
+''' Plays the user for the windows a job shows while it runs: answers each message box (keeping its
+''' text) and hands each other window to the action given for its title.
+''' </summary>
+Friend Class User
+    Implements IDisposable
+
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly m_Actions As New Dictionary(Of String, Action(Of Form))
+    Private ReadOnly m_Answers As New Queue(Of String)
+    Private ReadOnly m_Seen As New HashSet(Of Form)
+    Private WithEvents m_Timer As New Timer With {.Interval = 50, .Enabled = True}
+
+    ''' <summary>The buttons to press in the next message boxes, in order (else the first button).</summary>
+    Public Sub Answers(ParamArray buttons As String())
+        For Each b As String In buttons
+            m_Answers.Enqueue(b)
+        Next
+    End Sub
+
+    Public Sub [On](ByVal title As String, ByVal action As Action(Of Form))
+        m_Actions(title) = action
+    End Sub
+
+    Private Sub Look(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            If Not f.Visible OrElse m_Seen.Contains(f) Then Continue For
+            Dim t As Type = f.GetType()
+            If t.Name = "MessageBoxForm" Then
+                m_Seen.Add(f)
+                Messages.Add(CStr(t.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                Dim buttons As Button() = t.GetField("buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                Dim pick As Button = buttons(0)
+                If m_Answers.Count > 0 Then pick = buttons.First(Function(b) b IsNot Nothing AndAlso b.Text.Replace("&", "") = m_Answers.Peek())
+                If m_Answers.Count > 0 Then m_Answers.Dequeue()
+                f.BeginInvoke(New Action(AddressOf pick.PerformClick))
+            ElseIf m_Actions.ContainsKey(f.Text) Then
+                m_Seen.Add(f)
+                Dim act As Action(Of Form) = m_Actions(f.Text)
+                f.BeginInvoke(New Action(Sub() act(f)))
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Timer.Dispose()
+    End Sub
+
+End Class
