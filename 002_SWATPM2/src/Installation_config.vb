@@ -56,10 +56,7 @@ Imports System.Runtime.InteropServices
             ' registration is skipped.
             MyBase.Install(stateSaver)
             Dim fileobject As Scripting.FileSystemObject
-            Dim ns As Type
-            ' The object created from this CLSID is late-bound and used only for its FileExists
-            ' checks.
-            Dim ProgID As Guid = New Guid("0D43FE01-F093-11CF-8940-00A0C9054228")
+            ' The object is late-bound and used only for its FileExists checks.
             fileobject = CreateObject("Scripting.FileSystemObject")
             Dim executingAssemblyFilePath As String = Assembly.GetExecutingAssembly.Location
             ' The trailing backslash lets the DLL name be appended directly. The DLL must sit
@@ -102,8 +99,6 @@ Imports System.Runtime.InteropServices
         Try
             MyBase.Uninstall(savedState)
             Dim fileobject As Scripting.FileSystemObject
-            Dim ns As Type
-            Dim ProgID As Guid = New Guid("0D43FE01-F093-11CF-8940-00A0C9054228")
             fileobject = CreateObject("Scripting.FileSystemObject")
             Dim executingAssemblyFilePath As String = Assembly.GetExecutingAssembly.Location
             Dim asmFolder As String = System.IO.Path.GetDirectoryName(executingAssemblyFilePath) + "\"

@@ -461,7 +461,6 @@ errorhandler:
         Dim pWSFact As AccessWorkspaceFactory
         Dim pWSName As IWorkspaceName
         Dim i As Object
-        Dim pType As Type
 
         ' Errors in this function show a message and return Nothing.
         If bOverwrite = True Then

@@ -616,9 +616,8 @@ ErrorHandler:
         Dim pLayer As ILayer
         pMxDoc = pApp.Document
         pMap = pMxDoc.FocusMap
-        ' The object created from this class ID is used through Scripting.IDictionary, with
-        ' consecutive integer keys starting at 0.
-        Dim pccid As New System.Guid("EE09B103-97E0-11CF-978F-00A02463E06F")
+        ' The dictionary is used through Scripting.IDictionary, with consecutive integer keys
+        ' starting at 0.
         pDict = CreateObject("Scripting.Dictionary")
         'Step 1
         For i = 0 To pMap.LayerCount - 1

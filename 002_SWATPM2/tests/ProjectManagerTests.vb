@@ -132,6 +132,29 @@ Public Class ProjectManagerTests
     End Sub
 
     <Fact>
+    Public Sub OpenMapDocumentRestoresTheProject()
+        Dim sWork As String = NewProject("Basin")
+        m_App.NewDocument(False)
+        m_App.Caption = "Untitled"
+        m_User.On("Open", Sub(f)
+                              Dim names As IEnumerable(Of Control) = Descendants(f).Where(Function(c) TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown)
+                              names.First().Text = Local(sWork & "\Basin.mxd")
+                              f.AcceptButton.PerformClick()
+                          End Sub)
+        Click("SWAT_PM2.comMxdOpen")
+        Assert.Equal(sWork & "\Basin.mdb", m_App.Caption)
+    End Sub
+
+    Private Shared Iterator Function Descendants(ByVal c As Control) As IEnumerable(Of Control)
+        For Each child As Control In c.Controls
+            Yield child
+            For Each d As Control In Descendants(child)
+                Yield d
+            Next
+        Next
+    End Function
+
+    <Fact>
     Public Sub OpenUpgradesAnOlderProjectAndShutsDownWithoutItsParameterDatabase()
         Dim sWork As String = NewProject("Old")
         For Each c As String In {"ArcSWAT_V_Create", "ArcSWAT_V_Curr", "DoneModelRun"}
