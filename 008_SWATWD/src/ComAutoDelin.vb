@@ -15,9 +15,10 @@ Imports ESRI.ArcGIS.SpatialAnalyst
 ''' that form has an editor.
 ''' </summary>
 <System.Runtime.InteropServices.ProgId("SWAT_WD.ComAutoDelin"), _
-System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None), _
 Microsoft.VisualBasic.ComClass("BAFBD1AF-BEA4-4112-96B3-328B17A3862D", "A1A44CC8-E25B-4591-9F21-5EF4EB8CAD8A", "4F99383F-FE0C-4370-8310-B7C95FD9316E")> Public Class ComAutoDelin
     Implements ESRI.ArcGIS.SystemUI.ICommand
+
+    Const COMMAND_CAPTION As String = "Automatic Watershed Delineation"
 
     ''' <summary>
     ''' Registering under the ArcMap command category lets the command be added from the Customize

@@ -12,7 +12,6 @@ Imports VB = Microsoft.VisualBasic
 ''' delineation as done.
 ''' </summary>
 <System.Runtime.InteropServices.ProgId("SWAT_WD.ComWdReports"), _
-System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None), _
 Microsoft.VisualBasic.ComClass("58DA1C50-BD59-45BA-8224-EFCC4375CC2E", "8847E947-E0EF-4FEC-8C10-C98FEE04345D", "A48C370F-5878-43EE-89BA-2D784EFFF53C")> _
 Public Class ComWdReports
     Implements ESRI.ArcGIS.SystemUI.ICommand

@@ -20,7 +20,6 @@ Imports ESRI.ArcGIS.DataSourcesGDB
 Imports System.Security.Permissions
 Imports ESRI.ArcGIS.Geoprocessing
 Imports ESRI.ArcGIS.Geoprocessor
-Imports ESRI.ArcGIS.Conversion
 
 ''' <summary>
 ''' ArcMap extension that keeps the delineation settings in gxdic. Through IPersistVariant it saves
@@ -104,7 +103,7 @@ Public Class Extension
         Const clsidMainForm As String = "EE09B103-97E0-11CF-978F-00A02463E06F"
         ' This object becomes the settings dictionary. Load, Save and Shutdown all use it, so
         ' Startup has to run before any of them.
-        gxdic = Activator.CreateInstance(Marshal.GetTypeFromCLSID(New Guid(clsidMainForm)))
+        gxdic = CreateObject("Scripting.Dictionary")
         Dim asm As [Assembly] = [Assembly].GetExecutingAssembly()
         Dim strDLLPath As String = asm.Location
         ' strAppPath ends with a backslash, so callers can append file names directly.

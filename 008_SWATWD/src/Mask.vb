@@ -111,7 +111,7 @@ Public Class Mask
         Get
             ' The cursor image is taken from the main form's image list, so index 3 must exist
             ' there.
-            ITool_Cursor = frmMainForm.ImageList1.Images(3)
+            ITool_Cursor = CType(frmMainForm.ImageList1.Images(3), Bitmap).GetHicon().ToInt32()
         End Get
     End Property
     Public Sub ICommand_OnClick() Implements _

@@ -12,6 +12,8 @@ Public Class Menu
     Implements ESRI.ArcGIS.SystemUI.IMenuDef
     Implements ESRI.ArcGIS.Framework.IRootLevelMenu
 
+    Const COMMAND_CAPTION As String = "Watershed Delineator"
+
 #Region "Component Category Registration"
     ''' <summary>
     ''' Registers the class as a command bar, so the application lists this menu.

@@ -187,9 +187,9 @@ Partial Public Class SWEditor
         Dim strID As String
         Dim lngGridCodeFld, lngHydroIDFld, lngSubIDFld, lngPointIDFld, lngTypeFld, lngOutletIDFld, lngTargetHydroIDFld As Integer
 
-        Dim pOLEDBCmd As System.Data.OleDb.OleDbCommand
-        Dim pConn As System.Data.OleDb.OleDbConnection
-        Dim pAdp As System.Data.OleDb.OleDbDataAdapter
+        Dim pOLEDBCmd As OleDb.OleDbCommand
+        Dim pConn As OleDb.OleDbConnection
+        Dim pAdp As OleDb.OleDbDataAdapter
         Dim pDtaTbl As System.Data.DataTable
 
         pMxDoc = CType(m_pApp.Document, IMxDocument)
@@ -294,14 +294,14 @@ Partial Public Class SWEditor
                         pPnt2 = pFeatLayerFeat.ShapeCopy
                     End If
 
-                    pConn = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_pApp.Caption)
+                    pConn = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_pApp.Caption)
                     pConn.Open()
 
                     ' The one-reservoir-per-subbasin rule is enforced here. Every row typed 'R' is
                     ' read, and if one already has this subbasin's GRID_CODE, the new feature is
                     ' deleted. The new feature cannot match itself because its Type is only set to
                     ' "R" further down.
-                    pOLEDBCmd = New System.Data.OleDb.OleDbCommand("SELECT * FROM MonitoringPoint WHERE Type = 'R';", pConn)
+                    pOLEDBCmd = New OleDb.OleDbCommand("SELECT * FROM MonitoringPoint WHERE Type = 'R';", pConn)
                     pOLEDBCmd.CommandTimeout = 30
 
                     pAdp = New OleDb.OleDbDataAdapter
@@ -423,7 +423,7 @@ Partial Public Class SWEditor
         Dim pFeatSel As IFeatureSelection
         Dim pFeatLayer As IFeatureLayer
         Dim pFeatCur As IFeatureCursor
-        Dim pEnumIDs As ISet
+        Dim pEnumIDs As ESRI.ArcGIS.esriSystem.ISet
         Dim pFeat As IFeature
         Dim pFeatEdit As IFeatureEdit
         Dim pQueryFilter As IQueryFilter

@@ -149,7 +149,7 @@ Public Class SWWorkspace
         Dim clsType As System.Type = _
         System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
         Dim FS As Scripting.FileSystemObject
-        FS = Activator.CreateInstance(clsType)
+        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
         '
         Me.m_pApp.StatusBar.Message(0) = "Connecting to workspaces..."
@@ -262,7 +262,7 @@ Public Class SWWorkspace
         Dim clsType As System.Type = _
         System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
         Dim FS As Scripting.FileSystemObject
-        FS = Activator.CreateInstance(clsType)
+        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
 
         ' Folders are created in enum order, Project through TxtInOut (1 to 12). Each parent comes
@@ -337,7 +337,7 @@ L0:
         Dim sLDB As String
         Dim clsType As System.Type = _
         System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
-        FS = Activator.CreateInstance(clsType)
+        FS = CreateObject("Scripting.FileSystemObject")
         On Error Resume Next
         sLDB = Left(pWS.PathName, Len(pWS.PathName) - 3) + "ldb"
         FS.DeleteFile(sLDB, True)
@@ -394,7 +394,7 @@ L0:
         Dim sLDB As String
         Dim clsType As System.Type = _
         System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
-        FS = Activator.CreateInstance(clsType)
+        FS = CreateObject("Scripting.FileSystemObject")
         On Error Resume Next
         sLDB = Left(Me.m_pFDS.Workspace.PathName, Len(Me.m_pFDS.Workspace.PathName) - 3) + "ldb"
         FS.DeleteFile(sLDB, True)
@@ -751,7 +751,7 @@ L0:
         Dim rslt As Object
         Dim clsType As System.Type = _
             System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
-        FS = Activator.CreateInstance(clsType)
+        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
         ' Must run before m_dir(m_iDirIndex) is read, because it picks the FGDB or RGDB path slot.
         Me.SetDirIndex(eGDBType)
@@ -782,7 +782,7 @@ L0:
         '
         Dim clsType As System.Type = _
             System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
-        FS = Activator.CreateInstance(clsType)
+        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
         '
         SetDirIndex(eGDBType)
@@ -816,7 +816,7 @@ L0:
         '
         Dim clsType As System.Type = _
             System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
-        FS = Activator.CreateInstance(clsType)
+        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
         Me.SetDirIndex(eGDBType)
         If FS.FileExists(Me.m_dir(Me.m_iDirIndex)) Then
@@ -856,7 +856,7 @@ L0:
         Dim clsType As System.Type = _
                             System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
         Dim pDir As String
-        FS = Activator.CreateInstance(clsType)
+        FS = CreateObject("Scripting.FileSystemObject")
         pDir = WorkspaceFullName(eDirName)
         FS.DeleteFolder(pDir, False)
         FS.CreateFolder(pDir)

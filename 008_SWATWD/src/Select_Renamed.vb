@@ -22,6 +22,8 @@ Imports ESRI.ArcGIS.Display
     Implements ESRI.ArcGIS.SystemUI.ICommand
     Implements ESRI.ArcGIS.SystemUI.ITool
 
+    Const COMMAND_CAPTION As String = "Select Features"
+
 #Region "Component Category Registration"
     ''' <summary>
     ''' Registers the class in the map application's commands category.
@@ -119,6 +121,7 @@ Imports ESRI.ArcGIS.Display
     'required overridden properties of the ITool interface
     Public ReadOnly Property ITool_Cursor() As Integer Implements ESRI.ArcGIS.SystemUI.ITool.Cursor
         Get
+            ITool_Cursor = CType(frmMainForm.ImageList1.Images(2), Bitmap).GetHicon().ToInt32()
         End Get
     End Property
 
@@ -491,5 +494,8 @@ ErrorHandler:
     End Sub
 
     Private Sub DeactivateTool()
+        m_pApp.CurrentTool = Nothing
+        m_pFeedbackEnv = Nothing
+        m_bIsMouseDown = False
     End Sub
 End Class

@@ -21,8 +21,7 @@ Imports ESRI.ArcGIS.CartoUI
 Imports ESRI.ArcGIS.ADF
 
 <System.Runtime.InteropServices.ProgId("SWAT_WD.ToolBar")> _
-<ComClass(ToolBar.ClassId, ToolBar.InterfaceId, ToolBar.EventsId), _
- System.Runtime.InteropServices.Guid("B8EAA515-F954-453F-85DC-6A8C56AFA6D4")> _
+<ComClass(ToolBar.ClassId, ToolBar.InterfaceId, ToolBar.EventsId)> _
 Public Class ToolBar
     Implements ESRI.ArcGIS.SystemUI.IToolBarDef
 

@@ -377,7 +377,7 @@ Partial Friend Class frmMain
         'set pointid for stream
         SetPointIDfromStreamArcID2(m_pHEFL, m_pMPFL, Nothing, m_dblCellsize / 100)
         'set gridcode for stream
-        If SetGridCode(m_pWSDFL, m_pMPFL, Nothing) = False Then
+        If mSWPoints.SetGridCode(m_pWSDFL, m_pMPFL, Nothing) = False Then
             Exit Sub
         End If
         mSWFlow.SetGridCode2(m_pWSDFL, m_pHEFL, m_dblCellsize / 100, "Grid_code")

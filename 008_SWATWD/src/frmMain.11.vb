@@ -152,7 +152,7 @@ Partial Friend Class frmMain
 58:             pQFilt = New QueryFilter
 59:             pQFilt.WhereClause = "Type = " & "'P'" & " or " & "Type = " & "'D'"
 60:             SetPointIDfromStreamArcID2(m_pHEFL, m_pMPFL, pQFilt, m_dblCellsize / 100)
-61:             SetGridCode(m_pWSDFL, m_pMPFL, pQFilt)
+61:             mSWPoints.SetGridCode(m_pWSDFL, m_pMPFL, pQFilt)
             ' Runs only after point IDs and grid codes are set for the 'P' and 'D' points. The
             ' tolerance used above is one hundredth of the cell size, e.g. 30 → 0.3 map units.
             DeleteUnnecessaryPointSourcePoints(m_pHEFL, m_pMPFL, m_pWSDFL)
@@ -276,9 +276,9 @@ Partial Friend Class frmMain
 146:        mSWSubbasins.AddField(m_pWSDFL)
 147:
 149:        If chkSkipLongPath.Checked = True Then
-150:            SetParameters(m_pApp, m_pHEFL, m_sdemrl, Nothing, m_pMPFL, m_pWSDFL, m_pWS, m_dblXYUnit, m_dblZUnit, m_dblCellsize, m_pWSDGDS)
+150:            mSWSubbasins.SetParameters(m_pApp, m_pHEFL, m_sdemrl, Nothing, m_pMPFL, m_pWSDFL, m_pWS, m_dblXYUnit, m_dblZUnit, m_dblCellsize, m_pWSDGDS)
         Else
-153:            SetParameters(m_pApp, m_pHEFL, m_sdemrl, m_pFDgds, m_pMPFL, m_pWSDFL, m_pWS, m_dblXYUnit, m_dblZUnit, m_dblCellsize, m_pWSDGDS)
+153:            mSWSubbasins.SetParameters(m_pApp, m_pHEFL, m_sdemrl, m_pFDgds, m_pMPFL, m_pWSDFL, m_pWS, m_dblXYUnit, m_dblZUnit, m_dblCellsize, m_pWSDGDS)
 154:
         End If
 155:

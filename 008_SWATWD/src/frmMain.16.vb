@@ -184,7 +184,7 @@ errHand:
             If m_pWS.opends(SWWorkspace.mxeSWDir.mxeSWDirFGDB, SWWorkspace.mxeSWDSN.mxeSWDSN_FDSN, SWWorkspace.mxeSWWSType.mxeSWWSTypeFGDB, esriDatasetType.esriDTFeatureDataset) Is Nothing Then
                 m_pHydroFDS = m_pWS.createFeaturedataset(m_pSR)
             Else
-                m_pHydroFDS = m_pWS.connect2gdb(SWWorkspace.mxeSWGDBType.mxeSWGDBTypeFeature).OpenFeatureDataset(m_pWS.Item(SWWorkspace.mxeSWDSN.mxeSWDSN_FDSN))
+                m_pHydroFDS = m_pWS.connect2gdb(SWWorkspace.mxeSWGDBType.mxeSWGDBTypeFeature).OpenFeatureDataset(m_pWS.dsn(SWWorkspace.mxeSWDSN.mxeSWDSN_FDSN))
             End If
         End If
 

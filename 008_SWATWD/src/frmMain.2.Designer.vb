@@ -1153,7 +1153,6 @@ Partial Class frmMain
 		'
 		Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
 		Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
-		Me.ImageList1.Images.SetKeyName(0, "")
 		'
 		'cmdMinimize
 		'

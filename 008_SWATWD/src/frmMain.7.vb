@@ -154,7 +154,7 @@ Partial Friend Class frmMain
             strFlowAcc = pHEDs.Name 'this name has to be 13 characters or fewer in order to work in stream module
             ' The join gives one backslash either way: "C:\g\" or "C:\g" with "fa" both become
             ' "C:\g\fa".
-            If Right(pHEDs.Workspace.PathName, 1) = "\" Then
+            If Strings.Right(pHEDs.Workspace.PathName, 1) = "\" Then
                 strTAcc = pHEDs.Workspace.PathName & pHEDs.Name
             Else
                 strTAcc = pHEDs.Workspace.PathName & "\" & pHEDs.Name
@@ -163,7 +163,7 @@ Partial Friend Class frmMain
             pRDS = cvs_gds2rds(m_pFDgds)
             pHEDs = pRDS
             strFlowDir = pHEDs.Name 'this name has to be 13 characters or fewer in order to work in stream module
-            If Right(pHEDs.Workspace.PathName, 1) = "\" Then
+            If Strings.Right(pHEDs.Workspace.PathName, 1) = "\" Then
                 strTDir = pHEDs.Workspace.PathName & pHEDs.Name
             Else
                 strTDir = pHEDs.Workspace.PathName & "\" & pHEDs.Name
@@ -182,8 +182,8 @@ Partial Friend Class frmMain
             pSchemaLock.ChangeSchemaLock(esriSchemaLock.esriExclusiveSchemaLock)
             pSchemaLock2 = m_pMPFL.FeatureClass
             pSchemaLock2.ChangeSchemaLock(esriSchemaLock.esriExclusiveSchemaLock)
-            AddField(m_pMPFL) 'the add field and schema change should be combined
-            SetParameters(m_pMPFL, m_pGCS, True)
+            mSWPoints.AddField(m_pMPFL) 'the add field and schema change should be combined
+            mSWPoints.SetParameters(m_pMPFL, m_pGCS, True)
             Rend_CreateAndApplyUVRenderer(m_pApp, m_pMPFL, "Type") 'this is necessary, otherwise, the linked table's Type will be empty
             Rend_ApplyLyrFile(m_pApp, m_pMPFL, "Type", strAppPath & "LayerFiles\MonitoringPoint.lyr")
             m_pMxDoc.UpdateContents()

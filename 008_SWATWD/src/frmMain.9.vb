@@ -10,7 +10,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.SpatialAnalyst
 Imports ESRI.ArcGIS.SpatialAnalystTools
-Imports System.Data.OleDb
+Imports OleDb
 
 Partial Friend Class frmMain
     Inherits System.Windows.Forms.Form

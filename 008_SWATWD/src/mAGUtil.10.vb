@@ -14,7 +14,6 @@ Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.DataSourcesFile
 Imports ESRI.ArcGIS.DataSourcesRaster
-Imports ctlCommand
 Imports ESRI.ArcGIS.Display
 Imports System.Runtime.InteropServices
 

@@ -17,7 +17,7 @@ Imports ESRI.ArcGIS.GeoAnalyst
 Imports ESRI.ArcGIS.SpatialAnalyst
 Imports ESRI.ArcGIS.GeoDatabaseUI
 Imports ESRI.ArcGIS.Display
-Imports System.Data.OleDb
+Imports OleDb
 
 Imports ESRI.ArcGIS.Geoprocessor
 

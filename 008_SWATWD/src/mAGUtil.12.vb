@@ -15,7 +15,7 @@ Imports ESRI.ArcGIS.SpatialAnalyst
 Imports ESRI.ArcGIS.SpatialAnalystTools
 Imports ESRI.ArcGIS.SystemUI
 Imports System.Data
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Math
 Imports System.Runtime.InteropServices
 Imports System.Windows.Forms

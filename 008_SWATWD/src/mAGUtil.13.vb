@@ -12,7 +12,6 @@ Imports ESRI.ArcGIS.CatalogUI
 Imports System.IO
 Imports ESRI.ArcGIS.DataSourcesRaster
 Imports ESRI.ArcGIS.DataSourcesFile
-Imports ESRI.ArcGIS.esriSystem.ISet
 Imports ESRI.ArcGIS.Catalog
 Imports ESRI.ArcGIS.Editor
 Imports ESRI.ArcGIS.DataSourcesGDB

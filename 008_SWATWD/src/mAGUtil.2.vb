@@ -279,7 +279,7 @@ Partial Module mAGUtil
         ' The tolerance is 1000000 in the snapping environment's units, so almost any point finds
         ' a vertex.
         pSnappingEnv.Tolerance = 1000000
-        Dim eSet As ISet
+        Dim eSet As ESRI.ArcGIS.esriSystem.ISet
         pPointSnapper.ExcludedLayers(eSet)
         eSet.Add(pSrcePntFL)
 

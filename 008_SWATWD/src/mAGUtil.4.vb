@@ -24,7 +24,6 @@ Imports ESRI.ArcGIS.ConversionTools
 Imports ESRI.ArcGIS.DataManagementTools
 Imports ESRI.ArcGIS.SpatialAnalyst
 Imports ESRI.ArcGIS.GeoAnalyst
-Imports ESRI.ArcGIS.esriSystem.ISet
 
 
 Partial Module mAGUtil

@@ -15,7 +15,6 @@ Imports ESRI.ArcGIS.SpatialAnalystTools
 Imports ESRI.ArcGIS.DataManagementTools
 Imports System.IO
 Imports ESRI.ArcGIS.esriSystem
-Imports ESRI.ArcGIS.esriSystem.ISet
 Imports ESRI.ArcGIS.Editor
 Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.CartoUI

@@ -280,7 +280,7 @@ Module mErrorHandler
   ''' </summary>
   Public Function ErrHandler(ByVal ErrorNumber As Integer, ByVal ErrorMessage As String, _
                             ByVal ModuleName As String, ByVal FunctionName As String, _
-                            Optional ByRef ErrProcedure = Nothing)
+                            Optional ByRef ErrProcedure As Object = Nothing)
     ' The procedure text is converted to a string so it can be joined into the message.
     If IsNothing(ErrProcedure) Then ErrProcedure = "" Else _
         ErrProcedure = CStr(ErrProcedure)

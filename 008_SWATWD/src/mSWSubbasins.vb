@@ -1,6 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.IO
-Imports System.Data.OleDb
+Imports OleDb
 Imports Microsoft.Win32
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Geodatabase

@@ -17,14 +17,21 @@ Public Class ArcMapApplication
     Private WithEvents m_StatusBar As New ESRI.ArcGIS.esriSystem.StatusBar
     Private ReadOnly m_Templates As New ArcMapTemplates(Me)
     Private m_Tool As ICommandItem
+    Private m_Deactivating As Boolean
     Private m_ExtensionsShutDown As Boolean
 
     Public Sub New()
         Doc = New ArcMapDocument(Me)
     End Sub
 
-    ''' <summary>Creates each registered extension and calls Startup(app).</summary>
+    ''' <summary>Starts ArcMap's own extensions (the editor and snapping), then creates each
+    ''' registered extension; each gets Startup(app).</summary>
     Public Sub StartExtensions()
+        For Each ext As IExtension In New IExtension() {New ESRI.ArcGIS.Editor.Editor, New ESRI.ArcGIS.Controls.SnappingEnvironment}
+            Extensions.Add(ext)
+            Dim data As Object = Me
+            ext.Startup(data)
+        Next
         For Each t As Type In Parts.TypesIn(ESRI.ArcGIS.ADF.CATIDs.MxExtension.Category)
             Try
                 Dim ext As Object = Activator.CreateInstance(t)
@@ -61,6 +68,16 @@ Public Class ArcMapApplication
         End Try
         If Form IsNot Nothing Then Form.RefreshContents()
     End Sub
+
+    ''' <summary>ArcMap's editor.</summary>
+    Public ReadOnly Property Editor() As ESRI.ArcGIS.Editor.Editor
+        Get
+            For Each ext As Object In Extensions
+                If TypeOf ext Is ESRI.ArcGIS.Editor.Editor Then Return CType(ext, ESRI.ArcGIS.Editor.Editor)
+            Next
+            Return Nothing
+        End Get
+    End Property
 
     ''' <summary>The current tool's command when it is an ITool.</summary>
     Public ReadOnly Property Tool() As ITool
@@ -114,13 +131,18 @@ Public Class ArcMapApplication
             Return m_Tool
         End Get
         Set(ByVal value As ICommandItem)
+            ' A tool that clears the current tool while it is being replaced changes nothing.
+            If m_Deactivating Then Return
             Dim old As ITool = Tool
             m_Tool = value
             If old IsNot Nothing AndAlso old IsNot Tool Then
+                m_Deactivating = True
                 Try
                     old.Deactivate()
                 Catch ex As Exception
                     Parts.ShowError(ex)
+                Finally
+                    m_Deactivating = False
                 End Try
             End If
         End Set
@@ -170,6 +192,11 @@ Public Class ArcMapApplication
             End Try
         Next
         Doc.UpdateContents()
+        Try
+            Doc.RaiseOpenDocument()
+        Catch ex As Exception
+            Parts.ShowError(ex)
+        End Try
     End Sub
 
     ''' <summary>Writes the .mxd to saveAsPath, else to the document's file, else to a file asked for.</summary>
@@ -226,38 +253,100 @@ Public Class ArcMapCommandItem
     Implements ICommandItem
 
     Private ReadOnly m_App As ArcMapApplication
+    Private ReadOnly m_Command As ICommand
 
     Public Sub New(ByVal cmd As ICommand, ByVal app As ArcMapApplication)
-        Command = cmd
+        m_Command = cmd
         m_App = app
     End Sub
 
-    Public ReadOnly Property Command() As ICommand
+    Public ReadOnly Property Command() As Object Implements ICommandItem.Command
+        Get
+            Return m_Command
+        End Get
+    End Property
 
     Public Sub Delete() Implements ICommandItem.Delete
     End Sub
 
+    ''' <summary>As a click on it: a tool becomes the current tool, then OnClick.</summary>
     Public Sub Execute() Implements ICommandItem.Execute
-        m_App.RunCommand(Command)
+        m_App.RunCommand(m_Command)
     End Sub
 
 End Class
 
-''' <summary>The document's command bars: Find gives the item of a command by its ProgId or "{GUID}".</summary>
+''' <summary>The document's command bars. Find gives the item of a command by its ProgId or
+''' "{GUID}" (the parts' commands and the editor's tools), or the editor's toolbar; an ID that
+''' names neither gives Nothing. Create makes a shortcut menu.</summary>
 Public Class ArcMapCommandBars
+    Implements ICommandBars
 
     Private ReadOnly m_App As ArcMapApplication
+    Private ReadOnly m_EditorToolbar As New ArcMapCommandBar
 
     Public Sub New(ByVal app As ArcMapApplication)
         m_App = app
     End Sub
 
-    Public Function Find(ByVal identifier As Object, Optional ByVal noRecurse As Boolean = False, Optional ByVal noCreate As Boolean = False) As Object
-        Dim t As Type = Parts.Resolve(CStr(identifier.Value))
-        If t Is Nothing OrElse Not GetType(ICommand).IsAssignableFrom(t) Then Return Nothing
-        Dim cmd As ICommand = Parts.CommandOf(t, m_App)
+    Public Function Find(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) As Object Implements ICommandBars.Find
+        Dim id As String = CStr(p1.Value)
+        If String.Equals(id, "esriEditor.EditingToolbarNew", StringComparison.OrdinalIgnoreCase) Then Return m_EditorToolbar
+        Dim cmd As ICommand = CommandOf(id, m_App)
         If cmd Is Nothing Then Return Nothing
         Return New ArcMapCommandItem(cmd, m_App)
     End Function
+
+    ''' <summary>A new bar named p1 (its type p2, a shortcut menu for the parts).</summary>
+    Public Function Create(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object Implements ICommandBars.Create
+        Return New ArcMapCommandBar With {.App = m_App}
+    End Function
+
+    ''' <summary>The command of an ID, created and given OnCreate once; Nothing when no class has it.</summary>
+    Public Shared Function CommandOf(ByVal id As String, ByVal app As ArcMapApplication) As ICommand
+        Dim t As Type = Parts.Resolve(id)
+        If t Is Nothing OrElse Not GetType(ICommand).IsAssignableFrom(t) Then Return Nothing
+        Return Parts.CommandOf(t, app)
+    End Function
+
+End Class
+
+''' <summary>A toolbar or shortcut menu: the IDs added to it; Popup shows the commands among them
+''' as a context menu at the mouse (nothing when none is known).</summary>
+Public Class ArcMapCommandBar
+    Implements ICommandBar
+
+    Public App As ArcMapApplication
+    Private ReadOnly m_IDs As New List(Of String)
+    Private m_Visible As Boolean
+
+    Public Sub Add(Optional ByVal p1 As Object = Nothing) Implements ICommandBar.Add
+        m_IDs.Add(CStr(p1.Value))
+    End Sub
+
+    ''' <summary>Hidden by esriDockHide, shown by any other dock.</summary>
+    Public Sub Dock(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements ICommandBar.Dock
+        m_Visible = CType(p1, esriDockFlags) <> esriDockFlags.esriDockHide
+    End Sub
+
+    Public Function IsVisible() As Object Implements ICommandBar.IsVisible
+        Return m_Visible
+    End Function
+
+    Public Sub Popup(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements ICommandBar.Popup
+        If App Is Nothing Then Return
+        Dim menu As New ContextMenuStrip
+        For Each id As String In m_IDs
+            Dim cmd As ICommand = ArcMapCommandBars.CommandOf(id, App)
+            If cmd Is Nothing Then Continue For
+            Dim c As ICommand = cmd
+            menu.Items.Add(cmd.Caption, Nothing, Sub(s, e) App.RunCommand(c))
+        Next
+        If menu.Items.Count = 0 Then
+            menu.Dispose()
+            Return
+        End If
+        menu.Show(Cursor.Position)
+    End Sub
 
 End Class

@@ -1,4 +1,5 @@
-' The stand-in of ArcMap (the start): the one document, its focus map and the map's layers.
+' The stand-in of ArcMap (the start): the one document, its focus map (the ArcObjects stand-in's Map)
+' and its events.
 
 Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.ArcMapUI
@@ -7,13 +8,16 @@ Imports ESRI.ArcGIS.Carto
 Public Class ArcMapDocument
     Implements IDocument
     Implements IMxDocument
+    Implements IDocumentEvents_Event
 
     Private ReadOnly m_App As ArcMapApplication
     Private ReadOnly m_CommandBars As ArcMapCommandBars
-    Public ReadOnly Map As New ArcMapMap
+    Public ReadOnly Map As New Map
     ''' <summary>The .mxd the document was opened from or saved to; "" for none.</summary>
     Public Path As String = ""
     Private m_RelativePaths As Object = False
+    Private ReadOnly m_OpenDocumentHandlers As New List(Of IDocumentEvents_OpenDocumentEventHandler)
+    Private ReadOnly m_ContextMenuHandlers As New List(Of IDocumentEvents_OnContextMenuEventHandler)
 
     Public Sub New(ByVal app As ArcMapApplication)
         m_App = app
@@ -22,7 +26,7 @@ Public Class ArcMapDocument
 
     ''' <summary>Empties the document: no layers, no file.</summary>
     Public Sub Clear()
-        Map.LayerList.Clear()
+        Map.Clear()
         Path = ""
     End Sub
 
@@ -57,11 +61,10 @@ Public Class ArcMapDocument
         End Get
     End Property
 
-    Public ReadOnly Property PageLayout() As Object
-        Get
-            Return Map
-        End Get
-    End Property
+    ''' <summary>There is no page layout: the map stands for it.</summary>
+    Public Function PageLayout() As Object Implements IMxDocument.PageLayout
+        Return Map
+    End Function
 
     Public Property RelativePaths() As Object Implements IMxDocument.RelativePaths
         Get
@@ -76,115 +79,72 @@ Public Class ArcMapDocument
         If m_App.Form IsNot Nothing Then m_App.Form.RefreshContents()
     End Sub
 
-    Public Sub AddLayer(ByVal layer As Object)
-        Map.AddLayer(layer)
+    Public Sub AddLayer(Optional ByVal p1 As Object = Nothing) Implements IMxDocument.AddLayer
+        Map.AddLayer(p1)
         UpdateContents()
     End Sub
 
-End Class
+    Public Custom Event OpenDocument As IDocumentEvents_OpenDocumentEventHandler Implements IDocumentEvents_Event.OpenDocument
+        AddHandler(ByVal value As IDocumentEvents_OpenDocumentEventHandler)
+            m_OpenDocumentHandlers.Add(value)
+        End AddHandler
+        RemoveHandler(ByVal value As IDocumentEvents_OpenDocumentEventHandler)
+            m_OpenDocumentHandlers.Remove(value)
+        End RemoveHandler
+        RaiseEvent()
+            For Each h As IDocumentEvents_OpenDocumentEventHandler In m_OpenDocumentHandlers.ToArray()
+                h()
+            Next
+        End RaiseEvent
+    End Event
 
-''' <summary>The focus map: its name, its layers (index 0 on top) and an extent that may be Nothing.</summary>
-Public Class ArcMapMap
-    Implements IMap
-    Implements IActiveView
+    Public Custom Event OnContextMenu As IDocumentEvents_OnContextMenuEventHandler Implements IDocumentEvents_Event.OnContextMenu
+        AddHandler(ByVal value As IDocumentEvents_OnContextMenuEventHandler)
+            m_ContextMenuHandlers.Add(value)
+        End AddHandler
+        RemoveHandler(ByVal value As IDocumentEvents_OnContextMenuEventHandler)
+            m_ContextMenuHandlers.Remove(value)
+        End RemoveHandler
+        RaiseEvent(ByVal X As Integer, ByVal Y As Integer)
+            For Each h As IDocumentEvents_OnContextMenuEventHandler In m_ContextMenuHandlers.ToArray()
+                h(X, Y)
+            Next
+        End RaiseEvent
+    End Event
 
-    Public ReadOnly LayerList As New List(Of Object)
-    Public Property Name As String = "Layers"
-    ''' <summary>An envelope (XMin, XMax, YMin, YMax) that the map panel's pixels map to, or Nothing.</summary>
-    Public Property Extent As Object
-    Private m_SpatialReference As Object
-
-    Public Sub AddLayer(Optional ByVal p1 As Object = Nothing) Implements IMap.AddLayer
-        If p1 IsNot Nothing Then LayerList.Insert(0, p1)
+    ''' <summary>Raises OpenDocument (after a .mxd has been read).</summary>
+    Public Sub RaiseOpenDocument()
+        RaiseEvent OpenDocument()
     End Sub
 
-    Public Sub ClearSelection() Implements IMap.ClearSelection
-    End Sub
-
-    Public Sub DeleteLayer(Optional ByVal p1 As Object = Nothing) Implements IMap.DeleteLayer
-        LayerList.Remove(p1)
-    End Sub
-
-    Public ReadOnly Property FeatureSelection() As Object Implements IMap.FeatureSelection
-        Get
-            Return Nothing
-        End Get
-    End Property
-
-    Public Function Layer(Optional ByVal p1 As Object = Nothing) As Object Implements IMap.Layer
-        Return LayerList(CInt(p1))
-    End Function
-
-    Public ReadOnly Property LayerCount() As Object Implements IMap.LayerCount
-        Get
-            Return LayerList.Count
-        End Get
-    End Property
-
-    Public Function Layers(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object Implements IMap.Layers
-        Return New ArcMapEnumLayer(LayerList)
-    End Function
-
-    Public ReadOnly Property SpatialReference() As Object Implements IMap.SpatialReference
-        Get
-            Return m_SpatialReference
-        End Get
-    End Property
-
-    Public Sub PartialRefresh(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) Implements IActiveView.PartialRefresh
-    End Sub
-
-    Public Sub Refresh() Implements IActiveView.Refresh
-    End Sub
-
-    ''' <summary>A layer's name as the table of contents shows it.</summary>
-    Public Shared Function LayerName(ByVal layer As Object) As String
-        Try
-            If TypeOf layer Is ILayer Then Return CStr(CType(layer, ILayer).Name)
-            Return CStr(layer.Name)
-        Catch ex As Exception
-            Return layer.GetType().Name
-        End Try
+    ''' <summary>Raises OnContextMenu; True when a handler took the right click.</summary>
+    Public Function RaiseContextMenu(ByVal X As Integer, ByVal Y As Integer) As Boolean
+        If m_ContextMenuHandlers.Count = 0 Then Return False
+        RaiseEvent OnContextMenu(X, Y)
+        Return True
     End Function
 
 End Class
 
-''' <summary>The layers of the map, one by one.</summary>
-Public Class ArcMapEnumLayer
-    Implements IEnumLayer
-
-    Private ReadOnly m_Layers As List(Of Object)
-    Private m_Pos As Integer
-
-    Public Sub New(ByVal layers As List(Of Object))
-        m_Layers = New List(Of Object)(layers)
-    End Sub
-
-    Public Function [Next]() As Object Implements IEnumLayer.Next
-        If m_Pos >= m_Layers.Count Then Return Nothing
-        m_Pos += 1
-        Return m_Layers(m_Pos - 1)
-    End Function
-
-    Public Sub Reset() Implements IEnumLayer.Reset
-        m_Pos = 0
-    End Sub
-
-End Class
-
-''' <summary>A layer read back from a .mxd: only its name.</summary>
+''' <summary>A layer read back from a .mxd whose data could not be opened: only its name.</summary>
 Public Class ArcMapNamedLayer
     Implements ILayer
 
-    Private ReadOnly m_Name As String
+    Public Property Name() As Object Implements ILayer.Name
+    Public Property Visible() As Object = True Implements ILayer.Visible
 
     Public Sub New(ByVal name As String)
-        m_Name = name
+        Me.Name = name
     End Sub
 
-    Public ReadOnly Property Name() As Object Implements ILayer.Name
+    Public Function AreaOfInterest() As Object Implements ILayer.AreaOfInterest
+        Return Nothing
+    End Function
+
+    ''' <summary>A layer without its data is not valid.</summary>
+    Public ReadOnly Property Valid() As Object Implements ILayer.Valid
         Get
-            Return m_Name
+            Return False
         End Get
     End Property
 

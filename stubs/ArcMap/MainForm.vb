@@ -1,6 +1,12 @@
-' The stand-in of ArcMap (the start): the main window with the parts' toolbars, a Customize menu, the table of contents, a map panel and a status bar.
+' The stand-in of ArcMap (the start): the main window with the parts' toolbars, a Customize menu, an
+' Editor menu, the table of contents, a map panel (the focus map's features drawn as plain outlines)
+' and a status bar.
 
 Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.Display
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
 
 Public Class MainForm
     Inherits Form
@@ -8,6 +14,8 @@ Public Class MainForm
     Private ReadOnly m_App As ArcMapApplication
     Private ReadOnly m_Menus As New MenuStrip
     Private ReadOnly m_Customize As New ToolStripMenuItem("Customize")
+    Private ReadOnly m_EditorMenu As New ToolStripMenuItem("Editor")
+    Private ReadOnly m_StopEditing As New ToolStripMenuItem("Stop Editing")
     Private ReadOnly m_Toc As New ListBox With {.Dock = DockStyle.Left, .Width = 220, .IntegralHeight = False}
     Private ReadOnly m_MapPanel As New Panel With {.Dock = DockStyle.Fill, .BackColor = Color.White, .BorderStyle = BorderStyle.Fixed3D}
     Private ReadOnly m_Status As New StatusStrip
@@ -24,10 +32,19 @@ Public Class MainForm
         m_Menus.Items.Add(m_Customize)
         m_Customize.DropDownItems.Add("(none)")
         AddHandler m_Customize.DropDownOpening, AddressOf Customize_Opening
+        m_Menus.Items.Add(m_EditorMenu)
+        m_EditorMenu.DropDownItems.Add(m_StopEditing)
+        AddHandler m_EditorMenu.DropDownOpening, Sub(s, e) m_StopEditing.Enabled = m_App.Editor IsNot Nothing AndAlso m_App.Editor.EditWorkspace IsNot Nothing
+        AddHandler m_StopEditing.Click, AddressOf StopEditing_Click
         AddHandler m_MapPanel.MouseDown, Sub(s, e) ToolMouse(e, 0)
         AddHandler m_MapPanel.MouseMove, Sub(s, e) ToolMouse(e, 1)
         AddHandler m_MapPanel.MouseUp, Sub(s, e) ToolMouse(e, 2)
         AddHandler m_MapPanel.DoubleClick, AddressOf MapPanel_DoubleClick
+        AddHandler m_MapPanel.Resize, Sub(s, e) SizeDisplay()
+        AddHandler m_MapPanel.Paint, AddressOf MapPanel_Paint
+        AddHandler app.Doc.Map.Refreshed, Sub(s, e) m_MapPanel.Invalidate()
+        Display.Control = m_MapPanel
+        SizeDisplay()
         MainMenuStrip = m_Menus
         DockControls(New List(Of ToolStrip))
         m_Timer.Start()
@@ -177,41 +194,63 @@ Public Class MainForm
         m_Customize.DropDownItems.Add(menus)
     End Sub
 
-    ''' <summary>Passes a mouse event of the map panel to the current tool, with the pixels mapped
-    ''' to the focus map's extent when it has one.</summary>
-    Private Sub ToolMouse(ByVal e As MouseEventArgs, ByVal kind As Integer)
+    ''' <summary>The focus map's display; its transformation maps the map panel's pixels.</summary>
+    Private ReadOnly Property Display() As ScreenDisplay
+        Get
+            Return m_App.Doc.Map.Display
+        End Get
+    End Property
+
+    Private Sub SizeDisplay()
+        Dim t As DisplayTransformation = CType(Display.DisplayTransformation, DisplayTransformation)
+        t.DeviceWidth = Math.Max(1, m_MapPanel.ClientSize.Width)
+        t.DeviceHeight = Math.Max(1, m_MapPanel.ClientSize.Height)
+    End Sub
+
+    ''' <summary>A mouse event of the map panel (kind 0 down, 1 move, 2 up), in the panel's pixels:
+    ''' while a rubber band tracks, a press goes to it; a right press asks the current tool, then the
+    ''' document's handlers, for a context menu; anything else goes to the current tool.</summary>
+    Public Sub ToolMouse(ByVal e As MouseEventArgs, ByVal kind As Integer)
+        If Display.Tracking Then
+            If kind = 0 AndAlso e.Button = MouseButtons.Left Then Display.Track(e.X, e.Y, e.Clicks)
+            m_MapPanel.Invalidate()
+            Return
+        End If
         Dim tool As ITool = m_App.Tool
-        If tool Is Nothing Then Return
-        Dim button As Integer = 0
-        If (e.Button And MouseButtons.Left) <> 0 Then button = button Or 1
-        If (e.Button And MouseButtons.Right) <> 0 Then button = button Or 2
-        If (e.Button And MouseButtons.Middle) <> 0 Then button = button Or 4
-        Dim shift As Integer = 0
-        If (ModifierKeys And Keys.Shift) <> 0 Then shift = shift Or 1
-        If (ModifierKeys And Keys.Control) <> 0 Then shift = shift Or 2
-        If (ModifierKeys And Keys.Alt) <> 0 Then shift = shift Or 4
-        Dim x As Integer = e.X
-        Dim y As Integer = e.Y
         Try
-            Dim ext As Object = m_App.Doc.Map.Extent
-            If ext IsNot Nothing Then
-                x = CInt(ext.XMin + e.X * (ext.XMax - ext.XMin) / Math.Max(1, m_MapPanel.ClientSize.Width))
-                y = CInt(ext.YMax - e.Y * (ext.YMax - ext.YMin) / Math.Max(1, m_MapPanel.ClientSize.Height))
+            If kind = 0 AndAlso e.Button = MouseButtons.Right Then
+                If tool Is Nothing OrElse Not tool.OnContextMenu(e.X, e.Y) Then m_App.Doc.RaiseContextMenu(e.X, e.Y)
+                RefreshContents()
+                Return
             End If
+            If tool Is Nothing Then Return
+            Dim button As Integer = 0
+            If (e.Button And MouseButtons.Left) <> 0 Then button = button Or 1
+            If (e.Button And MouseButtons.Right) <> 0 Then button = button Or 2
+            If (e.Button And MouseButtons.Middle) <> 0 Then button = button Or 4
+            Dim shift As Integer = 0
+            If (ModifierKeys And Keys.Shift) <> 0 Then shift = shift Or 1
+            If (ModifierKeys And Keys.Control) <> 0 Then shift = shift Or 2
+            If (ModifierKeys And Keys.Alt) <> 0 Then shift = shift Or 4
             Select Case kind
-                Case 0 : tool.OnMouseDown(button, shift, x, y)
-                Case 1 : tool.OnMouseMove(button, shift, x, y)
-                Case 2 : tool.OnMouseUp(button, shift, x, y)
+                Case 0
+                    Display.LastMouseDown = e.Location
+                    tool.OnMouseDown(button, shift, e.X, e.Y)
+                Case 1 : tool.OnMouseMove(button, shift, e.X, e.Y)
+                Case 2 : tool.OnMouseUp(button, shift, e.X, e.Y)
             End Select
         Catch ex As Exception
             Parts.ShowError(ex)
         End Try
-        If kind <> 1 Then RefreshContents()
+        If kind <> 1 Then
+            RefreshContents()
+            m_MapPanel.Invalidate()
+        End If
     End Sub
 
     Private Sub MapPanel_DoubleClick(ByVal sender As Object, ByVal e As EventArgs)
         Dim tool As ITool = m_App.Tool
-        If tool Is Nothing Then Return
+        If tool Is Nothing OrElse Display.Tracking Then Return
         Try
             tool.OnDblClick()
         Catch ex As Exception
@@ -220,11 +259,76 @@ Public Class MainForm
         RefreshContents()
     End Sub
 
+    ''' <summary>Editor > Stop Editing: asks whether to save, as ArcMap does.</summary>
+    Private Sub StopEditing_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim answer As DialogResult = MessageBox.Show(Me, "Do you want to save your edits?", "Editor", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
+        If answer = DialogResult.Cancel Then Return
+        Try
+            m_App.Editor.StopEditing(answer = DialogResult.Yes)
+        Catch ex As Exception
+            Parts.ShowError(ex)
+        End Try
+        RefreshContents()
+    End Sub
+
+    ''' <summary>Draws the visible layers, bottom first: features as black outlines (selected ones in
+    ''' cyan), rasters as their grey extent; the graphics' geometries in blue.</summary>
+    Private Sub MapPanel_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+        Dim t As DisplayTransformation = CType(CType(m_App.Doc.Map.ScreenDisplay(), ScreenDisplay).DisplayTransformation, DisplayTransformation)
+        If t.VisibleBounds Is Nothing Then Return
+        Try
+            Dim layers As List(Of Object) = m_App.Doc.Map.AllLayers(True)
+            layers.Reverse()
+            For Each layer As Object In layers
+                If TypeOf layer Is ILayer AndAlso Not CBool(CType(layer, ILayer).Visible) Then Continue For
+                If TypeOf layer Is RasterLayer Then
+                    Dim env As IEnvelope = CType(CType(layer, RasterLayer).AreaOfInterest(), IEnvelope)
+                    If env IsNot Nothing Then DrawNts(e.Graphics, Pens.Gray, GeometryConvert.ToNts(CType(env, IGeometry)), t)
+                ElseIf TypeOf layer Is FeatureLayer AndAlso CType(layer, FeatureLayer).FeatureClass IsNot Nothing Then
+                    Dim fl As FeatureLayer = CType(layer, FeatureLayer)
+                    Dim selected As New List(Of Integer)
+                    If fl.HasSelection Then selected = FeatureLayer.IDsOf(CType(fl.SelectionSet, ISelectionSet))
+                    Dim cursor As IFeatureCursor = CType(fl.Search(Nothing, False), IFeatureCursor)
+                    Dim feature As IFeature = CType(cursor.NextFeature, IFeature)
+                    While feature IsNot Nothing
+                        If feature.Shape IsNot Nothing Then DrawNts(e.Graphics, If(selected.Contains(CInt(feature.OID)), Pens.Cyan, Pens.Black), GeometryConvert.ToNts(CType(feature.Shape, IGeometry)), t)
+                        feature = CType(cursor.NextFeature, IFeature)
+                    End While
+                End If
+            Next
+            For Each element As Object In m_App.Doc.Map.Elements
+                If TypeOf element Is IElement AndAlso TypeOf CType(element, IElement).Geometry Is IGeometry Then DrawNts(e.Graphics, Pens.Blue, GeometryConvert.ToNts(CType(CType(element, IElement).Geometry, IGeometry)), t)
+            Next
+        Catch ex As Exception
+            ' A layer whose data can't be read is left undrawn.
+        End Try
+    End Sub
+
+    Private Shared Sub DrawNts(ByVal g As Graphics, ByVal pen As Pen, ByVal geometry As NetTopologySuite.Geometries.Geometry, ByVal t As DisplayTransformation)
+        If geometry Is Nothing Then Return
+        For i As Integer = 0 To geometry.NumGeometries - 1
+            Dim part As NetTopologySuite.Geometries.Geometry = geometry.GetGeometryN(i)
+            Dim pixels As New List(Of Drawing.Point)
+            For Each c As NetTopologySuite.Geometries.Coordinate In part.Coordinates
+                Dim pt As IPoint = New ESRI.ArcGIS.Geometry.Point
+                pt.PutCoords(c.X, c.Y)
+                Dim x, y As Integer
+                t.FromMapPoint(pt, x, y)
+                pixels.Add(New Drawing.Point(x, y))
+            Next
+            If pixels.Count = 1 Then
+                g.DrawRectangle(pen, pixels(0).X - 2, pixels(0).Y - 2, 4, 4)
+            ElseIf pixels.Count > 1 Then
+                g.DrawLines(pen, pixels.ToArray())
+            End If
+        Next
+    End Sub
+
     ''' <summary>Shows the focus map's layer names, the caption and the toolbar buttons' state.</summary>
     Public Sub RefreshContents()
         Dim names As New List(Of String)
         For Each layer As Object In m_App.Doc.Map.LayerList
-            names.Add(ArcMapMap.LayerName(layer))
+            names.Add(Map.LayerName(layer))
         Next
         If Not names.SequenceEqual(m_Toc.Items.Cast(Of String)()) Then
             m_Toc.Items.Clear()
@@ -236,8 +340,14 @@ Public Class MainForm
         Next
     End Sub
 
+    ''' <summary>Keeps the window up to date; the editor notices a session its workspace ended.</summary>
     Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
         RefreshContents()
+        Try
+            If m_App.Editor IsNot Nothing Then m_App.Editor.NoticeWorkspace()
+        Catch ex As Exception
+            Parts.ShowError(ex)
+        End Try
     End Sub
 
     Protected Overrides Sub OnFormClosing(ByVal e As FormClosingEventArgs)

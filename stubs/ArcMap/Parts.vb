@@ -12,8 +12,12 @@ Public Module Parts
     Private ReadOnly m_Commands As New Dictionary(Of Type, ICommand)
 
     ''' <summary>Loads every DLL of the folder and calls each class's ComRegisterFunction with its
-    ''' regKey. A DLL that fails to load or has no class to register is skipped.</summary>
+    ''' regKey. A DLL that fails to load or has no class to register is skipped. ArcMap's own
+    ''' classes with a ProgId (the editor's tools) are known by it too.</summary>
     Public Sub LoadAll()
+        For Each t As Type In GetType(ESRI.ArcGIS.Editor.Editor).Assembly.GetTypes()
+            If t.IsClass AndAlso Not t.IsAbstract AndAlso Attribute.IsDefined(t, GetType(ProgIdAttribute)) Then m_ByProgId(ProgIdOf(t)) = t
+        Next
         For Each file As String In Directory.GetFiles(Folder, "*.dll")
             Dim types() As Type
             Try

@@ -2,7 +2,7 @@
 
 Namespace Microsoft.VisualBasic.Compatibility.VB6
 
-    Public Module Support
+    Partial Public Module Support
 
         ''' <summary>The instance handle of the process's main module (the entry assembly's).</summary>
         Public Function GetHInstance() As IntPtr

@@ -1,106 +1,54 @@
-' Stand-in for ArcObjects (ESRI.ArcGIS.Carto): only the types and members the parts use.
+' Stand-in for ArcObjects (ESRI.ArcGIS.Carto): the interfaces and enums of maps, layers,
+' renderers and elements. The classes are in CartoMap.vb, CartoLayers.vb and CartoRenderers.vb.
 
 Namespace ESRI.ArcGIS.Carto
+
+    Public Enum esriRasterStretchTypesEnum
+        esriRasterStretch_NONE = 0
+        esriRasterStretch_StandardDeviations = 3
+    End Enum
+
+    Public Enum esriSelectionResultEnum
+        esriSelectionResultNew = 0
+        esriSelectionResultAdd = 1
+        esriSelectionResultSubtract = 2
+        esriSelectionResultAnd = 3
+    End Enum
+
+    Public Enum esriViewDrawPhase
+        esriViewNone = 0
+        esriViewBackground = 1
+        esriViewGeography = 2
+        esriViewGeoSelection = 4
+        esriViewGraphics = 8
+    End Enum
 
     Public Class BasicGeoprocessor
     End Class
 
-    Public Class FeatureLayer
+    Public Class BasicGeoprocessorClass
+        Inherits BasicGeoprocessor
     End Class
 
-    Public Class FeatureLayerClass
-    End Class
-
-    Public Class RasterLayer
-    End Class
-
-    Public Class RasterLayerClass
-    End Class
-
-    Public Class StandaloneTable
-    End Class
-
-    Public Class UniqueValueRenderer
-    End Class
-
-    Public Enum esriSelectionResultEnum
-        esriSelectionResultAdd = 0
-        esriSelectionResultNew = 1
-        esriSelectionResultSubtract = 2
-    End Enum
-
-    Public Enum esriViewDrawPhase
-        esriViewBackground = 0
-        esriViewGeoSelection = 1
-        esriViewGeography = 2
-        esriViewGraphics = 3
-    End Enum
+    Public Interface IBasicGeoprocessor
+        Function Clip(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing) As Object
+        Function Dissolve(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing) As Object
+        Function Intersect(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing) As Object
+        Function Merge(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) As Object
+    End Interface
 
     Public Interface IActiveView
         Sub PartialRefresh(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
         Sub Refresh()
-    End Interface
-
-    Public Interface IBasicGeoprocessor
-        Function Clip(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing) As Object
+        Function ScreenDisplay() As Object
+        Property Extent() As Object
+        ReadOnly Property FullExtent() As Object
+        Sub ContentsChanged()
     End Interface
 
     Public Interface IBasicMap
         Function Layer(Optional ByVal p1 As Object = Nothing) As Object
         ReadOnly Property LayerCount() As Object
-    End Interface
-
-    Public Interface ICompositeLayer
-        ReadOnly Property Count() As Object
-        Function Layer(Optional ByVal p1 As Object = Nothing) As Object
-    End Interface
-
-    Public Interface IDataLayer2
-        ReadOnly Property DataSourceName() As Object
-    End Interface
-
-    Public Interface IEnumLayer
-        Function [Next]() As Object
-        Sub Reset()
-    End Interface
-
-    Public Interface IFeatureIdentifyObj
-    End Interface
-
-    Public Interface IFeatureLayer
-        Property FeatureClass() As Object
-        Property Name() As Object
-        Function Search(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
-    End Interface
-
-    Public Interface IFeatureSelection
-        Sub Clear()
-        Sub SelectFeatures(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
-        ReadOnly Property SelectionSet() As Object
-    End Interface
-
-    Public Interface IGeoFeatureLayer
-        Property DisplayField() As Object
-        Property Renderer() As Object
-        Property RendererPropertyPageClassID() As Object
-    End Interface
-
-    Public Interface IGraphicsContainer
-        Sub DeleteAllElements()
-    End Interface
-
-    Public Interface IGroupLayer
-    End Interface
-
-    Public Interface IIdentify
-        Function Identify(Optional ByVal p1 As Object = Nothing) As Object
-    End Interface
-
-    Public Interface IIdentifyObj
-    End Interface
-
-    Public Interface ILayer
-        ReadOnly Property Name() As Object
     End Interface
 
     Public Interface IMap
@@ -111,33 +59,127 @@ Namespace ESRI.ArcGIS.Carto
         Function Layer(Optional ByVal p1 As Object = Nothing) As Object
         ReadOnly Property LayerCount() As Object
         Function Layers(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
-        ReadOnly Property SpatialReference() As Object
+        Property SpatialReference() As Object
+        Sub GetPageSize(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Sub MoveLayer(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Property Name() As Object
+        ReadOnly Property SelectionCount() As Object
+        Sub SelectByShape(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
     End Interface
 
     Public Interface IMapFrame
     End Interface
 
-    Public Interface IRasterIdentifyObj
+    Public Interface IEnumLayer
+        Function [Next]() As Object
+        Sub Reset()
+    End Interface
+
+    Public Interface ILayer
+        Property Name() As Object
+        Property Visible() As Object
+        Function AreaOfInterest() As Object
+        ReadOnly Property Valid() As Object
+    End Interface
+
+    Public Interface ICompositeLayer
+        ReadOnly Property Count() As Object
+        Function Layer(Optional ByVal p1 As Object = Nothing) As Object
+    End Interface
+
+    Public Interface IGroupLayer
+        Sub Add(Optional ByVal p1 As Object = Nothing)
+    End Interface
+
+    Public Interface IDataLayer
+        Function DataSourceName() As Object
+    End Interface
+
+    Public Interface IDataLayer2
+        ReadOnly Property DataSourceName() As Object
+        Sub Disconnect()
+    End Interface
+
+    Public Interface IFeatureLayer
+        Property FeatureClass() As Object
+        Property Name() As Object
+        Function Search(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
+        Property Selectable() As Object
+    End Interface
+
+    Public Interface IFeatureLayerDefinition
+        Property DefinitionExpression() As Object
+    End Interface
+
+    Public Interface IFeatureSelection
+        Sub Clear()
+        Sub SelectFeatures(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
+        Property SelectionSet() As Object
+        Sub Add(Optional ByVal p1 As Object = Nothing)
+    End Interface
+
+    Public Interface IGeoFeatureLayer
+        Property DisplayField() As Object
+        Property Renderer() As Object
+        Property RendererPropertyPageClassID() As Object
+        Function DisplayFeatureClass() As Object
+        Function FeatureClass() As Object
+    End Interface
+
+    Public Interface IFeatureRenderer
+    End Interface
+
+    Public Interface IIdentify
+        Function Identify(Optional ByVal p1 As Object = Nothing) As Object
+    End Interface
+
+    Public Interface IIdentifyObj
         ReadOnly Property Name() As Object
     End Interface
 
-    Public Interface IRasterLayer
-        Sub CreateFromDataset(Optional ByVal p1 As Object = Nothing)
-        Sub CreateFromRaster(Optional ByVal p1 As Object = Nothing)
-        Property Name() As Object
-        ReadOnly Property Raster() As Object
+    Public Interface IFeatureIdentifyObj
     End Interface
 
     Public Interface IRowIdentifyObject
         ReadOnly Property Row() As Object
     End Interface
 
+    Public Interface IRasterIdentifyObj
+        ReadOnly Property Name() As Object
+        Function MapTip() As Object
+    End Interface
+
+    Public Interface IRasterLayer
+        Sub CreateFromDataset(Optional ByVal p1 As Object = Nothing)
+        Sub CreateFromRaster(Optional ByVal p1 As Object = Nothing)
+        Sub CreateFromFilePath(Optional ByVal p1 As Object = Nothing)
+        Property Name() As Object
+        ReadOnly Property Raster() As Object
+        Function AreaOfInterest() As Object
+        Property Renderer() As Object
+        ReadOnly Property FilePath() As Object
+        ReadOnly Property RowCount() As Object
+        ReadOnly Property ColumnCount() As Object
+    End Interface
+
+    Public Interface ITinLayer
+        Function Dataset() As Object
+    End Interface
+
     Public Interface IStandaloneTable
         Property Table() As Object
+        Property Name() As Object
     End Interface
 
     Public Interface IStandaloneTableCollection
         Sub AddStandaloneTable(Optional ByVal p1 As Object = Nothing)
+        Sub RemoveStandaloneTable(Optional ByVal p1 As Object = Nothing)
+        Function StandaloneTable(Optional ByVal p1 As Object = Nothing) As Object
+        Function StandaloneTableCount() As Object
+    End Interface
+
+    Public Interface ISelectionEnvironment
+        Property CombinationMethod() As Object
     End Interface
 
     Public Interface IUniqueValueRenderer
@@ -152,6 +194,61 @@ Namespace ESRI.ArcGIS.Carto
         Property UseDefaultSymbol() As Object
         Function Value(Optional ByVal p1 As Object = Nothing) As Object
         ReadOnly Property ValueCount() As Object
+        Sub RemoveValue(Optional ByVal p1 As Object = Nothing)
+    End Interface
+
+    Public Interface ISimpleRenderer
+        Property Symbol() As Object
+    End Interface
+
+    Public Interface IRasterRenderer
+        Property Raster() As Object
+        Sub Update()
+    End Interface
+
+    Public Interface IRasterStretch
+        Property StandardDeviationsParam() As Object
+        Property StretchType() As Object
+    End Interface
+
+    Public Interface IRasterStretchColorRampRenderer
+        Property BandIndex() As Object
+        Property ColorRamp() As Object
+    End Interface
+
+    Public Interface IElement
+        Property Geometry() As Object
+    End Interface
+
+    Public Interface IEnumElement
+        Function [Next]() As Object
+        Sub Reset()
+    End Interface
+
+    Public Interface IGraphicsContainer
+        Sub DeleteAllElements()
+        Sub AddElement(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Function FindFrame(Optional ByVal p1 As Object = Nothing) As Object
+    End Interface
+
+    Public Interface IGraphicsContainerSelect
+        Sub SelectElement(Optional ByVal p1 As Object = Nothing)
+        Function SelectedElements() As Object
+    End Interface
+
+    Public Interface IFrameElement
+        Property Background() As Object
+    End Interface
+
+    Public Interface IRectangleElement
+    End Interface
+
+    Public Interface ITextElement
+        Property Text() As Object
+    End Interface
+
+    Public Interface ISymbolBackground
+        Property FillSymbol() As Object
     End Interface
 
 End Namespace

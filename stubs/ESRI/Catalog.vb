@@ -1,56 +1,36 @@
-' Stand-in for ArcObjects (ESRI.ArcGIS.Catalog): only the types and members the parts use.
+' Stand-in for ArcObjects (ESRI.ArcGIS.Catalog): catalog items named by their full path (in the
+' Windows form the parts work with), the filters of the catalog dialog, layer files and the catalog.
+' A dataset item opens its data through the workspace factories: a name in a .mdb through the
+' Access factory, a .shp or .dbf through the shapefile factory, anything else as a grid through the
+' raster factory.
+
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.DataSourcesGDB
+Imports ESRI.ArcGIS.DataSourcesRaster
 
 Namespace ESRI.ArcGIS.Catalog
 
-    Public Class GxCatalog
-    End Class
-
-    Public Class GxDataset
-    End Class
-
-    Public Class GxFilterLayers
-    End Class
-
-    Public Class GxFilterPersonalGeodatabasesClass
-        Implements IGxObjectFilter
-        Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
-            Get
-                Return "Personal Geodatabases"
-            End Get
-        End Property
-        Public Function CanChooseObject(ByVal fullName As String) As Boolean Implements IGxObjectFilter.CanChooseObject
-            Return fullName.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(GxObject.LocalPath(fullName))
-        End Function
-    End Class
-
-    Public Class GxFilterPointFeatureClassesClass
-    End Class
-
-    Public Class GxFilterPolygonFeatureClassesClass
-    End Class
-
-    Public Class GxFilterPolylineFeatureClassesClass
-    End Class
-
-    Public Class GxFilterRasterDatasetsClass
-    End Class
-
-    Public Class GxFilterShapefilesClass
-    End Class
-
-    Public Class GxLayer
-    End Class
-
-    Public Class GxLayerClass
-    End Class
+    Public Interface IGxObject
+        ReadOnly Property FullName() As String
+        ReadOnly Property Name() As String
+        ReadOnly Property BaseName() As String
+        Function Parent() As Object
+    End Interface
 
     Public Interface IEnumGxObject
         Function [Next]() As IGxObject
         Sub Reset()
     End Interface
 
+    Public Interface IGxObjectContainer
+    End Interface
+
     Public Interface IGxCatalog
-        Function GetObjectFromFullName(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
+        Function GetObjectFromFullName(Optional ByVal p1 As Object = Nothing, Optional ByRef p2 As Object = Nothing) As Object
     End Interface
 
     Public Interface IGxDatabase
@@ -68,15 +48,7 @@ Namespace ESRI.ArcGIS.Catalog
     End Interface
 
     Public Interface IGxLayer
-    End Interface
-
-    Public Interface IGxObject
-        ReadOnly Property FullName() As String
-        ReadOnly Property Name() As String
-        ReadOnly Property BaseName() As String
-    End Interface
-
-    Public Interface IGxObjectContainer
+        Function Layer() As Object
     End Interface
 
     ''' <summary>What a catalog dialog lets the user choose.</summary>
@@ -84,18 +56,6 @@ Namespace ESRI.ArcGIS.Catalog
         ReadOnly Property Description() As String
         Function CanChooseObject(ByVal fullName As String) As Boolean
     End Interface
-
-    Public Class GxFilterContainersClass
-        Implements IGxObjectFilter
-        Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
-            Get
-                Return "Folders"
-            End Get
-        End Property
-        Public Function CanChooseObject(ByVal fullName As String) As Boolean Implements IGxObjectFilter.CanChooseObject
-            Return IO.Directory.Exists(GxObject.LocalPath(fullName))
-        End Function
-    End Class
 
     ''' <summary>A catalog item named by its full path, in the Windows form the parts work with.</summary>
     Public Class GxObject
@@ -122,6 +82,288 @@ Namespace ESRI.ArcGIS.Catalog
         Friend Shared Function LocalPath(ByVal sPath As String) As String
             If IO.Path.DirectorySeparatorChar = "/"c Then Return sPath.Replace("\"c, "/"c)
             Return sPath
+        End Function
+        ''' <summary>The folder (or geodatabase) holding the item.</summary>
+        Public Function Parent() As Object Implements IGxObject.Parent
+            Dim i As Integer = m_FullName.LastIndexOf("\"c)
+            If i < 0 Then Return Nothing
+            Return New GxObject(m_FullName.Substring(0, i))
+        End Function
+    End Class
+
+    ''' <summary>A dataset item: a grid, a shapefile, a dBASE table, or a feature class, table or
+    ''' raster in a .mdb.</summary>
+    Public Class GxDataset
+        Inherits GxObject
+        Implements IGxDataset
+        Public Sub New(ByVal fullName As String)
+            MyBase.New(fullName)
+        End Sub
+        Public ReadOnly Property Dataset() As Object Implements IGxDataset.Dataset
+            Get
+                Return GxDatasets.Open(FullName)
+            End Get
+        End Property
+        Public ReadOnly Property DatasetName() As Object Implements IGxDataset.DatasetName
+            Get
+                Return CType(Dataset, IDataset).FullName
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>Opening the data a catalog path names.</summary>
+    Friend Module GxDatasets
+        ''' <summary>The dataset at the path; an error when there is none.</summary>
+        Public Function Open(ByVal sFullName As String) As Object
+            Dim i As Integer = sFullName.LastIndexOf("\"c)
+            Dim sFolder As String = sFullName.Substring(0, Math.Max(0, i))
+            Dim sName As String = sFullName.Substring(i + 1)
+            Dim sExt As String = IO.Path.GetExtension(sName).ToLowerInvariant()
+            If sFolder.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase) Then
+                Dim pFactory As IWorkspaceFactory = New AccessWorkspaceFactory
+                Dim pWorkspace As IWorkspace = pFactory.OpenFromFile(sFolder, 0)
+                If RasterStore.NamesInMdb(GxObject.LocalPath(sFolder)).Contains(sName) Then Return CType(pWorkspace, IRasterWorkspaceEx).OpenRasterDataset(sName)
+                Try
+                    Return CType(pWorkspace, IFeatureWorkspace).OpenFeatureClass(sName)
+                Catch ex As Exception
+                    Return CType(pWorkspace, IFeatureWorkspace).OpenTable(sName)
+                End Try
+            End If
+            If sExt = ".shp" OrElse sExt = ".dbf" Then
+                Dim pFactory As IWorkspaceFactory = New ShapefileWorkspaceFactory
+                Dim pWorkspace As IFeatureWorkspace = CType(pFactory.OpenFromFile(sFolder, 0), IFeatureWorkspace)
+                If sExt = ".shp" Then Return pWorkspace.OpenFeatureClass(IO.Path.GetFileNameWithoutExtension(sName))
+                Return pWorkspace.OpenTable(IO.Path.GetFileNameWithoutExtension(sName))
+            End If
+            Dim pRasterFactory As IWorkspaceFactory = New RasterWorkspaceFactory
+            Return CType(pRasterFactory.OpenFromFile(sFolder, 0), IRasterWorkspace).OpenRasterDataset(sName)
+        End Function
+
+        ''' <summary>The dataset at the path, or Nothing.</summary>
+        Public Function TryOpen(ByVal sFullName As String) As Object
+            Try
+                Return Open(sFullName.Replace("/"c, "\"c).TrimEnd("\"c))
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Function
+    End Module
+
+    ''' <summary>A filter that picks datasets: the dialog gives GxDataset items for it.</summary>
+    Public MustInherit Class GxDatasetFilter
+        Implements IGxObjectFilter
+        Public MustOverride ReadOnly Property Description() As String Implements IGxObjectFilter.Description
+        Public MustOverride Function CanChooseObject(ByVal fullName As String) As Boolean Implements IGxObjectFilter.CanChooseObject
+
+        ''' <summary>Whether the path names a feature class of the shape type (any type for esriGeometryAny).</summary>
+        Protected Shared Function IsFeatureClass(ByVal fullName As String, ByVal eType As esriGeometryType) As Boolean
+            Dim pFC As IFeatureClass = TryCast(GxDatasets.TryOpen(fullName), IFeatureClass)
+            If pFC Is Nothing Then Return False
+            Return eType = esriGeometryType.esriGeometryAny OrElse CInt(pFC.ShapeType) = CInt(eType)
+        End Function
+    End Class
+
+    Public Class GxFilterRasterDatasets
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Raster datasets"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Return TypeOf GxDatasets.TryOpen(fullName) Is IRasterDataset
+        End Function
+    End Class
+
+    Public Class GxFilterRasterDatasetsClass
+        Inherits GxFilterRasterDatasets
+    End Class
+
+    Public Class GxFilterShapefiles
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Shapefiles"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Return fullName.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) AndAlso IsFeatureClass(fullName, esriGeometryType.esriGeometryAny)
+        End Function
+    End Class
+
+    Public Class GxFilterShapefilesClass
+        Inherits GxFilterShapefiles
+    End Class
+
+    Public Class GxFilterPointFeatureClasses
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Point feature classes"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Return IsFeatureClass(fullName, esriGeometryType.esriGeometryPoint)
+        End Function
+    End Class
+
+    Public Class GxFilterPointFeatureClassesClass
+        Inherits GxFilterPointFeatureClasses
+    End Class
+
+    Public Class GxFilterPolygonFeatureClasses
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Polygon feature classes"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Return IsFeatureClass(fullName, esriGeometryType.esriGeometryPolygon)
+        End Function
+    End Class
+
+    Public Class GxFilterPolygonFeatureClassesClass
+        Inherits GxFilterPolygonFeatureClasses
+    End Class
+
+    Public Class GxFilterPolylineFeatureClasses
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Polyline feature classes"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Return IsFeatureClass(fullName, esriGeometryType.esriGeometryPolyline)
+        End Function
+    End Class
+
+    Public Class GxFilterPolylineFeatureClassesClass
+        Inherits GxFilterPolylineFeatureClasses
+    End Class
+
+    Public Class GxFilterdBASEFiles
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "dBASE tables"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Return fullName.EndsWith(".dbf", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(GxObject.LocalPath(fullName))
+        End Function
+    End Class
+
+    Public Class GxFilterPersonalGeodatabases
+        Implements IGxObjectFilter
+        Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
+            Get
+                Return "Personal Geodatabases"
+            End Get
+        End Property
+        Public Function CanChooseObject(ByVal fullName As String) As Boolean Implements IGxObjectFilter.CanChooseObject
+            Return fullName.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(GxObject.LocalPath(fullName))
+        End Function
+    End Class
+
+    Public Class GxFilterPersonalGeodatabasesClass
+        Inherits GxFilterPersonalGeodatabases
+    End Class
+
+    Public Class GxFilterContainersClass
+        Implements IGxObjectFilter
+        Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
+            Get
+                Return "Folders"
+            End Get
+        End Property
+        Public Function CanChooseObject(ByVal fullName As String) As Boolean Implements IGxObjectFilter.CanChooseObject
+            Return IO.Directory.Exists(GxObject.LocalPath(fullName))
+        End Function
+    End Class
+
+    Public Class GxFilterLayers
+        Implements IGxObjectFilter
+        Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
+            Get
+                Return "Layer files"
+            End Get
+        End Property
+        Public Function CanChooseObject(ByVal fullName As String) As Boolean Implements IGxObjectFilter.CanChooseObject
+            Return fullName.EndsWith(".lyr", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(GxObject.LocalPath(fullName))
+        End Function
+    End Class
+
+    ''' <summary>A layer file (.lyr). The layer files here are blank placeholders that hold no
+    ''' symbology: the layer read from one is a feature layer named after the file, with an empty
+    ''' unique value renderer (the parts take its renderer for their own layers).</summary>
+    Public Class GxLayer
+        Implements IGxLayer, IGxFile
+        Private m_Path As String = ""
+        Private m_Layer As Object
+
+        ''' <summary>Setting the path reads the file; Nothing is read from a missing file.</summary>
+        Public Property Path() As Object Implements IGxFile.Path
+            Get
+                Return m_Path
+            End Get
+            Set(ByVal value As Object)
+                m_Path = CStr(value)
+                m_Layer = Nothing
+                If IO.File.Exists(GxObject.LocalPath(m_Path)) Then
+                    Dim pLayer As New FeatureLayer
+                    pLayer.Name = IO.Path.GetFileNameWithoutExtension(GxObject.LocalPath(m_Path))
+                    pLayer.Renderer = New UniqueValueRenderer
+                    m_Layer = pLayer
+                End If
+            End Set
+        End Property
+
+        Public Function Layer() As Object Implements IGxLayer.Layer
+            Return m_Layer
+        End Function
+
+        ''' <summary>Writes the (blank) layer file at the path.</summary>
+        Public Sub Save() Implements IGxFile.Save
+            IO.File.WriteAllText(GxObject.LocalPath(m_Path), "")
+        End Sub
+    End Class
+
+    Public Class GxLayerClass
+        Inherits GxLayer
+    End Class
+
+    ''' <summary>A personal geodatabase item.</summary>
+    Public Class GxDatabase
+        Inherits GxObject
+        Implements IGxDatabase
+        Public Sub New(ByVal fullName As String)
+            MyBase.New(fullName)
+        End Sub
+        Public ReadOnly Property Workspace() As Object Implements IGxDatabase.Workspace
+            Get
+                Dim pFactory As IWorkspaceFactory = New AccessWorkspaceFactory
+                Return pFactory.OpenFromFile(FullName, 0)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The catalog: gives the item of a full path (p2 gets the number found).</summary>
+    Public Class GxCatalog
+        Implements IGxCatalog
+        Public Function GetObjectFromFullName(Optional ByVal p1 As Object = Nothing, Optional ByRef p2 As Object = Nothing) As Object Implements IGxCatalog.GetObjectFromFullName
+            Dim sPath As String = CStr(p1)
+            If sPath.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(GxObject.LocalPath(sPath)) Then
+                p2 = 1
+                Return New GxDatabase(sPath)
+            End If
+            If GxDatasets.TryOpen(sPath) IsNot Nothing Then
+                p2 = 1
+                Return New GxDataset(sPath)
+            End If
+            p2 = 0
+            Return Nothing
         End Function
     End Class
 

@@ -40,12 +40,20 @@ Namespace ESRI.ArcGIS.CatalogUI
             End Get
         End Property
 
-        ''' <summary>Asks for a path; True when the user chose one the filter accepts.</summary>
+        ''' <summary>Asks for a path; True when the user chose one the filter accepts. A cancelled
+        ''' dialog gives an empty selection.</summary>
         Public Function DoModalOpen(ByVal parentWindow As Integer, ByRef selection As IEnumGxObject) As Boolean Implements IGxDialog.DoModalOpen
             Dim sPath As String = Ask(False)
-            If sPath Is Nothing Then Return False
+            If sPath Is Nothing Then
+                selection = New EnumGxObject
+                Return False
+            End If
             Dim pEnum As New EnumGxObject
-            pEnum.Add(New GxObject(sPath))
+            If TypeOf ObjectFilter Is GxDatasetFilter Then
+                pEnum.Add(New GxDataset(sPath))
+            Else
+                pEnum.Add(New GxObject(sPath))
+            End If
             selection = pEnum
             Return True
         End Function

@@ -5,6 +5,15 @@ Imports ESRI.ArcGIS.esriSystem
 
 Namespace ESRI.ArcGIS.Framework
 
+    Public Enum esriProgressAnimationTypes
+        esriProgressSpinner = 0
+    End Enum
+
+    Public Enum esriDockFlags
+        esriDockHide = 0
+        esriDockLeft = 1
+    End Enum
+
     Public Interface IApplication
         Property Caption() As String
         ReadOnly Property Document() As IDocument
@@ -35,6 +44,7 @@ Namespace ESRI.ArcGIS.Framework
     Public Interface ICommandItem
         Sub Delete()
         Sub Execute()
+        ReadOnly Property Command() As Object
     End Interface
 
     Public Interface IRootLevelMenu
@@ -55,11 +65,15 @@ Namespace ESRI.ArcGIS.Framework
     End Interface
 
     ''' <summary>Makes progress dialogs that keep their settings and draw nothing.</summary>
-    Public Class ProgressDialogFactoryClass
+    Public Class ProgressDialogFactory
         Implements IProgressDialogFactory
         Public Function Create(ByVal trackCancel As ITrackCancel, ByVal hWnd As Integer) As IStepProgressor Implements IProgressDialogFactory.Create
             Return New ProgressDialog
         End Function
+    End Class
+
+    Public Class ProgressDialogFactoryClass
+        Inherits ProgressDialogFactory
     End Class
 
     Public Class ProgressDialog
@@ -76,5 +90,20 @@ Namespace ESRI.ArcGIS.Framework
             Hide()
         End Sub
     End Class
+
+    ''' <summary>A toolbar or menu of the host: Add puts a command (by UID) on it.</summary>
+    Public Interface ICommandBar
+        Sub Add(Optional ByVal p1 As Object = Nothing)
+        Sub Dock(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Function IsVisible() As Object
+        Sub Popup(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+    End Interface
+
+    ''' <summary>The host's command bars: Find gives the item of a command (ICommandItem) or a
+    ''' toolbar (ICommandBar) by UID; Create makes a new bar (a shortcut menu).</summary>
+    Public Interface ICommandBars
+        Function Create(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
+        Function Find(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) As Object
+    End Interface
 
 End Namespace

@@ -1,4 +1,5 @@
-' Stand-in for ArcObjects (ESRI.ArcGIS.GeoDatabaseUI): the export operation the parts use.
+' Stand-in for ArcObjects (ESRI.ArcGIS.GeoDatabaseUI): the export operation (tables and feature
+' classes copied into a new table or feature class) and the field calculator the parts use.
 
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geodatabase
@@ -6,11 +7,11 @@ Imports ESRI.ArcGIS.Geodatabase
 Namespace ESRI.ArcGIS.GeoDatabaseUI
 
     Public Interface IExportOperation
-        Sub ExportFeatureClass(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing)
+        Sub ExportFeatureClass(ByVal inFeatureClassName As IDatasetName, ByVal queryFilter As IQueryFilter, ByVal selectionSet As ISelectionSet, ByVal outGeometryDef As Object, ByVal outFeatureClassName As Object, ByVal hWnd As Integer)
         Sub ExportTable(ByVal inTableName As IDatasetName, ByVal queryFilter As IQueryFilter, ByVal selectionSet As ISelectionSet, ByVal outTableName As IDatasetName, ByVal hWnd As Integer)
     End Interface
 
-    ''' <summary>Copies a table (the rows of the selection set, if one is given) into a new table.</summary>
+    ''' <summary>Copies a table or feature class (the rows of the selection set, if one is given) into a new one.</summary>
     Public Class ExportOperation
         Implements IExportOperation
 
@@ -32,8 +33,69 @@ Namespace ESRI.ArcGIS.GeoDatabaseUI
             End While
         End Sub
 
-        Public Sub ExportFeatureClass(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing) Implements IExportOperation.ExportFeatureClass
-            Throw New NotSupportedException("Feature classes are not kept by this stand-in yet.")
+        ''' <summary>
+        ''' Creates the feature class outFeatureClassName (in the workspace it names) with the fields of
+        ''' the input, its shape field defined by outGeometryDef when one is given, and copies the
+        ''' features the query filter and selection set take.
+        ''' </summary>
+        Public Sub ExportFeatureClass(ByVal inFeatureClassName As IDatasetName, ByVal queryFilter As IQueryFilter, ByVal selectionSet As ISelectionSet, ByVal outGeometryDef As Object, ByVal outFeatureClassName As Object, ByVal hWnd As Integer) Implements IExportOperation.ExportFeatureClass
+            Dim pInFC As IFeatureClass = CType(inFeatureClassName, IName).Open()
+            Dim pOutName As IDatasetName = CType(outFeatureClassName, IDatasetName)
+            Dim pOutWS As IFeatureWorkspace = CType(pOutName.WorkspaceName, IName).Open()
+            Dim pFields As New Fields
+            For i As Integer = 0 To pInFC.Fields.FieldCount - 1
+                Dim pField As IField = pInFC.Fields.Field(i)
+                If pField.Type = esriFieldType.esriFieldTypeGeometry AndAlso outGeometryDef IsNot Nothing Then
+                    Dim pShape As New Field
+                    pShape.Name = pField.Name
+                    pShape.Type = esriFieldType.esriFieldTypeGeometry
+                    pShape.GeometryDef = outGeometryDef
+                    pField = pShape
+                End If
+                pFields.AddField(pField)
+            Next
+            Dim pOutFC As IFeatureClass = pOutWS.CreateFeatureClass(pOutName.Name, pFields, Nothing, Nothing, esriFeatureType.esriFTSimple, pInFC.ShapeFieldName, "")
+            Dim pCursor As IFeatureCursor
+            If selectionSet Is Nothing Then
+                pCursor = pInFC.Search(queryFilter, False)
+            Else
+                Dim pRows As ICursor = Nothing
+                selectionSet.Search(queryFilter, False, pRows)
+                pCursor = CType(pRows, IFeatureCursor)
+            End If
+            Dim pInsert As IFeatureCursor = pOutFC.Insert(True)
+            Dim pFeature As IFeature = pCursor.NextFeature
+            While pFeature IsNot Nothing
+                pInsert.InsertFeature(CType(pFeature, IFeatureBuffer))
+                pFeature = pCursor.NextFeature
+            End While
+        End Sub
+    End Class
+
+    Public Interface ICalculator
+        Sub Calculate()
+        Property Cursor() As Object
+        Property Expression() As Object
+        Property Field() As Object
+    End Interface
+
+    ''' <summary>
+    ''' Sets a field of the rows of a cursor to an expression of the row's fields, e.g. "[GRIDCODE]"
+    ''' or "[AREA] / 10000"; the expression is worked out by SQLite for each row.
+    ''' </summary>
+    Public Class Calculator
+        Implements ICalculator
+        Public Property Cursor() As Object Implements ICalculator.Cursor
+        Public Property Expression() As Object Implements ICalculator.Expression
+        Public Property Field() As Object Implements ICalculator.Field
+
+        Public Sub Calculate() Implements ICalculator.Calculate
+            Dim pCursor As Geodatabase.Cursor = CType(Cursor, Geodatabase.Cursor)
+            Dim pTable As Table = pCursor.m_Table
+            Dim iOID As Integer = pTable.FindField(pTable.OIDFieldName)
+            For Each r As Object() In pCursor.m_Rows
+                pTable.m_Store.Execute(pTable.Name, "UPDATE [" & pTable.Name & "] SET [" & CStr(Field) & "] = (" & CStr(Expression) & ") WHERE [" & pTable.OIDFieldName & "] = @p0", r(iOID))
+            Next
         End Sub
     End Class
 

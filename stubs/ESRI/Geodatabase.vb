@@ -1,26 +1,33 @@
-' Stand-in for ArcObjects (ESRI.ArcGIS.Geodatabase): only the types and members the parts use.
+' Stand-in for ArcObjects (ESRI.ArcGIS.Geodatabase): the interfaces and enums of tables, feature
+' classes, cursors, selections, names and workspaces that the parts use. The classes behind them
+' are in Tables.vb, FeatureClass.vb, FeatureData.vb, AccessWorkspace.vb and ShapefileWorkspace.vb.
 
 Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geometry
 
 Namespace ESRI.ArcGIS.Geodatabase
+
+    Public Enum esriSchemaLock
+        esriExclusiveSchemaLock = 0
+        esriSharedSchemaLock = 1
+    End Enum
+
+    Public Enum esriSpatialRelEnum
+        esriSpatialRelIntersects = 0
+        esriSpatialRelContains = 1
+        esriSpatialRelWithin = 2
+    End Enum
+
+    Public Enum esriWorkspaceType
+        esriFileSystemWorkspace = 0
+        esriLocalDatabaseWorkspace = 1
+        esriRemoteDatabaseWorkspace = 2
+    End Enum
 
     Public Interface IEnumIDs
         Function [Next]() As Integer
         Sub Reset()
     End Interface
-
-    Public Class FeatureClassName
-    End Class
-
-    Public Class GeometryDef
-    End Class
-
-    Public Class TableSort
-    End Class
-
-    Public Class WorkspaceNameClass
-        Inherits WorkspaceName
-    End Class
 
     Public Enum esriDatasetType
         esriDTAny = 0
@@ -62,17 +69,14 @@ Namespace ESRI.ArcGIS.Geodatabase
         esriSelectionTypeSnapshot = 2
     End Enum
 
-    Public Enum rstPixelType
-        PT_UCHAR = 0
-        PT_CHAR = 1
-        PT_FLOAT = 2
-        PT_DOUBLE = 3
-    End Enum
-
     Public Interface ICursor
         ReadOnly Property Fields() As IFields
+        Function FindField(ByVal name As String) As Integer
         Sub InsertRow(ByVal buffer As IRow)
         Function NextRow() As IRow
+        Sub UpdateRow(ByVal row As IRow)
+        Sub DeleteRow()
+        Sub Flush()
     End Interface
 
     Public Interface IDatabaseCompact
@@ -88,11 +92,13 @@ Namespace ESRI.ArcGIS.Geodatabase
         ReadOnly Property Name() As String
         ReadOnly Property Type() As esriDatasetType
         ReadOnly Property Workspace() As IWorkspace
+        Sub Rename(ByVal name As String)
     End Interface
 
     Public Interface IDatasetName
         Property Name() As String
         Property WorkspaceName() As IWorkspaceName
+        ReadOnly Property Category() As String
     End Interface
 
     Public Interface IEnumDataset
@@ -108,57 +114,72 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property AllFields() As Object
     End Interface
 
+    ''' <summary>A feature: a row of a feature class with a shape.</summary>
     Public Interface IFeature
         ReadOnly Property [Class]() As Object
-        ReadOnly Property FeatureType() As Object
-        ReadOnly Property Fields() As Object
-        ReadOnly Property OID() As Object
-        Property Shape() As Object
-        ReadOnly Property ShapeCopy() As Object
+        ReadOnly Property FeatureType() As esriFeatureType
+        ReadOnly Property Fields() As IFields
+        ReadOnly Property OID() As Integer
+        Property Shape() As IGeometry
+        ReadOnly Property ShapeCopy() As IGeometry
         Sub Store()
-        Property Value(Optional ByVal p1 As Object = Nothing) As Object
+        Property Value(ByVal index As Integer) As Object
+        Sub Delete()
+        ReadOnly Property Extent() As IEnvelope
     End Interface
 
     Public Interface IFeatureBuffer
-        Property Shape() As Object
+        ReadOnly Property Fields() As IFields
+        Property Shape() As IGeometry
+        Property Value(ByVal index As Integer) As Object
     End Interface
 
     Public Interface IFeatureClass
-        Sub AddField(Optional ByVal p1 As Object = Nothing)
-        ReadOnly Property CreateFeature() As Object
-        ReadOnly Property CreateFeatureBuffer() As Object
-        Sub DeleteField(Optional ByVal p1 As Object = Nothing)
-        Function FeatureCount(Optional ByVal p1 As Object = Nothing) As Object
-        ReadOnly Property FeatureDataset() As Object
-        ReadOnly Property Fields() As Object
-        Function FindField(Optional ByVal p1 As Object = Nothing) As Object
-        Function Insert(Optional ByVal p1 As Object = Nothing) As Object
-        Function Search(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
-        ReadOnly Property ShapeFieldName() As Object
-        ReadOnly Property ShapeType() As Object
-        Function Update(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
+        Sub AddField(ByVal field As IField)
+        Function CreateFeature() As IFeature
+        Function CreateFeatureBuffer() As IFeatureBuffer
+        Sub DeleteField(ByVal field As IField)
+        Function FeatureCount(ByVal queryFilter As IQueryFilter) As Integer
+        ReadOnly Property FeatureDataset() As IFeatureDataset
+        ReadOnly Property Fields() As IFields
+        Function FindField(ByVal name As String) As Integer
+        Function GetFeature(ByVal OID As Integer) As IFeature
+        Function Insert(ByVal useBuffering As Boolean) As IFeatureCursor
+        ReadOnly Property OIDFieldName() As String
+        Function Search(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As IFeatureCursor
+        Function [Select](ByVal queryFilter As IQueryFilter, ByVal selType As esriSelectionType, ByVal selOption As esriSelectionOption, ByVal selectionContainer As IWorkspace) As ISelectionSet
+        ReadOnly Property ShapeFieldName() As String
+        ReadOnly Property ShapeType() As esriGeometryType
+        Function Update(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As IFeatureCursor
+        Sub AddIndex(ByVal index As IIndex)
     End Interface
 
     Public Interface IFeatureClassContainer
-        Function [Class](Optional ByVal p1 As Object = Nothing) As Object
+        ReadOnly Property [Class](ByVal index As Integer) As IFeatureClass
+        ReadOnly Property ClassCount() As Integer
     End Interface
 
     Public Interface IFeatureClassName
-        Property FeatureType() As Object
-        Property ShapeFieldName() As Object
-        Property ShapeType() As Object
+        Property FeatureType() As esriFeatureType
+        Property ShapeFieldName() As String
+        Property ShapeType() As esriGeometryType
+        Property FeatureDatasetName() As IDatasetName
     End Interface
 
     Public Interface IFeatureCursor
-        ReadOnly Property Fields() As Object
-        Sub InsertFeature(Optional ByVal p1 As Object = Nothing)
-        Function NextFeature() As Object
+        ReadOnly Property Fields() As IFields
+        Function InsertFeature(ByVal buffer As IFeatureBuffer) As Object
+        Function NextFeature() As IFeature
+        Function FindField(ByVal name As String) As Integer
+        Sub Flush()
+        Sub UpdateFeature(ByVal feature As IFeature)
+        Sub DeleteFeature()
     End Interface
 
     Public Interface IFeatureDataset
-        Function CreateFeatureClass(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing, Optional ByVal p7 As Object = Nothing) As Object
-        ReadOnly Property Subsets() As Object
-        ReadOnly Property Workspace() As Object
+        Function CreateFeatureClass(ByVal name As String, ByVal fields As IFields, ByVal CLSID As Object, ByVal EXTCLSID As Object, ByVal featureType As esriFeatureType, ByVal shapeFieldName As String, ByVal configKeyword As String) As IFeatureClass
+        ReadOnly Property Subsets() As IEnumDataset
+        ReadOnly Property Workspace() As IWorkspace
     End Interface
 
     Public Interface IFeatureWorkspace
@@ -167,6 +188,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Function OpenFeatureClass(ByVal name As String) As IFeatureClass
         Function OpenFeatureDataset(ByVal name As String) As IFeatureDataset
         Function OpenTable(ByVal name As String) As ITable
+        Function CreateFeatureDataset(ByVal name As String, ByVal spatialReference As ISpatialReference) As IFeatureDataset
     End Interface
 
     Public Interface IField
@@ -200,6 +222,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub AddField(ByVal field As IField)
         Property Field(ByVal index As Integer) As IField
         Property FieldCount() As Integer
+        Sub DeleteField(Optional ByVal p1 As Object = Nothing)
     End Interface
 
     Public Interface IGeoDataset
@@ -215,6 +238,8 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
 
     Public Interface IGeometryDef
+        ReadOnly Property GeometryType() As Object
+        ReadOnly Property SpatialReference() As Object
     End Interface
 
     Public Interface IGeometryDefEdit
@@ -231,42 +256,26 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub Connect()
     End Interface
 
-    Public Interface IPixelBlock
-        Function SafeArray(Optional ByVal p1 As Object = Nothing) As Object
-    End Interface
-
-    Public Interface IPnt
-        Sub SetCoords(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
-        Property X() As Object
-        Property Y() As Object
-    End Interface
-
     Public Interface IQueryFilter
         Property SubFields() As String
         Property WhereClause() As String
     End Interface
 
-    Public Interface IRaster
-    End Interface
-
-    Public Interface IRasterDataset
-        ReadOnly Property CanCopy() As Object
-        Sub Copy(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
-        ReadOnly Property CreateDefaultRaster() As Object
-    End Interface
-
     Public Interface IRow
         ReadOnly Property Fields() As IFields
+        ReadOnly Property OID() As Integer
         Sub Store()
         Property Value(ByVal index As Integer) As Object
+        Sub Delete()
     End Interface
 
     Public Interface IRowBuffer
-        Property Value(Optional ByVal p1 As Object = Nothing) As Object
+        ReadOnly Property Fields() As IFields
+        Property Value(ByVal index As Integer) As Object
     End Interface
 
     Public Interface IScratchWorkspaceFactory
-        ReadOnly Property CreateNewScratchWorkspace() As Object
+        Function CreateNewScratchWorkspace() As IWorkspace
     End Interface
 
     Public Interface ISelectionSet
@@ -276,12 +285,14 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub Refresh()
         Sub RemoveList(ByVal count As Integer, ByVal OIDList As Object)
         Sub Search(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean, ByRef cursor As ICursor)
+        Function [Select](ByVal queryFilter As IQueryFilter, ByVal selType As esriSelectionType, ByVal selOption As esriSelectionOption, ByVal selectionContainer As IWorkspace) As ISelectionSet
     End Interface
 
     Public Interface ITable
         Sub AddField(ByVal field As IField)
         ReadOnly Property CreateRow() As IRow
         Function CreateRowBuffer() As IRow
+        Sub DeleteField(ByVal field As IField)
         Sub DeleteSearchedRows(ByVal queryFilter As IQueryFilter)
         ReadOnly Property Fields() As IFields
         Function FindField(ByVal name As String) As Integer
@@ -290,46 +301,54 @@ Namespace ESRI.ArcGIS.Geodatabase
         Function RowCount(ByVal queryFilter As IQueryFilter) As Integer
         Function Search(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor
         Function [Select](ByVal queryFilter As IQueryFilter, ByVal selType As esriSelectionType, ByVal selOption As esriSelectionOption, ByVal selectionContainer As IWorkspace) As ISelectionSet
+        Function Update(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor
     End Interface
 
     ''' <summary>The accessor form of ITableSort's parameterized properties, as the code also calls them.</summary>
     Public Interface ITableSortSetters
-        Sub set_Ascending(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
-        Sub set_CaseSensitive(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Sub set_Ascending(ByVal field As String, ByVal value As Boolean)
+        Sub set_CaseSensitive(ByVal field As String, ByVal value As Boolean)
     End Interface
 
     Public Interface ITableSort
         Inherits ITableSortSetters
-        Property Ascending(ByVal p1 As Object) As Object
-        Property CaseSensitive(ByVal p1 As Object) As Object
-        Property Fields() As Object
-        Property QueryFilter() As Object
-        ReadOnly Property Rows() As Object
-        Sub Sort(Optional ByVal p1 As Object = Nothing)
-        Property Table() As Object
+        Property Ascending(ByVal field As String) As Boolean
+        Property CaseSensitive(ByVal field As String) As Boolean
+        Property Fields() As String
+        Property QueryFilter() As IQueryFilter
+        ReadOnly Property Rows() As ICursor
+        Sub Sort(ByVal trackCancel As Object)
+        Property Table() As ITable
     End Interface
 
     Public Interface IWorkspace
         Function Datasets(ByVal datasetType As esriDatasetType) As IEnumDataset
         ReadOnly Property PathName() As String
+        Function ConnectionProperties() As IPropertySet
     End Interface
 
     Public Interface IWorkspace2
         Function NameExists(ByVal type As esriDatasetType, ByVal name As String) As Boolean
     End Interface
 
+    ''' <summary>An edit session on a workspace; in this stand-in every write goes straight to the data.</summary>
     Public Interface IWorkspaceEdit
-        Sub HasEdits(Optional ByVal p1 As Object = Nothing)
-        Sub HasRedos(Optional ByVal p1 As Object = Nothing)
-        Sub HasUndos(Optional ByVal p1 As Object = Nothing)
-        ReadOnly Property IsBeingEdited() As Object
-        Sub StopEditing(Optional ByVal p1 As Object = Nothing)
+        Sub StartEditing(ByVal withUndoRedo As Boolean)
+        Sub StopEditing(ByVal saveEdits As Boolean)
+        Sub StartEditOperation()
+        Sub StopEditOperation()
+        Sub AbortEditOperation()
+        Sub HasEdits(ByRef hasEdits As Boolean)
+        Sub HasRedos(ByRef hasRedos As Boolean)
+        Sub HasUndos(ByRef hasUndos As Boolean)
+        ReadOnly Property IsBeingEdited() As Boolean
     End Interface
 
     Public Interface IWorkspaceFactory
         Function IsWorkspace(ByVal fileName As String) As Boolean
         Function Open(ByVal connectionProperties As Object, ByVal hWnd As Integer) As IWorkspace
         Function OpenFromFile(ByVal fileName As String, ByVal hWnd As Integer) As IWorkspace
+        Function Create(ByVal parentDirectory As String, ByVal name As String, ByVal connectionProperties As Object, ByVal hWnd As Integer) As IWorkspaceName
     End Interface
 
     Public Interface IWorkspaceName
@@ -337,6 +356,61 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property ConnectionProperties() As Object
         Property PathName() As String
         Property WorkspaceFactoryProgID() As String
+        ReadOnly Property Type() As esriWorkspaceType
+    End Interface
+
+    Public Interface IClass
+        Sub AddField(ByVal field As IField)
+        Sub DeleteField(ByVal field As IField)
+        ReadOnly Property Fields() As IFields
+        Function FindField(ByVal name As String) As Integer
+    End Interface
+
+    Public Interface IDataStatistics
+        Property Cursor() As ICursor
+        Property Field() As String
+        Function UniqueValues() As System.Collections.IEnumerator
+    End Interface
+
+    Public Interface IFeatureClassEdit
+    End Interface
+
+    Public Interface IFeatureDatasetName
+    End Interface
+
+    Public Interface IFeatureEdit
+        Function Split(ByVal point As IGeometry) As Object
+    End Interface
+
+    Public Interface IIndex
+    End Interface
+
+    Public Interface IIndexEdit
+        Property Fields() As IFields
+        Property Name() As String
+    End Interface
+
+    Public Interface IObject
+        ReadOnly Property [Class]() As Object
+        ReadOnly Property OID() As Integer
+        Sub Delete()
+        ReadOnly Property Fields() As IFields
+        Sub Store()
+        Property Value(ByVal index As Integer) As Object
+    End Interface
+
+    Public Interface IRecord
+    End Interface
+
+    Public Interface ISchemaLock
+        Sub ChangeSchemaLock(ByVal schemaLock As esriSchemaLock)
+    End Interface
+
+    Public Interface ISpatialFilter
+        Inherits IQueryFilter
+        Property Geometry() As IGeometry
+        Property GeometryField() As String
+        Property SpatialRel() As esriSpatialRelEnum
     End Interface
 
 End Namespace

@@ -146,10 +146,75 @@ Namespace ESRI.ArcGIS.esriSystem
         Property CheckTime() As Integer
     End Interface
 
+    ''' <summary>A list of objects, index 0 first.</summary>
     Public Class Array
+        Implements IArray
+        Private ReadOnly m_Items As New List(Of Object)
+        Public Sub Add(Optional ByVal p1 As Object = Nothing) Implements IArray.Add
+            m_Items.Add(p1)
+        End Sub
+        Public ReadOnly Property Count() As Object Implements IArray.Count
+            Get
+                Return m_Items.Count
+            End Get
+        End Property
+        Public Function Element(Optional ByVal p1 As Object = Nothing) As Object Implements IArray.Element
+            Return m_Items(CInt(p1))
+        End Function
+        Public Sub RemoveAll() Implements IArray.RemoveAll
+            m_Items.Clear()
+        End Sub
     End Class
 
+    ''' <summary>Finds extensions by UID. Only the Spatial Analyst extension is asked for here, and
+    ''' its licence is never to be had: its state stays esriESUnavailable.</summary>
     Public Class ExtensionManager
+        Implements IExtensionManager, IExtensionManagerAdmin
+        Private ReadOnly m_Extensions As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
+        Public Sub AddExtension(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements IExtensionManagerAdmin.AddExtension
+            Dim sId As String = CStr(CType(p1, IUID).Value)
+            If Not m_Extensions.ContainsKey(sId) Then m_Extensions(sId) = New UnlicensedExtension(sId)
+        End Sub
+        Public Function FindExtension(Optional ByVal p1 As Object = Nothing) As Object Implements IExtensionManager.FindExtension
+            Dim ext As Object = Nothing
+            m_Extensions.TryGetValue(CStr(CType(p1, IUID).Value), ext)
+            Return ext
+        End Function
+    End Class
+
+    ''' <summary>An extension whose licence is not available: setting its state changes nothing.</summary>
+    Public Class UnlicensedExtension
+        Implements IExtension, IExtensionConfig
+        Private ReadOnly m_Name As String
+        Public Sub New(ByVal name As String)
+            m_Name = name
+        End Sub
+        Public ReadOnly Property Name() As String Implements IExtension.Name
+            Get
+                Return m_Name
+            End Get
+        End Property
+        Public Sub Startup(ByRef initializationData As Object) Implements IExtension.Startup
+        End Sub
+        Public Sub Shutdown() Implements IExtension.Shutdown
+        End Sub
+        Public ReadOnly Property Description() As String Implements IExtensionConfig.Description
+            Get
+                Return m_Name
+            End Get
+        End Property
+        Public ReadOnly Property ProductName() As String Implements IExtensionConfig.ProductName
+            Get
+                Return m_Name
+            End Get
+        End Property
+        Public Property State() As esriExtensionState Implements IExtensionConfig.State
+            Get
+                Return esriExtensionState.esriESUnavailable
+            End Get
+            Set(ByVal value As esriExtensionState)
+            End Set
+        End Property
     End Class
 
     Public Class PropertySet
@@ -161,12 +226,18 @@ Namespace ESRI.ArcGIS.esriSystem
         Public Function GetProperty(ByVal name As String) As Object Implements IPropertySet.GetProperty
             Return m_Values(name)
         End Function
+        ''' <summary>The names and the values, in the order they were first set.</summary>
+        Public Sub GetAllProperties(ByRef names As Object, ByRef values As Object) Implements IPropertySet.GetAllProperties
+            names = m_Values.Keys.ToArray()
+            values = m_Values.Values.ToArray()
+        End Sub
     End Class
 
     Public Interface IArray
         Sub Add(Optional ByVal p1 As Object = Nothing)
         ReadOnly Property Count() As Object
         Function Element(Optional ByVal p1 As Object = Nothing) As Object
+        Sub RemoveAll()
     End Interface
 
     Public Interface IClone
@@ -198,9 +269,38 @@ Namespace ESRI.ArcGIS.esriSystem
     Public Interface IPropertySet
         Sub SetProperty(ByVal name As String, ByVal value As Object)
         Function GetProperty(ByVal name As String) As Object
+        Sub GetAllProperties(ByRef names As Object, ByRef values As Object)
     End Interface
 
     Public Interface IVariant
     End Interface
+
+    Public Class ArrayClass
+        Inherits Array
+    End Class
+
+    Public Interface IVariantArray
+        Sub Add(Optional ByVal p1 As Object = Nothing)
+    End Interface
+
+    Public Class PropertySetClass
+        Inherits PropertySet
+    End Class
+
+    Public Interface ISet
+        Sub Add(Optional ByVal p1 As Object = Nothing)
+    End Interface
+
+    ''' <summary>A set of objects.</summary>
+    Public Class [Set]
+        Implements ISet
+        Private ReadOnly m_Items As New List(Of Object)
+        Public Sub Add(Optional ByVal p1 As Object = Nothing) Implements ISet.Add
+            If Not m_Items.Contains(p1) Then m_Items.Add(p1)
+        End Sub
+    End Class
+
+    Public Class VarArray
+    End Class
 
 End Namespace

@@ -1,0 +1,156 @@
+' Stand-in for ArcObjects (ESRI.ArcGIS.Carto): renderers, graphic elements and the selection
+' environment; each holds its settings and draws nothing.
+
+Namespace ESRI.ArcGIS.Carto
+
+    ''' <summary>One symbol for every feature.</summary>
+    Public Class SimpleRenderer
+        Implements ISimpleRenderer, IFeatureRenderer
+        Public Property Symbol() As Object Implements ISimpleRenderer.Symbol
+    End Class
+
+    ''' <summary>A symbol and label per value of the renderer's field(s), in the order added.</summary>
+    Public Class UniqueValueRenderer
+        Implements IUniqueValueRenderer, IFeatureRenderer
+        Private ReadOnly m_Values As New List(Of String)
+        Private ReadOnly m_Symbols As New Dictionary(Of String, Object)
+        Private ReadOnly m_Labels As New Dictionary(Of String, Object)
+        Private ReadOnly m_Fields As New Dictionary(Of Integer, Object)
+        Private ReadOnly m_FieldTypes As New Dictionary(Of Integer, Object)
+
+        Public Property ColorScheme() As Object = "" Implements IUniqueValueRenderer.ColorScheme
+        Public Property DefaultSymbol() As Object Implements IUniqueValueRenderer.DefaultSymbol
+        Public Property UseDefaultSymbol() As Object = False Implements IUniqueValueRenderer.UseDefaultSymbol
+        Public Property FieldCount() As Object = 0 Implements IUniqueValueRenderer.FieldCount
+
+        Public Property Field(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.Field
+            Get
+                Dim v As Object = Nothing
+                m_Fields.TryGetValue(CInt(p1), v)
+                Return v
+            End Get
+            Set(ByVal value As Object)
+                m_Fields(CInt(p1)) = value
+            End Set
+        End Property
+
+        ''' <summary>True when field p1 holds text.</summary>
+        Public Property FieldType(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.FieldType
+            Get
+                Dim v As Object = False
+                m_FieldTypes.TryGetValue(CInt(p1), v)
+                Return v
+            End Get
+            Set(ByVal value As Object)
+                m_FieldTypes(CInt(p1)) = value
+            End Set
+        End Property
+
+        ''' <summary>Adds value p1 (heading p2) with symbol p3; a value already there keeps its place.</summary>
+        Public Sub AddValue(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) Implements IUniqueValueRenderer.AddValue
+            Dim sValue As String = CStr(p1)
+            If Not m_Values.Contains(sValue) Then m_Values.Add(sValue)
+            m_Symbols(sValue) = p3
+        End Sub
+
+        Public Sub RemoveValue(Optional ByVal p1 As Object = Nothing) Implements IUniqueValueRenderer.RemoveValue
+            Dim sValue As String = CStr(p1)
+            m_Values.Remove(sValue)
+            m_Symbols.Remove(sValue)
+            m_Labels.Remove(sValue)
+        End Sub
+
+        Public Function Value(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.Value
+            Return m_Values(CInt(p1))
+        End Function
+
+        Public ReadOnly Property ValueCount() As Object Implements IUniqueValueRenderer.ValueCount
+            Get
+                Return m_Values.Count
+            End Get
+        End Property
+
+        Public Property Label(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.Label
+            Get
+                Dim v As Object = Nothing
+                m_Labels.TryGetValue(CStr(p1), v)
+                Return v
+            End Get
+            Set(ByVal value As Object)
+                m_Labels(CStr(p1)) = value
+            End Set
+        End Property
+
+        Public Property Symbol(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.Symbol
+            Get
+                Dim v As Object = Nothing
+                m_Symbols.TryGetValue(CStr(p1), v)
+                Return v
+            End Get
+            Set(ByVal value As Object)
+                m_Symbols(CStr(p1)) = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>A raster renderer stretching a band's values over a color ramp.</summary>
+    Public Class RasterStretchColorRampRenderer
+        Implements IRasterStretchColorRampRenderer, IRasterRenderer, IRasterStretch
+        Public Property BandIndex() As Object = 0 Implements IRasterStretchColorRampRenderer.BandIndex
+        Public Property ColorRamp() As Object Implements IRasterStretchColorRampRenderer.ColorRamp
+        Public Property Raster() As Object Implements IRasterRenderer.Raster
+        Public Property StretchType() As Object = esriRasterStretchTypesEnum.esriRasterStretch_NONE Implements IRasterStretch.StretchType
+        Public Property StandardDeviationsParam() As Object = 2 Implements IRasterStretch.StandardDeviationsParam
+        Public Sub Update() Implements IRasterRenderer.Update
+        End Sub
+    End Class
+
+    ''' <summary>How a selection by shape combines with the current one.</summary>
+    Public Class SelectionEnvironment
+        Implements ISelectionEnvironment
+        Public Property CombinationMethod() As Object = esriSelectionResultEnum.esriSelectionResultNew Implements ISelectionEnvironment.CombinationMethod
+    End Class
+
+    ''' <summary>A graphic element: a geometry (and a symbol) in the map's graphics.</summary>
+    Public Class PolygonElement
+        Implements IElement
+        Public Property Geometry() As Object Implements IElement.Geometry
+        Public Property Symbol() As Object
+    End Class
+
+    Public Class LineElement
+        Implements IElement
+        Public Property Geometry() As Object Implements IElement.Geometry
+        Public Property Symbol() As Object
+    End Class
+
+    Public Class TextElement
+        Implements IElement, ITextElement
+        Public Property Geometry() As Object Implements IElement.Geometry
+        Public Property Text() As Object = "" Implements ITextElement.Text
+    End Class
+
+    Public Class SymbolBackground
+        Implements ISymbolBackground
+        Public Property FillSymbol() As Object Implements ISymbolBackground.FillSymbol
+    End Class
+
+    ''' <summary>The elements of a graphics container, one by one.</summary>
+    Public Class EnumElement
+        Implements IEnumElement
+        Private ReadOnly m_Items As List(Of Object)
+        Private m_Pos As Integer
+        Public Sub New(ByVal items As IEnumerable(Of Object))
+            m_Items = New List(Of Object)(items)
+        End Sub
+        Public Function [Next]() As Object Implements IEnumElement.Next
+            If m_Pos >= m_Items.Count Then Return Nothing
+            m_Pos += 1
+            Return m_Items(m_Pos - 1)
+        End Function
+        Public Sub Reset() Implements IEnumElement.Reset
+            m_Pos = 0
+        End Sub
+    End Class
+
+End Namespace
