@@ -117,11 +117,11 @@ Friend Class frmDialogBox
                     gx_pSelLayer = gx_pArryFLs.Element(0)
             End Select
         End If
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
         gxe_dlgSelected = -1
-        Me.Hide()
+        Me.Close()
     End Sub
 End Class

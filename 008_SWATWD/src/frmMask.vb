@@ -96,7 +96,7 @@ Friend Class frmMask
         pCmdItem = m_pApp.Document.CommandBars.Find(tmpUID, False, False)
         m_pApp.CurrentTool = pCmdItem
         ' The form steps aside while the user draws; the Mask tool shows it again.
-        Me.Hide()
+        Me.Close()
         Exit Sub
 ErrHandler:
         ErrHandler(Err.Number, Err.Description, "frmMask", "cmdDraw_Click", gxerl)
@@ -132,7 +132,7 @@ ErrHandler:
 
         pMxDoc.ActiveView.Refresh()
         pMxDoc.UpdateContents()
-        Me.Hide()
+        Me.Close()
         frmMainForm.Show()
         Exit Sub
 ErrHandler:
@@ -150,7 +150,7 @@ ErrHandler:
             frmMainForm.txtMask.Text = ""
             pMxDoc.ActiveView.Refresh()
         End If
-        Me.Hide()
+        Me.Close()
         frmMainForm.Show()
     End Sub
 End Class

@@ -82,7 +82,7 @@ Namespace ESRI.ArcGIS.GeoAnalyst
     ''' other inputs are sampled at its cell centres.
     ''' </summary>
     Public Class RasterAnalysis
-        Implements IRasterAnalysisEnvironment
+        Implements IRasterAnalysisEnvironment, stdole.IUnknown
 
         Private Shared s_Default As RasterAnalysis
         Private Shared ReadOnly s_Previous As New Stack(Of RasterAnalysis)
