@@ -6,7 +6,7 @@ Imports SWAT_WD
 
 ''' <summary>The watershed delineator's jobs, run through its commands as the start joins them, on
 ''' a project made with New SWAT Project.</summary>
-Public Class WatershedDelineationTests
+Partial Public Class WatershedDelineationTests
     Implements IDisposable
 
     Private ReadOnly m_Dir As String = Path.Combine(Path.GetTempPath(), "wdtest_" & Guid.NewGuid().ToString("N"))
