@@ -39,6 +39,8 @@ Friend Class User
                 f.BeginInvoke(New Action(AddressOf pick.PerformClick))
             ElseIf m_Actions.ContainsKey(f.Text) Then
                 m_Seen.Add(f)
+                ' A dialog closed with Close() after ShowDialog is only hidden: shown again, it is new.
+                AddHandler f.VisibleChanged, Sub() If Not f.Visible Then m_Seen.Remove(f)
                 Dim act As Action(Of Form) = m_Actions(f.Text)
                 f.BeginInvoke(New Action(Sub() act(f)))
             End If

@@ -131,8 +131,8 @@ Partial Friend Class frmMain
         End While
 
 
-        ' The main form stays hidden while the dialogs are open. It is shown again on cancel and
-        ' on successful completion.
+        ' The main form stays hidden while the dialogs are open. It is shown again once they
+        ' are closed.
         frmMainForm.Hide()
 
         'Open pre-defined watershed layer from TOC or define watershed layer watershed code files
@@ -155,9 +155,11 @@ Partial Friend Class frmMain
             Call pGxDialog.DoModalOpen(frmMainForm.Handle.ToInt32, pEnumGxObject)
 
             pGxObject = pEnumGxObject.Next
+            ' The form comes back once the dialog is closed, also when a check below refuses the
+            ' dataset.
+            Call frmMainForm.Show()
 
             If pGxObject Is Nothing Then
-                Call frmMainForm.Show()
                 Exit Sub
             End If
 
@@ -177,8 +179,6 @@ Partial Friend Class frmMain
 
             'check for valid projection
             If TypeOf pGeoDS.SpatialReference Is IUnknownCoordinateSystem Then
-                ' This returns without showing the main form again, as do the other validation
-                ' exits below.
                 MsgBox("Dataset projection not defined ... must define projection.", MsgBoxStyle.Information, "ArcSWAT")
                 Exit Sub
             End If
@@ -234,8 +234,7 @@ Partial Friend Class frmMain
                 strOldDs = pDsName.WorkspaceName.PathName & "\" & pDsName.Name
             End If
 
-            ' The source is copied, never used in place. If the copy fails, the method stops with
-            ' the main form hidden.
+            ' The source is copied, never used in place. If the copy fails, the method stops.
             If FeatureClass2FeatureClass(strOldDs, m_wsnOutGDB, "WDWATERSHED") = False Then
                 Exit Sub
             End If
@@ -263,6 +262,7 @@ Partial Friend Class frmMain
             Call dialogBoxSetting(mxeDlg.mxeDlg_showFeatLyrsPoly, "Select User Watershed Layer", "Select User Watershed Layer", mxeListBox.mxeListBox_selectSingle)
 
             frmDialogBox.DefInstance.ShowDialog()
+            Call frmMainForm.Show()
 
             ' This is Nothing when no layer was chosen. Execution then still reaches the
             ' persistence and enabling steps below.

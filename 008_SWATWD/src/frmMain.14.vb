@@ -92,10 +92,12 @@ Partial Friend Class frmMain
 
             pGxDialog.DoModalOpen(frmMainForm.Handle.ToInt32, pEnum)
             pGxObj = pEnum.Next
+            ' The form comes back once the dialog is closed, also when a check below refuses the
+            ' dataset.
+            frmMainForm.Show()
             ' Cancelling the browse dialog returns no object. The resets made above are not
             ' undone.
             If pGxObj Is Nothing Then
-                frmMainForm.Show()
                 Exit Sub
             End If
             pGxDataset = pGxObj
@@ -214,6 +216,7 @@ Partial Friend Class frmMain
             ' disk.
             dialogBoxSetting(mxeDlg.mxeDlg_showFeatLyrs, "Select User Streams Layer", "Select User Streams Layer", mxeListBox.mxeListBox_selectSingle)
             frmDialogBox.DefInstance.ShowDialog()
+            frmMainForm.Show()
             ' gx_pArryFLs is Nothing when the picker is cancelled. With single selection only
             ' element 0 is used.
             If Not gx_pArryFLs Is Nothing Then

@@ -57,9 +57,9 @@ Partial Friend Class frmMain
                 Dim dataLayer As IDataLayer2
                 dataLayer = m_sdemrl
                 dataLayer.Disconnect()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_sdemrl)
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_sdemrl) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_sdemrl)
                 m_sdemrl = Nothing
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_sdemgds)
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_sdemgds) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_sdemgds)
                 m_sdemgds = Nothing
 
                 frmMainForm.cmdFlowDirAndAcc.Enabled = False
@@ -156,10 +156,12 @@ Partial Friend Class frmMain
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
             ' On rejection the new layer is removed and the map's spatial reference is cleared, so
-            ' the map does not keep the rejected DEM's coordinate system.
+            ' the map does not keep the rejected DEM's coordinate system; the form comes back for
+            ' another DEM.
             If Not GetDEMParams(m_sdemrl) Then
                 m_pMxDoc.FocusMap.DeleteLayer(m_sdemrl)
                 m_pMxDoc.FocusMap.SpatialReference = Nothing
+                Call frmMainForm.Show()
                 Exit Sub
             End If
             txtDemPath.Text = lyr_dataSource(m_sdemrl, mxeDTNameType.mxeDTNameTypeFullName)
@@ -202,6 +204,7 @@ Partial Friend Class frmMain
                 Exit Sub
             End If
             If Not GetDEMParams(m_sdemrl) Then
+                Call frmMainForm.Show()
                 Exit Sub
             End If
         Else

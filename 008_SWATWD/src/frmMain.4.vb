@@ -76,7 +76,7 @@ Partial Friend Class frmMain
             Dim lyr As IDataLayer2 = m_dsrl
             lyr.Disconnect()
             m_pMap.DeleteLayer(m_dsrl)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_dsrl)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_dsrl) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_dsrl)
             m_dsrl = Nothing
         End If
 
@@ -257,7 +257,7 @@ errHanler:
             lyr2 = m_maskrl
             lyr2.Disconnect()
             m_pMap.DeleteLayer(m_maskrl)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_maskrl)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_maskrl) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_maskrl)
             m_maskrl = Nothing
         End If
 
@@ -374,11 +374,11 @@ errHanler:
 
         ' Only the local raster references are released here; m_maskrl is kept for later removal.
         If Not oldMask Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(oldMask)
+            If System.Runtime.InteropServices.Marshal.IsComObject(oldMask) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(oldMask)
             oldMask = Nothing
         End If
         If Not newMask Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(newMask)
+            If System.Runtime.InteropServices.Marshal.IsComObject(newMask) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(newMask)
             newMask = Nothing
         End If
         Exit Sub

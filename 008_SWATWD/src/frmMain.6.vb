@@ -80,30 +80,30 @@ EventExitSub:
             If Not m_farl Is Nothing Then
                 pDatLyr = m_farl
                 pDatLyr.Disconnect()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_farl)
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_farl) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_farl)
                 m_farl = Nothing
             End If
             If Not m_pFAgds Is Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pFAgds)
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_pFAgds) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pFAgds)
                 m_pFAgds = Nothing
             End If
             If Not m_pFDgds Is Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pFDgds)
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_pFDgds) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pFDgds)
                 m_pFDgds = Nothing
             End If
             If Not m_pFGgds Is Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pFGgds)
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_pFGgds) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pFGgds)
                 m_pFGgds = Nothing
             End If
 
             If Not m_tdemrl Is Nothing Then
                 pDatLyr = m_tdemrl
                 pDatLyr.Disconnect()
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_tdemrl)
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_tdemrl) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_tdemrl)
                 m_tdemrl = Nothing
             End If
             If Not m_tdemgds Is Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_tdemgds)
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_tdemgds) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_tdemgds)
                 m_tdemgds = Nothing
             End If
 

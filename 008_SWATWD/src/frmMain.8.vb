@@ -167,6 +167,25 @@ ErrHandler:
         pProjectedCoordinateSystem = pDeltGeoDS.SpatialReference
         gxerl = "7"
 
+        pCursor = pTable.Search(Nothing, False)
+        pRow = pCursor.NextRow
+        Do Until pRow Is Nothing
+            ' Inlet mode accepts only D or I, and outlet mode accepts only O. A row with any other
+            ' type ends the import before any point is added.
+            If optInlet.Checked = True Then
+                If pRow.Value(PTypeI) <> "D" And pRow.Value(PTypeI) <> "I" Then
+                    MsgBox("The recorded number does not contain a valid type." & Chr(13) & "None of the imported points will be added.", MsgBoxStyle.Exclamation, "ArcSWAT")
+                    Exit Sub
+                End If
+            ElseIf optOutlet.Checked = True Then
+                If pRow.Value(PTypeI) <> "O" Then
+                    MsgBox("The record number does not contain a valid type." & Chr(13) & "None of the imported points will be added.", MsgBoxStyle.Exclamation, "ArcSWAT")
+                    Exit Sub
+                End If
+            End If
+            pRow = pCursor.NextRow
+        Loop
+
         ' loop through each point in point file
         pCursor = pTable.Search(Nothing, False)
         pRow = pCursor.NextRow
@@ -196,28 +215,16 @@ ErrHandler:
                 X = pPCSPnt.X
                 Y = pPCSPnt.Y
             Else
-                dblX1 = CDbl(pRow.Value(Longfield))
-                dblY1 = CDbl(pRow.Value(Latfield))
+                ' A table of Xpr/Ypr alone passes the field check above: its Lat/Long stay 0.
+                If Latfield <> -1 And Longfield <> -1 Then
+                    dblX1 = CDbl(pRow.Value(Longfield))
+                    dblY1 = CDbl(pRow.Value(Latfield))
+                End If
                 pPCSPnt = New PointClass
                 pPCSPnt.X = X
                 pPCSPnt.Y = Y
             End If
 
-            ' Inlet mode accepts only D or I, and outlet mode accepts only O. The first row with
-            ' any other type ends the whole import.
-            If optInlet.Checked = True Then
-                If pRow.Value(PTypeI) <> "D" And pRow.Value(PTypeI) <> "I" Then
-                    addOutlet = False
-                    MsgBox("The recorded number does not contain a valid type." & Chr(13) & "None of the imported points will be added.", MsgBoxStyle.Exclamation, "ArcSWAT")
-                    Exit Sub
-                End If
-            ElseIf optOutlet.Checked = True Then
-                If pRow.Value(PTypeI) <> "O" Then
-                    addOutlet = False
-                    MsgBox("The record number does not contain a valid type." & Chr(13) & "None of the imported points will be added.", MsgBoxStyle.Exclamation, "ArcSWAT")
-                    Exit Sub
-                End If
-            End If
             gxerl = "9"
             ' The point is tested against the mask when one exists, otherwise against the DEM.
             ' Rows that fail are skipped without a message.

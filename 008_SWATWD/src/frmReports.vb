@@ -47,7 +47,8 @@ Friend Class frmReports
         If lstReports.SelectedItem = "Topographic Report" Then
             sFile = "TopoRep.txt"
         End If
-        System.Diagnostics.Process.Start("notepad.exe", ReportDir() & sFile)
+        ' Started straight from the PATH (no shell), the path in quotes as one argument.
+        System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("notepad.exe", """" & ReportDir() & sFile & """") With {.UseShellExecute = False})
         Exit Sub
 ErrHandler:
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "ArcSWAT")

@@ -197,9 +197,8 @@ Partial Module mSWFlow
 
             pHERow = pCursor.NextRow
             If Not (SearchCursor Is Nothing) Then
-                ' Each search cursor is released inside the loop so COM cursors do not pile up
-                ' over all subbasins.
-                Runtime.InteropServices.Marshal.ReleaseComObject(SearchCursor)
+                ' Each search cursor is dropped inside the loop so cursors do not pile up over all
+                ' subbasins.
                 SearchCursor = Nothing
                 GC.Collect()
             End If
@@ -500,10 +499,9 @@ NextReach:
                 'To update the slope length and channel slope  in the WSD layer
 
 NCont:
-                ' Single-part reaches jump here without opening a cursor, so this only releases
-                ' one that is still open.
+                ' Single-part reaches jump here without opening a cursor, so this only drops one
+                ' that is still open.
                 If Not pHREFCursor Is Nothing Then
-                    Runtime.InteropServices.Marshal.ReleaseComObject(pHREFCursor)
                     pHREFCursor = Nothing
                     GC.Collect()
                 End If
@@ -520,7 +518,6 @@ NCont:
                 End If
 
                 If Not (SearchCursor Is Nothing) Then
-                    Runtime.InteropServices.Marshal.ReleaseComObject(SearchCursor)
                     SearchCursor = Nothing
                     GC.Collect()
                 End If

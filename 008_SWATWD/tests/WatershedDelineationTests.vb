@@ -140,6 +140,15 @@ Partial Public Class WatershedDelineationTests
     End Sub
 
     <Fact>
+    Public Sub ChoiceDialogCancelAnswersMinusOne()
+        dialogBoxSetting(mxeDlg.mxeDlg_mask, "Mask", "Select Option")
+        m_User.On("Mask", Sub(f) CType(Ctl(f, "cmdCancel"), Button).PerformClick())
+        frmDialogBox.DefInstance.ShowDialog()
+        Assert.Equal(-1, CInt(gxe_dlgSelected))
+        Assert.Equal(0, CInt(gxe_maskSelected))
+    End Sub
+
+    <Fact>
     Public Sub OpenDemFromDiskSavesTheSourceDem()
         Dim sWork As String = Nothing
         Dim frm As Form = OpenForm(sWork)

@@ -213,6 +213,26 @@ Public Class ArcMapApplication
         Doc.Path = Parts.WindowsPath(path)
     End Sub
 
+    ''' <summary>Add Data: a shapefile (.shp) or a grid at the path becomes a layer of the focus map,
+    ''' named after its file (a shapefile without its extension), as ArcMap names it.</summary>
+    Public Sub AddData(ByVal path As String)
+        Dim pObject As New ESRI.ArcGIS.Catalog.GxObject(path)
+        Dim sFolder As String = CType(pObject.Parent, ESRI.ArcGIS.Catalog.IGxObject).FullName
+        Dim layer As Object
+        If pObject.Name.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then
+            Dim pFactory As ESRI.ArcGIS.Geodatabase.IWorkspaceFactory = New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory
+            Dim pFeatureLayer As New ESRI.ArcGIS.Carto.FeatureLayer
+            pFeatureLayer.FeatureClass = CType(pFactory.OpenFromFile(sFolder, 0), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace).OpenFeatureClass(pObject.BaseName)
+            pFeatureLayer.Name = pObject.BaseName
+            layer = pFeatureLayer
+        Else
+            Dim pRasterLayer As New ESRI.ArcGIS.Carto.RasterLayer
+            pRasterLayer.CreateFromFilePath(pObject.FullName)
+            layer = pRasterLayer
+        End If
+        Doc.AddLayer(layer)
+    End Sub
+
     ''' <summary>Shuts the extensions down and closes the main window.</summary>
     Public Sub Shutdown() Implements IApplication.Shutdown
         ShutdownExtensions()

@@ -13,6 +13,7 @@ Public Class MainForm
 
     Private ReadOnly m_App As ArcMapApplication
     Private ReadOnly m_Menus As New MenuStrip
+    Private ReadOnly m_File As New ToolStripMenuItem("File")
     Private ReadOnly m_Customize As New ToolStripMenuItem("Customize")
     Private ReadOnly m_EditorMenu As New ToolStripMenuItem("Editor")
     Private ReadOnly m_StopEditing As New ToolStripMenuItem("Stop Editing")
@@ -29,6 +30,8 @@ Public Class MainForm
         Text = app.Caption
         Size = New Size(1000, 700)
         m_Status.Items.Add(m_StatusLabel)
+        m_Menus.Items.Add(m_File)
+        m_File.DropDownItems.Add("Add Data...", Nothing, AddressOf AddData_Click)
         m_Menus.Items.Add(m_Customize)
         m_Customize.DropDownItems.Add("(none)")
         AddHandler m_Customize.DropDownOpening, AddressOf Customize_Opening
@@ -257,6 +260,20 @@ Public Class MainForm
             Parts.ShowError(ex)
         End Try
         RefreshContents()
+    End Sub
+
+    ''' <summary>File > Add Data: the catalog dialog asks for a dataset, which becomes a layer.</summary>
+    Private Sub AddData_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim pDialog As New ESRI.ArcGIS.CatalogUI.GxDialog With {.Title = "Add Data"}
+        Dim pSelection As ESRI.ArcGIS.Catalog.IEnumGxObject = Nothing
+        If Not pDialog.DoModalOpen(0, pSelection) Then Return
+        Try
+            m_App.AddData(CType(pSelection.Next, ESRI.ArcGIS.Catalog.IGxObject).FullName)
+        Catch ex As Exception
+            Parts.ShowError(ex)
+        End Try
+        RefreshContents()
+        m_MapPanel.Invalidate()
     End Sub
 
     ''' <summary>Editor > Stop Editing: asks whether to save, as ArcMap does.</summary>

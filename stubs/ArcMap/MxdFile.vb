@@ -40,6 +40,8 @@ Public Module MxdFile
                 If v Is Nothing Then
                     e.Add(New XElement("value", New XAttribute("type", "Nothing")))
                 Else
+                    ' An enum is kept as its number, as a variant holds it.
+                    If TypeOf v Is [Enum] Then v = Convert.ChangeType(v, Type.GetTypeCode(v.GetType()))
                     e.Add(New XElement("value", New XAttribute("type", Type.GetTypeCode(v.GetType()).ToString()), Convert.ToString(v, CultureInfo.InvariantCulture)))
                 End If
             Next

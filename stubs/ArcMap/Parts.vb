@@ -9,7 +9,7 @@ Public Module Parts
 
     Private ReadOnly m_ByProgId As New Dictionary(Of String, Type)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly m_ByGuid As New Dictionary(Of String, Type)(StringComparer.OrdinalIgnoreCase)
-    Private ReadOnly m_Commands As New Dictionary(Of Type, ICommand)
+    Private ReadOnly m_Commands As New Dictionary(Of Tuple(Of Type, ArcMapApplication), ICommand)
 
     ''' <summary>Loads every DLL of the folder and calls each class's ComRegisterFunction with its
     ''' regKey. A DLL that fails to load or has no class to register is skipped. ArcMap's own
@@ -111,18 +111,18 @@ Public Module Parts
         Return list
     End Function
 
-    ''' <summary>The one instance of a command class, created and given OnCreate(app) the first
+    ''' <summary>The one instance of a command class in app, created and given OnCreate(app) the first
     ''' time it is asked for; Nothing when it can't be created.</summary>
     Public Function CommandOf(ByVal t As Type, ByVal app As ArcMapApplication) As ICommand
         Dim cmd As ICommand = Nothing
-        If m_Commands.TryGetValue(t, cmd) Then Return cmd
+        If m_Commands.TryGetValue(Tuple.Create(t, app), cmd) Then Return cmd
         Try
             cmd = CType(Activator.CreateInstance(t), ICommand)
         Catch ex As Exception
             ShowError(ex)
             cmd = Nothing
         End Try
-        m_Commands(t) = cmd
+        m_Commands(Tuple.Create(t, app)) = cmd
         If cmd IsNot Nothing Then
             Try
                 cmd.OnCreate(app)

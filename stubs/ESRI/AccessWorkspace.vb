@@ -217,6 +217,9 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
                 cols.Add(SqlStore.ColumnDef(pField))
             Next
             If Not bHasOID Then cols.Insert(0, "[OBJECTID] INTEGER PRIMARY KEY AUTOINCREMENT")
+            ' The geodatabase measures lines and polygons itself.
+            If (eShapeType = esriGeometryType.esriGeometryPolyline OrElse eShapeType = esriGeometryType.esriGeometryPolygon) AndAlso fields.FindField("Shape_Length") < 0 Then cols.Add("[Shape_Length] DOUBLE")
+            If eShapeType = esriGeometryType.esriGeometryPolygon AndAlso fields.FindField("Shape_Area") < 0 Then cols.Add("[Shape_Area] DOUBLE")
             EnsureCatalogue()
             Execute("CREATE TABLE [" & sName & "] (" & String.Join(", ", cols) & ")")
             Execute("INSERT INTO GDB_FeatureClasses (Name, FeatureDataset, ShapeField, ShapeType, Prj) VALUES (@p0, @p1, @p2, @p3, @p4)", sName, sDataset, sShapeField, CInt(eShapeType), sPrj)

@@ -344,7 +344,7 @@ Namespace ESRI.ArcGIS.Carto
 
     ''' <summary>A layer of a raster (and of the dataset it was made from, when there is one).</summary>
     Public Class RasterLayer
-        Implements ILayer, IRasterLayer, IDataLayer, IDataLayer2, IIdentify, IGeoDataset, IDataset
+        Implements ILayer, IRasterLayer, IDataLayer, IDataLayer2, IIdentify, IGeoDataset, IDataset, ITable
 
         Private m_Raster As Object
         Private m_Dataset As Object
@@ -504,6 +504,59 @@ Namespace ESRI.ArcGIS.Carto
         Private Sub IDataset_Rename(ByVal name As String) Implements IDataset.Rename
             RasterDatasetOf.Rename(name)
         End Sub
+
+        ' ITable: the raster's attribute table (Value, Count), made when first asked for
+
+        Private m_Table As ITable
+        Private ReadOnly Property AttributeTable() As ITable
+            Get
+                If m_Table Is Nothing Then m_Table = RasterStore.AttributeTableOf(RasterStore.GridOf(m_Raster))
+                Return m_Table
+            End Get
+        End Property
+        Private Sub ITable_AddField(ByVal field As IField) Implements ITable.AddField
+            AttributeTable.AddField(field)
+        End Sub
+        Private ReadOnly Property ITable_CreateRow() As IRow Implements ITable.CreateRow
+            Get
+                Return AttributeTable.CreateRow
+            End Get
+        End Property
+        Private Function ITable_CreateRowBuffer() As IRow Implements ITable.CreateRowBuffer
+            Return AttributeTable.CreateRowBuffer()
+        End Function
+        Private Sub ITable_DeleteField(ByVal field As IField) Implements ITable.DeleteField
+            AttributeTable.DeleteField(field)
+        End Sub
+        Private Sub ITable_DeleteSearchedRows(ByVal queryFilter As IQueryFilter) Implements ITable.DeleteSearchedRows
+            AttributeTable.DeleteSearchedRows(queryFilter)
+        End Sub
+        Private ReadOnly Property ITable_Fields() As IFields Implements ITable.Fields
+            Get
+                Return AttributeTable.Fields
+            End Get
+        End Property
+        Private Function ITable_FindField(ByVal name As String) As Integer Implements ITable.FindField
+            Return AttributeTable.FindField(name)
+        End Function
+        Private Function ITable_GetRow(ByVal OID As Integer) As IRow Implements ITable.GetRow
+            Return AttributeTable.GetRow(OID)
+        End Function
+        Private Function ITable_Insert(ByVal useBuffering As Boolean) As ICursor Implements ITable.Insert
+            Return AttributeTable.Insert(useBuffering)
+        End Function
+        Private Function ITable_RowCount(ByVal queryFilter As IQueryFilter) As Integer Implements ITable.RowCount
+            Return AttributeTable.RowCount(queryFilter)
+        End Function
+        Private Function ITable_Search(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor Implements ITable.Search
+            Return AttributeTable.Search(queryFilter, recycling)
+        End Function
+        Private Function ITable_Select(ByVal queryFilter As IQueryFilter, ByVal selType As esriSelectionType, ByVal selOption As esriSelectionOption, ByVal selectionContainer As IWorkspace) As ISelectionSet Implements ITable.Select
+            Return AttributeTable.Select(queryFilter, selType, selOption, selectionContainer)
+        End Function
+        Private Function ITable_Update(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor Implements ITable.Update
+            Return AttributeTable.Update(queryFilter, recycling)
+        End Function
     End Class
 
     Public Class RasterLayerClass

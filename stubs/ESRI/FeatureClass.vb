@@ -166,9 +166,10 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return CType(Insert(useBuffering), IFeatureCursor)
         End Function
 
-        Private ReadOnly Property IFeatureClass_OIDFieldName() As String Implements IFeatureClass.OIDFieldName
+        ''' <summary>Public, so that a late-bound call on the class finds it too.</summary>
+        Public Shadows ReadOnly Property OIDFieldName() As String Implements IFeatureClass.OIDFieldName
             Get
-                Return OIDFieldName
+                Return MyBase.OIDFieldName
             End Get
         End Property
 
@@ -243,8 +244,22 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
             Set(ByVal value As Object)
                 MyBase.Value(index) = value
+                If index = m_Class.ShapeIndex AndAlso TypeOf m_Class.Workspace Is DataSourcesGDB.AccessWorkspace Then Measure(value)
             End Set
         End Property
+
+        ''' <summary>Keeps a geodatabase feature's Shape_Length and Shape_Area (when its class has
+        ''' them) in step with its shape.</summary>
+        Private Sub Measure(ByVal value As Object)
+            Dim iLength As Integer = m_Class.FindField("Shape_Length")
+            Dim iArea As Integer = m_Class.FindField("Shape_Area")
+            If iLength < 0 AndAlso iArea < 0 Then Return
+            Dim g As NG.Geometry = Nothing
+            If TypeOf value Is IGeometry Then g = GeometryConvert.ToNts(CType(value, IGeometry))
+            If TypeOf value Is Byte() Then g = New WKBReader().Read(CType(value, Byte()))
+            If iLength >= 0 Then MyBase.Value(iLength) = If(g Is Nothing, CObj(DBNull.Value), g.Length)
+            If iArea >= 0 Then MyBase.Value(iArea) = If(g Is Nothing, CObj(DBNull.Value), g.Area)
+        End Sub
 
         Private Property IFeature_Value(ByVal index As Integer) As Object Implements IFeature.Value, IObject.Value, IFeatureBuffer.Value
             Get

@@ -268,9 +268,10 @@ Namespace ESRI.ArcGIS.GeoAnalyst
         End Function
 
         ''' <summary>
-        ''' Stream to feature: one polyline per stream link value, from its upstream cell down the flow
-        ''' directions to the first cell of the next link; ARCID, GRID_CODE (the link value), FROM_NODE and
-        ''' TO_NODE (a link's TO_NODE is the FROM_NODE of the link below it).
+        ''' Stream to feature: one polyline per head cell (a stream cell that no cell of the same value
+        ''' flows into: one per stream link), from it down the flow directions to the first cell of
+        ''' another value; ARCID, GRID_CODE (the cell value), FROM_NODE and TO_NODE (a line's TO_NODE
+        ''' is the FROM_NODE of the line whose head it flows into).
         ''' </summary>
         Friend Function StreamToFeature(ByVal stream As GridData, ByVal fdIn As GridData, ByVal sPath As String) As IFeatureClass
             Dim fd As GridData = RasterCompute.OnFrame(fdIn, stream)
@@ -280,48 +281,52 @@ Namespace ESRI.ArcGIS.GeoAnalyst
                 New List(Of IField) From {NewField("ARCID", esriFieldType.esriFieldTypeInteger), NewField("GRID_CODE", esriFieldType.esriFieldTypeInteger), _
                                           NewField("FROM_NODE", esriFieldType.esriFieldTypeInteger), NewField("TO_NODE", esriFieldType.esriFieldTypeInteger)})
             Dim nC As Integer = stream.NCols, nR As Integer = stream.NRows
-            ' The first cell (row by row) of each link that no cell of the same link flows into.
-            Dim heads As New SortedDictionary(Of Long, Integer)
             Dim hasUpstream(nR * nC - 1) As Boolean
             For i As Integer = 0 To nR * nC - 1
                 If Double.IsNaN(stream.Values(i \ nC, i Mod nC)) OrElse Double.IsNaN(fd.Values(i \ nC, i Mod nC)) Then Continue For
                 Dim j As Integer = RasterCompute.NextIndex(fd, i \ nC, i Mod nC)
                 If j >= 0 AndAlso stream.Values(j \ nC, j Mod nC) = stream.Values(i \ nC, i Mod nC) Then hasUpstream(j) = True
             Next
+            ' The head cells, by value and then row by row.
+            Dim heads As New List(Of Integer)
             For i As Integer = 0 To nR * nC - 1
-                Dim v As Double = stream.Values(i \ nC, i Mod nC)
-                If Double.IsNaN(v) OrElse hasUpstream(i) OrElse Double.IsNaN(fd.Values(i \ nC, i Mod nC)) Then Continue For
-                Dim k As Long = CLng(Math.Round(v))
-                If Not heads.ContainsKey(k) Then heads(k) = i
+                If Double.IsNaN(stream.Values(i \ nC, i Mod nC)) OrElse hasUpstream(i) OrElse Double.IsNaN(fd.Values(i \ nC, i Mod nC)) Then Continue For
+                heads.Add(i)
             Next
-            Dim linkIds As New List(Of Long)(heads.Keys)
-            Dim coords As New Dictionary(Of Long, List(Of NG.Coordinate))
-            Dim below As New Dictionary(Of Long, Long)
-            For Each k As Long In linkIds
+            heads = heads.OrderBy(Function(i) CLng(Math.Round(stream.Values(i \ nC, i Mod nC)))).ThenBy(Function(i) i).ToList()
+            Dim coords As New List(Of List(Of NG.Coordinate))
+            Dim below As New List(Of Integer)
+            For Each head As Integer In heads
+                Dim k As Long = CLng(Math.Round(stream.Values(head \ nC, head Mod nC)))
                 Dim pts As New List(Of NG.Coordinate)
-                Dim cur As Integer = heads(k), nSteps As Integer = 0
+                Dim cur As Integer = head, nSteps As Integer = 0, nBelow As Integer = -1
                 pts.Add(New NG.Coordinate(stream.XOf(cur Mod nC), stream.YOf(cur \ nC)))
                 Do
                     Dim nxt As Integer = RasterCompute.NextIndex(fd, cur \ nC, cur Mod nC)
                     nSteps += 1
                     If nxt < 0 OrElse Double.IsNaN(stream.Values(nxt \ nC, nxt Mod nC)) OrElse nSteps > nR * nC Then Exit Do
                     pts.Add(New NG.Coordinate(stream.XOf(nxt Mod nC), stream.YOf(nxt \ nC)))
-                    Dim w As Long = CLng(Math.Round(stream.Values(nxt \ nC, nxt Mod nC)))
-                    If w <> k Then
-                        below(k) = w
+                    If CLng(Math.Round(stream.Values(nxt \ nC, nxt Mod nC))) <> k Then
+                        nBelow = nxt
                         Exit Do
                     End If
                     cur = nxt
                 Loop
                 If pts.Count = 1 Then pts.Add(pts(0).Copy())
-                coords(k) = pts
+                coords.Add(pts)
+                below.Add(nBelow)
             Next
-            For n As Integer = 0 To linkIds.Count - 1
-                Dim k As Long = linkIds(n)
-                Dim toNode As Integer = linkIds.Count + n + 1
-                If below.ContainsKey(k) AndAlso linkIds.Contains(below(k)) Then toNode = linkIds.IndexOf(below(k)) + 1
-                AddFeature(pFC, GeometryConvert.Factory.CreateLineString(coords(k).ToArray()), stream.Prj, _
-                           "ARCID", n + 1, "GRID_CODE", CInt(k), "FROM_NODE", n + 1, "TO_NODE", toNode)
+            For n As Integer = 0 To heads.Count - 1
+                Dim toNode As Integer = heads.Count + n + 1
+                If below(n) >= 0 Then
+                    ' The line whose head it flows into, else the first line of that cell's value.
+                    Dim vBelow As Double = stream.Values(below(n) \ nC, below(n) Mod nC)
+                    Dim m As Integer = heads.IndexOf(below(n))
+                    If m < 0 Then m = heads.FindIndex(Function(h) stream.Values(h \ nC, h Mod nC) = vBelow)
+                    If m >= 0 Then toNode = m + 1
+                End If
+                AddFeature(pFC, GeometryConvert.Factory.CreateLineString(coords(n).ToArray()), stream.Prj, _
+                           "ARCID", n + 1, "GRID_CODE", CInt(Math.Round(stream.Values(heads(n) \ nC, heads(n) Mod nC))), "FROM_NODE", n + 1, "TO_NODE", toNode)
             Next
             Return pFC
         End Function

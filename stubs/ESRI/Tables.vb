@@ -721,7 +721,10 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Sub
         Public Sub Refresh() Implements ISelectionSet.Refresh
         End Sub
+        ''' <summary>Drops count IDs: OIDList is an array of them, or (as the parts pass it, the
+        ''' first element of ArcObjects' ID list) a single ID.</summary>
         Public Sub RemoveList(ByVal count As Integer, ByVal OIDList As Object) Implements ISelectionSet.RemoveList
+            If Not TypeOf OIDList Is System.Array Then OIDList = New Integer() {CInt(OIDList)}
             For i As Integer = 0 To count - 1
                 m_IDs.Remove(CInt(OIDList(i)))
             Next
