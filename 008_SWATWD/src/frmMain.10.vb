@@ -113,12 +113,12 @@ Partial Friend Class frmMain
         ' Earlier watershed and clipped DEM grids are released here, because grids with the
         ' same base names are written again below.
         If Not m_pWSDGDS Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pWSDGDS)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_pWSDGDS) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pWSDGDS)
             m_pWSDGDS = Nothing
         End If
 
         If Not m_pClipDEMGDS Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pClipDEMGDS)
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_pClipDEMGDS) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pClipDEMGDS)
             m_pClipDEMGDS = Nothing
         End If
 

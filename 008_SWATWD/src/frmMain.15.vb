@@ -84,26 +84,26 @@ Partial Class frmMain
             ' the raster being removed.
             pDsetLyr = m_sdemrl
             pDsetLyr.Disconnect()
-            Marshal.ReleaseComObject(m_sdemrl)
+            If Marshal.IsComObject(m_sdemrl) Then Marshal.ReleaseComObject(m_sdemrl)
             m_sdemrl = Nothing
-            Marshal.ReleaseComObject(m_sdemgds)
+            If Marshal.IsComObject(m_sdemgds) Then Marshal.ReleaseComObject(m_sdemgds)
             m_sdemgds = Nothing
             ' The base name must be freed by this delete before the rename further down can reuse
             ' it.
             pDs = pRasWS.OpenRasterDataset("SourceDem")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("SourceDem" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("SourceDem" & CStr(intSWATRasterIndex))
             pDs.Rename("SourceDem")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_sdemgds = pRasWS.OpenRasterDataset("SourceDem").CreateDefaultRaster
@@ -123,22 +123,22 @@ Partial Class frmMain
             m_pMap.DeleteLayer(m_maskrl)
             pDsetLyr = m_maskrl
             pDsetLyr.Disconnect()
-            Marshal.ReleaseComObject(m_maskrl)
+            If Marshal.IsComObject(m_maskrl) Then Marshal.ReleaseComObject(m_maskrl)
             m_maskrl = Nothing
             pDs = pRasWS.OpenRasterDataset("Mask")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("Mask" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("Mask" & CStr(intSWATRasterIndex))
             pDs.Rename("Mask")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             pGeoDs = pRasWS.OpenRasterDataset("Mask")
@@ -155,22 +155,22 @@ Partial Class frmMain
         intSWATRasterIndex = Val(Mid(strSplitString, 8)) - 1
         If Val(VB.Right(strSplitString, 1)) > 1 Then
             '1. Delete current file
-            Marshal.ReleaseComObject(m_pFGgds)
+            If Marshal.IsComObject(m_pFGgds) Then Marshal.ReleaseComObject(m_pFGgds)
             m_pFGgds = Nothing
             pDs = pRasWS.OpenRasterDataset("FillDem")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("FillDem" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("FillDem" & CStr(intSWATRasterIndex))
             pDs.Rename("FillDem")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pFGgds = pRasWS.OpenRasterDataset("FillDem").CreateDefaultRaster
@@ -182,22 +182,22 @@ Partial Class frmMain
         intSWATRasterIndex = Val(Mid(strSplitString, 8)) - 1
         If Val(VB.Right(strSplitString, 1)) > 1 Then
             '1. Delete current file
-            Marshal.ReleaseComObject(m_pFDgds)
+            If Marshal.IsComObject(m_pFDgds) Then Marshal.ReleaseComObject(m_pFDgds)
             m_pFDgds = Nothing
             pDs = pRasWS.OpenRasterDataset("FlowDir")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("FlowDir" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("FlowDir" & CStr(intSWATRasterIndex))
             pDs.Rename("FlowDir")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pFDgds = pRasWS.OpenRasterDataset("FlowDir").CreateDefaultRaster
@@ -211,24 +211,24 @@ Partial Class frmMain
             '1. Delete current file
             pDsetLyr = m_farl
             pDsetLyr.Disconnect()
-            Marshal.ReleaseComObject(m_farl)
+            If Marshal.IsComObject(m_farl) Then Marshal.ReleaseComObject(m_farl)
             m_farl = Nothing
-            Marshal.ReleaseComObject(m_pFAgds)
+            If Marshal.IsComObject(m_pFAgds) Then Marshal.ReleaseComObject(m_pFAgds)
             m_pFAgds = Nothing
             pDs = pRasWS.OpenRasterDataset("FlowAcc")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("FlowAcc" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("FlowAcc" & CStr(intSWATRasterIndex))
             pDs.Rename("FlowAcc")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pFAgds = pRasWS.OpenRasterDataset("FlowAcc").CreateDefaultRaster
@@ -244,24 +244,24 @@ Partial Class frmMain
             '1. Delete current file
             pDsetLyr = m_tdemrl
             pDsetLyr.Disconnect()
-            Marshal.ReleaseComObject(m_tdemrl)
+            If Marshal.IsComObject(m_tdemrl) Then Marshal.ReleaseComObject(m_tdemrl)
             m_tdemrl = Nothing
-            Marshal.ReleaseComObject(m_tdemgds)
+            If Marshal.IsComObject(m_tdemgds) Then Marshal.ReleaseComObject(m_tdemgds)
             m_tdemgds = Nothing
             pDs = pRasWS.OpenRasterDataset("TargetDem")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("TargetDem" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("TargetDem" & CStr(intSWATRasterIndex))
             pDs.Rename("TargetDem")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_tdemgds = pRasWS.OpenRasterDataset("TargetDem").CreateDefaultRaster
@@ -275,22 +275,22 @@ Partial Class frmMain
         intSWATRasterIndex = Val(Mid(strSplitString, 11)) - 1
         If Val(VB.Right(strSplitString, 1)) > 1 Then
             '1. Delete current file
-            Marshal.ReleaseComObject(m_pSLgds)
+            If Marshal.IsComObject(m_pSLgds) Then Marshal.ReleaseComObject(m_pSLgds)
             m_pSLgds = Nothing
             pDs = pRasWS.OpenRasterDataset("StreamLink")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("StreamLink" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("StreamLink" & CStr(intSWATRasterIndex))
             pDs.Rename("StreamLink")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pSLgds = pRasWS.OpenRasterDataset("StreamLink").CreateDefaultRaster
@@ -302,22 +302,22 @@ Partial Class frmMain
         intSWATRasterIndex = Val(Mid(strSplitString, 10)) - 1
         If Val(VB.Right(strSplitString, 1)) > 1 Then
             '1. Delete current file
-            Marshal.ReleaseComObject(m_pWSDGDS)
+            If Marshal.IsComObject(m_pWSDGDS) Then Marshal.ReleaseComObject(m_pWSDGDS)
             m_pSLgds = Nothing
             pDs = pRasWS.OpenRasterDataset("Watershed")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("Watershed" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("Watershed" & CStr(intSWATRasterIndex))
             pDs.Rename("Watershed")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pWSDGDS = pRasWS.OpenRasterDataset("Watershed").CreateDefaultRaster
@@ -329,22 +329,22 @@ Partial Class frmMain
         intSWATRasterIndex = Val(Mid(strSplitString, 8)) - 1
         If Val(VB.Right(strSplitString, 1)) > 1 Then
             '1. Delete current file
-            Marshal.ReleaseComObject(m_pClipDEMGDS)
+            If Marshal.IsComObject(m_pClipDEMGDS) Then Marshal.ReleaseComObject(m_pClipDEMGDS)
             m_pClipDEMGDS = Nothing
             pDs = pRasWS.OpenRasterDataset("ClipDem")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("ClipDem" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("ClipDem" & CStr(intSWATRasterIndex))
             pDs.Rename("ClipDem")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pClipDEMGDS = pRasWS.OpenRasterDataset("ClipDem").CreateDefaultRaster
@@ -358,18 +358,18 @@ Partial Class frmMain
             '1. Delete current file
             pDs = pRasWS.OpenRasterDataset("Slope")
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             '2. Rename all necessary files
             For iDat = 1 To intSWATRasterIndex - 1
                 pDs = pRasWS.OpenRasterDataset("Slope" & CStr(iDat))
                 pDs.Delete()
-                Marshal.ReleaseComObject(pDs)
+                If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
                 pDs = Nothing
             Next iDat
             pDs = pRasWS.OpenRasterDataset("Slope" & CStr(intSWATRasterIndex))
             pDs.Rename("Slope")
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
         End If
 
@@ -385,9 +385,9 @@ Partial Class frmMain
             m_pMap.DeleteLayer(m_sdemrl)
             pDsetLyr = m_sdemrl
             pDsetLyr.Disconnect()
-            Marshal.ReleaseComObject(m_sdemrl)
+            If Marshal.IsComObject(m_sdemrl) Then Marshal.ReleaseComObject(m_sdemrl)
             m_sdemrl = Nothing
-            Marshal.ReleaseComObject(m_sdemgds)
+            If Marshal.IsComObject(m_sdemgds) Then Marshal.ReleaseComObject(m_sdemgds)
             m_sdemgds = Nothing
             pRasDs = pRasWS.OpenRasterDataset("SourceDem")
             pSaveA = pRasDs
@@ -398,7 +398,7 @@ Partial Class frmMain
             ' releasing through pDs also ends pRasDs.
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_sdemgds = pOutRasDs.CreateDefaultRaster
@@ -406,27 +406,27 @@ Partial Class frmMain
             m_sdemrl = mAGUtil.lyr_create(m_pApp, m_sdemgds, "SourceDEM", True, False)
             'Add layers to map
             m_pMap.MoveLayer(m_sdemrl, m_pMap.LayerCount - 1)
-            Marshal.ReleaseComObject(pOutRasDs)
+            If Marshal.IsComObject(pOutRasDs) Then Marshal.ReleaseComObject(pOutRasDs)
             pOutRasDs = Nothing
 
             m_pMap.DeleteLayer(m_maskrl)
             pDsetLyr = m_maskrl
             pDsetLyr.Disconnect()
-            Marshal.ReleaseComObject(m_maskrl)
+            If Marshal.IsComObject(m_maskrl) Then Marshal.ReleaseComObject(m_maskrl)
             m_maskrl = Nothing
             pRasDs = pRasWS.OpenRasterDataset("Mask")
             pSaveA = pRasDs
             pOutRasDs = pSaveA.SaveAs("Mask", m_pRGDBWS, "GDB")
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE LAYERS
             m_maskrl = mAGUtil.lyr_create(m_pApp, pOutRasDs, "Mask", True, False)
 
             'Add layers to map
             m_pMap.MoveLayer(m_maskrl, m_pMap.LayerCount - 2)
-            Marshal.ReleaseComObject(pOutRasDs)
+            If Marshal.IsComObject(pOutRasDs) Then Marshal.ReleaseComObject(pOutRasDs)
             pOutRasDs = Nothing
 
             pRasDs = pRasWS.OpenRasterDataset("FillDem")
@@ -434,13 +434,13 @@ Partial Class frmMain
             pOutRasDs = pSaveA.SaveAs("FillDem", m_pRGDBWS, "GDB")
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pFGgds = pOutRasDs.CreateDefaultRaster
             ' Once CreateDefaultRaster has produced the member raster, this process no longer
             ' needs the output dataset reference.
-            Marshal.ReleaseComObject(pOutRasDs)
+            If Marshal.IsComObject(pOutRasDs) Then Marshal.ReleaseComObject(pOutRasDs)
             pOutRasDs = Nothing
 
             pRasDs = pRasWS.OpenRasterDataset("FlowDir")
@@ -448,53 +448,53 @@ Partial Class frmMain
             pOutRasDs = pSaveA.SaveAs("FlowDir", m_pRGDBWS, "GDB")
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pFDgds = pOutRasDs.CreateDefaultRaster
-            Marshal.ReleaseComObject(pOutRasDs)
+            If Marshal.IsComObject(pOutRasDs) Then Marshal.ReleaseComObject(pOutRasDs)
             pOutRasDs = Nothing
 
             ' FlowAcc's layer and dataset references are released before the scratch copy is
             ' deleted. The layer is then rebuilt on the geodatabase copy.
             pDsetLyr = m_farl
             pDsetLyr.Disconnect()
-            Marshal.ReleaseComObject(m_farl)
+            If Marshal.IsComObject(m_farl) Then Marshal.ReleaseComObject(m_farl)
             m_farl = Nothing
-            Marshal.ReleaseComObject(m_pFAgds)
+            If Marshal.IsComObject(m_pFAgds) Then Marshal.ReleaseComObject(m_pFAgds)
             m_pFAgds = Nothing
             pRasDs = pRasWS.OpenRasterDataset("FlowAcc")
             pSaveA = pRasDs
             pOutRasDs = pSaveA.SaveAs("FlowAcc", m_pRGDBWS, "GDB")
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pFAgds = pOutRasDs.CreateDefaultRaster
             'REDEFINE LAYERS
             m_farl = mAGUtil.lyr_create(m_pApp, m_pFAgds, "fac", False, False)
-            Marshal.ReleaseComObject(pOutRasDs)
+            If Marshal.IsComObject(pOutRasDs) Then Marshal.ReleaseComObject(pOutRasDs)
             pOutRasDs = Nothing
 
             pDsetLyr = m_tdemrl
             pDsetLyr.Disconnect()
-            Marshal.ReleaseComObject(m_tdemrl)
+            If Marshal.IsComObject(m_tdemrl) Then Marshal.ReleaseComObject(m_tdemrl)
             m_tdemrl = Nothing
-            Marshal.ReleaseComObject(m_tdemgds)
+            If Marshal.IsComObject(m_tdemgds) Then Marshal.ReleaseComObject(m_tdemgds)
             m_tdemgds = Nothing
             pRasDs = pRasWS.OpenRasterDataset("TargetDem")
             pSaveA = pRasDs
             pOutRasDs = pSaveA.SaveAs("TargetDem", m_pRGDBWS, "GDB")
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_tdemgds = pOutRasDs.CreateDefaultRaster
             'REDEFINE LAYERS
             m_tdemrl = mAGUtil.lyr_create(m_pApp, m_tdemgds, "TargetDEM", False, False)
-            Marshal.ReleaseComObject(pOutRasDs)
+            If Marshal.IsComObject(pOutRasDs) Then Marshal.ReleaseComObject(pOutRasDs)
             pOutRasDs = Nothing
 
             pRasDs = pRasWS.OpenRasterDataset("StreamLink")
@@ -502,11 +502,11 @@ Partial Class frmMain
             pOutRasDs = pSaveA.SaveAs("StreamLink", m_pRGDBWS, "GDB")
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pSLgds = pOutRasDs.CreateDefaultRaster
-            Marshal.ReleaseComObject(pOutRasDs)
+            If Marshal.IsComObject(pOutRasDs) Then Marshal.ReleaseComObject(pOutRasDs)
             pOutRasDs = Nothing
 
             pRasDs = pRasWS.OpenRasterDataset("Watershed")
@@ -514,11 +514,11 @@ Partial Class frmMain
             pOutRasDs = pSaveA.SaveAs("Watershed", m_pRGDBWS, "GDB")
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pWSDGDS = pOutRasDs.CreateDefaultRaster
-            Marshal.ReleaseComObject(pOutRasDs)
+            If Marshal.IsComObject(pOutRasDs) Then Marshal.ReleaseComObject(pOutRasDs)
             pOutRasDs = Nothing
 
             pRasDs = pRasWS.OpenRasterDataset("ClipDem")
@@ -526,11 +526,11 @@ Partial Class frmMain
             pOutRasDs = pSaveA.SaveAs("ClipDem", m_pRGDBWS, "GDB")
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
             'REDEFINE DATASET
             m_pClipDEMGDS = pOutRasDs.CreateDefaultRaster
-            Marshal.ReleaseComObject(pOutRasDs)
+            If Marshal.IsComObject(pOutRasDs) Then Marshal.ReleaseComObject(pOutRasDs)
             pOutRasDs = Nothing
 
             pRasDs = pRasWS.OpenRasterDataset("Slope")
@@ -538,7 +538,7 @@ Partial Class frmMain
             pDs = pSaveA.SaveAs("Slope", m_pRGDBWS, "GDB")
             pDs = pRasDs
             pDs.Delete()
-            Marshal.ReleaseComObject(pDs)
+            If Marshal.IsComObject(pDs) Then Marshal.ReleaseComObject(pDs)
             pDs = Nothing
         End If
         ' The view is refreshed and the contents updated last, so the map shows the layers rebuilt

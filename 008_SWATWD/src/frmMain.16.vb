@@ -92,29 +92,29 @@ errHand:
                 If m_farl IsNot Nothing Then
                     pDL2 = m_farl
                     pDL2.Disconnect()
-                    Marshal.ReleaseComObject(m_farl)
+                    If Marshal.IsComObject(m_farl) Then Marshal.ReleaseComObject(m_farl)
                     m_farl = Nothing
                 End If
                 If m_pFAgds IsNot Nothing Then
-                    Marshal.ReleaseComObject(m_pFAgds)
+                    If Marshal.IsComObject(m_pFAgds) Then Marshal.ReleaseComObject(m_pFAgds)
                     m_pFAgds = Nothing
                 End If
                 If m_pFDgds IsNot Nothing Then
-                    Marshal.ReleaseComObject(m_pFDgds)
+                    If Marshal.IsComObject(m_pFDgds) Then Marshal.ReleaseComObject(m_pFDgds)
                     m_pFDgds = Nothing
                 End If
                 If m_pFGgds IsNot Nothing Then
-                    Marshal.ReleaseComObject(m_pFGgds)
+                    If Marshal.IsComObject(m_pFGgds) Then Marshal.ReleaseComObject(m_pFGgds)
                     m_pFGgds = Nothing
                 End If
                 If m_tdemrl IsNot Nothing Then
                     pDL2 = m_tdemrl
                     pDL2.Disconnect()
-                    Marshal.ReleaseComObject(m_tdemrl)
+                    If Marshal.IsComObject(m_tdemrl) Then Marshal.ReleaseComObject(m_tdemrl)
                     m_tdemrl = Nothing
                 End If
                 If m_tdemgds IsNot Nothing Then
-                    Marshal.ReleaseComObject(m_tdemgds)
+                    If Marshal.IsComObject(m_tdemgds) Then Marshal.ReleaseComObject(m_tdemgds)
                     m_tdemgds = Nothing
                 End If
             End If

@@ -409,7 +409,7 @@ errHanler:
             If Not m_pEditor Is Nothing Then
                 ' The editor is a COM object, so it is released explicitly rather than left for
                 ' the garbage collector.
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pEditor)
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_pEditor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pEditor)
                 m_pEditor = Nothing
             End If
 

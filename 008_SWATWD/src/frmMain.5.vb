@@ -204,7 +204,7 @@ Partial Friend Class frmMain
             End Select
             gxerl = "100: " & pDS.Name
             On Error Resume Next
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(pDS)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pDS) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pDS)
             pDS = Nothing
 
             pDS = pEnumDS.Next
@@ -252,7 +252,7 @@ Partial Friend Class frmMain
                     bRasterInGDB.Item("Slope") = 1
             End Select
 
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(pDS)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pDS) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pDS)
             pDS = Nothing
 
             pDS = pEnumDS.Next

@@ -188,7 +188,7 @@ EventExitSub:
 
         'setup hydrology operator
         If Not pTempRD Is Nothing Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(pTempRD)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pTempRD) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pTempRD)
             pTempRD = Nothing
         End If
         ' The hydrology operator is set up after masking and burn-in so its environment is taken

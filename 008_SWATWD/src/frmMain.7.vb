@@ -79,6 +79,7 @@ Partial Friend Class frmMain
                 m_pWS.deleteDSinAccess(SWWorkspace.mxeSWWSType.mxeSWWSTypeFGDB, esriDatasetType.esriDTFeatureClass)
                 m_pWS.deleteDSinFDS()
                 If Not m_pSLgds Is Nothing Then
+                    If System.Runtime.InteropServices.Marshal.IsComObject(m_pSLgds) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pSLgds)
                     m_pSLgds = Nothing
                 End If
                 cmdCalSubbainParam.Enabled = False
@@ -139,6 +140,7 @@ Partial Friend Class frmMain
         ' Released here as well because the dirty branch above may not have run, so m_pSLgds is
         ' always Nothing before createStream2 gets it.
         If Not m_pSLgds Is Nothing Then
+            If System.Runtime.InteropServices.Marshal.IsComObject(m_pSLgds) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(m_pSLgds)
             m_pSLgds = Nothing
         End If
 
@@ -196,17 +198,21 @@ Partial Friend Class frmMain
 
             'clean up temp cloned grid
             If Not pRDS Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(pRDS) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pRDS)
                 pRDS = Nothing
             End If
             If Not pHEDs Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(pHEDs) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(pHEDs)
                 pHEDs = Nothing
             End If
             ' The flow grids are released and then reopened from storage below, so later snapping
             ' uses the stored datasets. If an open returns Nothing, the member stays Nothing.
             If Not m_pFAgds Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_pFAgds) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(m_pFAgds)
                 m_pFAgds = Nothing
             End If
             If Not m_pFDgds Is Nothing Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(m_pFDgds) Then System.Runtime.InteropServices.Marshal.FinalReleaseComObject(m_pFDgds)
                 m_pFDgds = Nothing
             End If
 

@@ -374,7 +374,7 @@ Partial Module mSWFlow
                 ' pHERFCur is set only for branched reaches but is still checked on every
                 ' reach. Setting it to Nothing after release stops the next single-path reach
                 ' from releasing it again.
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(pHERFCur)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pHERFCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pHERFCur)
                 pHERFCur = Nothing
                 System.GC.Collect()
             End If
@@ -387,7 +387,7 @@ Partial Module mSWFlow
                 pSBF.Store()
             End If
             If Not pSBFCur Is Nothing Then
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(pSBFCur)
+                If System.Runtime.InteropServices.Marshal.IsComObject(pSBFCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pSBFCur)
                 pSBFCur = Nothing
                 System.GC.Collect()
             End If

@@ -197,8 +197,9 @@ Partial Module mSWFlow
 
             pHERow = pCursor.NextRow
             If Not (SearchCursor Is Nothing) Then
-                ' Each search cursor is dropped inside the loop so cursors do not pile up over all
-                ' subbasins.
+                ' Each search cursor is released inside the loop so COM cursors do not pile up
+                ' over all subbasins.
+                If Runtime.InteropServices.Marshal.IsComObject(SearchCursor) Then Runtime.InteropServices.Marshal.ReleaseComObject(SearchCursor)
                 SearchCursor = Nothing
                 GC.Collect()
             End If
@@ -499,9 +500,10 @@ NextReach:
                 'To update the slope length and channel slope  in the WSD layer
 
 NCont:
-                ' Single-part reaches jump here without opening a cursor, so this only drops one
-                ' that is still open.
+                ' Single-part reaches jump here without opening a cursor, so this only releases
+                ' one that is still open.
                 If Not pHREFCursor Is Nothing Then
+                    If Runtime.InteropServices.Marshal.IsComObject(pHREFCursor) Then Runtime.InteropServices.Marshal.ReleaseComObject(pHREFCursor)
                     pHREFCursor = Nothing
                     GC.Collect()
                 End If
@@ -518,6 +520,7 @@ NCont:
                 End If
 
                 If Not (SearchCursor Is Nothing) Then
+                    If Runtime.InteropServices.Marshal.IsComObject(SearchCursor) Then Runtime.InteropServices.Marshal.ReleaseComObject(SearchCursor)
                     SearchCursor = Nothing
                     GC.Collect()
                 End If

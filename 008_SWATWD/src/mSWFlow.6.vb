@@ -199,7 +199,7 @@ Partial Module mSWFlow
 				If Not pOutputFeatCur Is Nothing Then
 					' The cursor is released on every loop pass, so no per-segment cursors stay
 					' open until the loop ends.
-					System.Runtime.InteropServices.Marshal.ReleaseComObject(pOutputFeatCur)
+					If System.Runtime.InteropServices.Marshal.IsComObject(pOutputFeatCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pOutputFeatCur)
 					pOutputFeatCur = Nothing
 					System.GC.Collect()
 				End If

@@ -361,7 +361,7 @@ L0:
         pGraphicsContainer = pMxDoc.FocusMap
         pActiveView = pMxDoc.FocusMap
         'if there's current cursor existing, clean it.
-        If (FeatCursor Is Nothing) = False Then System.Runtime.InteropServices.Marshal.ReleaseComObject(FeatCursor)
+        If (FeatCursor Is Nothing) = False AndAlso System.Runtime.InteropServices.Marshal.IsComObject(FeatCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(FeatCursor)
         pQueryFilter = New QueryFilter()
 
         ' Only features whose value is above zero are labelled, so FieldName must name a numeric
