@@ -18,8 +18,6 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 ''' "SWAT_HRUs.ComHruReports", so that string must stay in step with the menu.
 ''' </summary>
 <ComClass("2EE909E1-27A8-496F-ADB8-2919443EE2E9", "B436676A-4013-4503-8C39-988B73D06A48", "306701D6-E514-450B-BEA5-FC0384C552F3"), _
-  Guid("2EE909E1-27A8-496F-ADB8-2919443EE2E9"), _
-  ClassInterface(ClassInterfaceType.None), _
   ProgId("SWAT_HRUs.ComHruReports")> _
 Public Class ComHruReports
     Implements ICommand

@@ -21,11 +21,9 @@ Imports ESRI.ArcGIS.Geometry
 ''' ArcMap extension holding shared startup state for the HRU commands. Its Startup supplies the
 ''' m_pApp that the Define HRUs and Land Use commands read, since their OnCreate stores nothing.
 ''' </summary>
-<Guid("1FC27342-758E-4EEA-835E-3DF27186AB18"), _
-    ComClass("1FC27342-758E-4EEA-835E-3DF27186AB18", _
+<ComClass("1FC27342-758E-4EEA-835E-3DF27186AB18", _
             "EC01B8A5-138D-42ED-829E-3FF9820BF827", _
             "6A3ED678-344A-4E62-8674-D55977127AA2"), _
-    ClassInterface(ClassInterfaceType.None), _
     ProgId("SWAT_HRUs.Extension")> _
 Public Class Extension
     Implements ESRI.ArcGIS.esriSystem.IExtension
@@ -86,14 +84,14 @@ Public Class Extension
         gxdicHru = New Scripting.Dictionary
     End Sub
 
-    Public ReadOnly Property Description() As String Implements ESRI.ArcGIS.esriSystem.IExtension.Description
+    Public ReadOnly Property Description() As String Implements ESRI.ArcGIS.esriSystem.IExtensionConfig.Description
         Get
             Description = "This extension prepaes HRU data for the SWAT model."
 
         End Get
     End Property
 
-    Public ReadOnly Property ProductName() As String Implements ESRI.ArcGIS.esriSystem.IExtension.ProductName
+    Public ReadOnly Property ProductName() As String Implements ESRI.ArcGIS.esriSystem.IExtensionConfig.ProductName
         Get
             ProductName = "SWAT HRU Delineator"
 

@@ -9,7 +9,7 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 ''' Menu command that opens the Define HRUs dialog. It is enabled only once MasterProgress records
 ''' at least one land use class.
 ''' </summary>
-<Guid("F0E56F8D-E027-4A2F-A795-C4AFE848EA01"), ClassInterface(ClassInterfaceType.None), ComClass("F0E56F8D-E027-4A2F-A795-C4AFE848EA01", "869C840A-AF54-4DB2-9079-C861FE1FB7CB", "CA429E69-7A35-40FF-8434-B892664901A7"), _
+<ComClass("F0E56F8D-E027-4A2F-A795-C4AFE848EA01", "869C840A-AF54-4DB2-9079-C861FE1FB7CB", "CA429E69-7A35-40FF-8434-B892664901A7"), _
   ProgId("SWAT_HRUs.HRUsCom")> Public Class HRUsCom
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

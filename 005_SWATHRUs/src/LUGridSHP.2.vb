@@ -309,6 +309,19 @@ ERR_HANDLER:
     ''' WorkspaceLocations and strEnumName are parallel lists read from index 1. Each grid's bands
     ''' are appended in list order into one in-memory raster before the single merge.
     ''' </summary>
+    ''' <summary>
+    ''' Merges the grids strEnumName(1 To intLimit) of the folder strWorkspaceName into
+    ''' sMergesLocation\sMergedGridsName, as MergeGridsFromView does for map layers.
+    ''' </summary>
+    Public Sub MergeGrids(ByVal strWorkspaceName As String, ByVal strEnumName() As String, ByVal intLimit As Integer)
+        Dim WorkspaceLocations(intLimit) As String
+        Dim i As Integer
+        For i = 1 To intLimit
+            WorkspaceLocations(i) = strWorkspaceName
+        Next i
+        MergeGridsFromView(WorkspaceLocations, strEnumName, intLimit)
+    End Sub
+
     Public Sub MergeGridsFromView(ByVal WorkspaceLocations() As String, ByVal strEnumName() As String, ByVal intLimit As Integer)
         On Error GoTo ERR_HANDLER
 

@@ -19,7 +19,7 @@ Imports ESRI.ArcGIS.esriSystem
 
 
 Imports System.IO
-Imports System.Data.OleDb
+Imports OleDb
 
 Partial Module LUGridShp
 

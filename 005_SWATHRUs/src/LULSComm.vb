@@ -12,7 +12,7 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 ''' Menu command that opens the land use and soil definition dialog. It is enabled only after
 ''' MasterProgress marks watershed delineation as done.
 ''' </summary>
-<Guid("5AB88B8A-62E5-4269-9196-D02C921589C6"), ClassInterface(ClassInterfaceType.None), ComClass("5AB88B8A-62E5-4269-9196-D02C921589C6", "2504669C-49F2-4279-AB47-9DA3D2FDE698", "035004E3-2BA9-4C3E-8777-9AD87CB16D32"), _
+<ComClass("5AB88B8A-62E5-4269-9196-D02C921589C6", "2504669C-49F2-4279-AB47-9DA3D2FDE698", "035004E3-2BA9-4C3E-8777-9AD87CB16D32"), _
   ProgId("SWAT_HRUs.LUSoils")> Public Class LUSoils
     Implements ESRI.ArcGIS.SystemUI.ICommand
     Public Shared ReadOnly COMMAND_CAPTION As String = "Define Land Use and Soil data"

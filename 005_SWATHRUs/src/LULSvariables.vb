@@ -67,8 +67,8 @@ Module LULSvariables
     Public pRelClass As IRelationshipClass
     Public pDispRC As IDisplayRelationshipClass
 
-    Public cnSwatInput As System.Data.OleDb.OleDbConnection
-    Public cnSwatParam As System.Data.OleDb.OleDbConnection
+    Public cnSwatInput As OleDb.OleDbConnection
+    Public cnSwatParam As OleDb.OleDbConnection
 
 
 #End Region

@@ -10,6 +10,8 @@ Imports ESRI.ArcGIS.Framework
 Partial Public Class LUSoils_CL
     Implements ICommand
 
+    Public Shared ReadOnly COMMAND_CAPTION As String = "Define Land Use and Soil data"
+
     Public Sub New()
         MyBase.New()
     End Sub

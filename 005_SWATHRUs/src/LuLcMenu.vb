@@ -8,8 +8,6 @@ Imports ESRI.ArcGIS.ADF.CATIDs
 ''' from LuToolbar.
 ''' </summary>
 <ComClass("D9AF2405-8D03-4206-9AB6-C16F49F6FD6F", "3B53B273-CC56-425F-A550-59411363F023", "459F1DC4-2D59-41E6-B7D0-A0C46BD6A60F"), _
- Guid("D9AF2405-8D03-4206-9AB6-C16F49F6FD6F"), _
- ClassInterface(ClassInterfaceType.None), _
  ProgId("SWAT_HRUs.LuLcMenu")> _
   Public Class LuLcMenu
     Implements IMenuDef

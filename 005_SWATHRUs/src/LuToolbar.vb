@@ -5,8 +5,6 @@ Imports System.Runtime.InteropServices
 ''' This toolbar holds only the menu, so every command is reached through LuLcMenu.
 ''' </summary>
 <ComClass("077D22D5-10DB-48DD-B7A0-931AA9B4058B", "42D37ED9-952E-4B59-A679-1D37F6000FBD", "9DFE1339-19A2-4A87-A012-17CED7F81E48"), _
- Guid("077D22D5-10DB-48DD-B7A0-931AA9B4058B"), _
- ClassInterface(ClassInterfaceType.None), _
  ProgId("SWAT_HRIs.LuToolbar")> _
   Public Class LuToolbar
     Implements IToolBarDef

@@ -302,7 +302,7 @@ Public Class frmChoose0
 157:                    inputArray.Add(pTable3)
 158:                    pPolygonFeatClass = pFeatureCls
 159:                    pMergeFClass = pPolygonFeatClass
-160:                    arrayFields = LULSfunctions.CheckAndAddFieldsToArray(inputArray)
+160:                    arrayFields = mSwatUtil.CheckAndAddFieldsToArray(inputArray)
 161:                    If arrayFields Is Nothing Or arrayFields.Count = 0 Then Exit Sub
 162:
 163:                    If sCaseType = "landsoil" Then
@@ -348,7 +348,7 @@ Public Class frmChoose0
 194:
 195:
 196:                LUGridShp.CovDisk(CoverageName, strArray, i)
-197:                arrayFields = LULSfunctions.CheckAndAddFieldsToArray(inputArray)
+197:                arrayFields = mSwatUtil.CheckAndAddFieldsToArray(inputArray)
 198:                If arrayFields Is Nothing Or arrayFields.Count = 0 Then Exit Sub
 199:
 200:
@@ -360,7 +360,7 @@ Public Class frmChoose0
 205:                If arrayFields.Count > 0 And Counter > 0 Then
 206:                    If i > 1 Then
 207:                        pFileLocation = "This file is used for storing the result of merging shapefiles"
-208:                        LULSfunctions.DeleteExistentFile(sMergesLocation, sMergedShpName, "IFeatureLayer", pFileLocation)
+208:                        mSwatUtil.DeleteExistentFile(sMergesLocation, sMergedShpName, "IFeatureLayer", pFileLocation)
 209:
 210:
 211:                        LUGridShp.MergeShp(inputArray)
@@ -385,7 +385,7 @@ Public Class frmChoose0
 225:
 226:
 227:                LUGridShp.Shpdisk(CoverageName, strArray, i)
-228:                arrayFields = LULSfunctions.CheckAndAddFieldsToArray(inputArray)
+228:                arrayFields = mSwatUtil.CheckAndAddFieldsToArray(inputArray)
 229:                If arrayFields Is Nothing Or arrayFields.Count = 0 Then Exit Sub
 230:
 231:
@@ -397,7 +397,7 @@ Public Class frmChoose0
 236:                If arrayFields.Count > 0 And Counter > 0 Then
 237:                    If i > 1 Then
 238:                        pFileLocation = "This file is used for storing the result of merging shapefiles"
-239:                        LULSfunctions.DeleteExistentFile(sMergesLocation, sMergedShpName, "IFeatureLayer", pFileLocation)
+239:                        mSwatUtil.DeleteExistentFile(sMergesLocation, sMergedShpName, "IFeatureLayer", pFileLocation)
 240:
 241:
 242:                        LUGridShp.MergeShp(inputArray)
@@ -423,7 +423,7 @@ Public Class frmChoose0
 255:
 256:                If i > 1 Then
 257:                    pFileLocation = "This file is used for storing the result of merging grids"
-258:                    LULSfunctions.DeleteExistentFile(sMergesLocation, sMergedGridsName, "IRasterDataset", pFileLocation)
+258:                    mSwatUtil.DeleteExistentFile(sMergesLocation, sMergedGridsName, "IRasterDataset", pFileLocation)
 259:
                     Else
 260:
@@ -474,7 +474,7 @@ Public Class frmChoose0
                     Dim pFeatureClass As IFeatureClass
                     Dim pGeoDataset1, pGeoDataset As IGeoDataset
                     Dim bResult As Boolean
-301:                pGDBWorkspace = LULSfunctions.openAccessWorkspace(m_wsnOutGDB)
+301:                pGDBWorkspace = mSwatUtil.openAccessWorkspace(m_wsnOutGDB)
 302:
 303:                pFeatWorkspace = pGDBWorkspace
 304:
@@ -532,7 +532,7 @@ Public Class frmChoose0
 347:
 348:
 349:                pFileLocation = "This file is used for storing the primary Land Use / Land Soil grid"
-351:                LULSfunctions.DeleteExistentFile(sTablesLocation, sLandName, "IRasterDataset", pFileLocation)
+351:                mSwatUtil.DeleteExistentFile(sTablesLocation, sLandName, "IRasterDataset", pFileLocation)
 353:
 354:                pRasterDatasetOut = pRasterBandCol.SaveAs(sLandName, pRasWrkspace, "GRID")
 361:
@@ -561,7 +561,7 @@ Public Class frmChoose0
 383:                If arrayFields.Count > 0 And Counter > 0 Then
 384:                    If i > 1 Then
 385:                        pFileLocation = "This file is used for storing the result of merging shapefiles"
-386:                        LULSfunctions.DeleteExistentFile(sMergesLocation, sMergedShpName, "IFeatureLayer", pFileLocation)
+386:                        mSwatUtil.DeleteExistentFile(sMergesLocation, sMergedShpName, "IFeatureLayer", pFileLocation)
 387:                        LUGridShp.MergeShp(inputArray)
 388:
                         Else
@@ -610,7 +610,7 @@ Public Class frmChoose0
             AttTablesArray.Add(pTable0)
             pGeneralRaster = pStatsgoDataset.CreateDefaultRaster
 
-            pGDBWorkspace = LULSfunctions.openAccessWorkspace(m_wsnOutGDB)
+            pGDBWorkspace = mSwatUtil.openAccessWorkspace(m_wsnOutGDB)
             Dim pFeatWorkspace As IFeatureWorkspace
             pFeatWorkspace = pGDBWorkspace
             Dim pFeatureClass As IFeatureClass
@@ -646,7 +646,7 @@ Public Class frmChoose0
 
             pRasterBandCol = pRaster
             pFileLocation = "This file is used for storing the primary Land Use / Land Soil grid"
-            LULSfunctions.DeleteExistentFile(sTablesLocation, sLandName, "IRasterDataset", pFileLocation)
+            mSwatUtil.DeleteExistentFile(sTablesLocation, sLandName, "IRasterDataset", pFileLocation)
             pRasterDataset2 = pRasterBandCol.SaveAs(sLandName, pRasWrkspace, "GRID")
 
             Dim pRasLay As IRasterLayer = New RasterLayerClass
@@ -684,7 +684,7 @@ Public Class frmChoose0
 419:
 420:    pRasterDataset = pFWorkspace.OpenRasterDataset(sLandName)
         ' Runs on the saved grid before its band's attribute table is read below; keep that order.
-        LULSfunctions.BuildRasterTable(sTablesLocation & sLandName)
+        mSwatUtil.BuildRasterTable(sTablesLocation & sLandName)
 421:
 422:
 423:
@@ -701,7 +701,7 @@ Public Class frmChoose0
 434:
 435:    pArray = New ESRI.ArcGIS.esriSystem.ArrayClass
 436:    pArray.Add(pTable2)
-437:    arrayFields = LULSfunctions.CheckAndAddFieldsToArray(pArray)
+437:    arrayFields = mSwatUtil.CheckAndAddFieldsToArray(pArray)
 438:
 439:    pCount = CInt(arrayFields.Count) - 1
 440:
@@ -786,7 +786,7 @@ Public Class frmChoose0
 506:
 507:
 508:
-509:    LULSfunctions.JoinTables(pRasLayer, pTable, "ObjectID")
+509:    mSwatUtil.JoinTables(pRasLayer, pTable, "ObjectID")
 510:
 511:    pMxDoc.UpdateContents()
 512:
@@ -811,7 +811,7 @@ Public Class frmChoose0
             Dim pSoilsWorkspace As IWorkspace
             Dim pSoilsFeatureWorkspace As IFeatureWorkspace
 
-            pSoilsWorkspace = LULSfunctions.openAccessWorkspace(strSWATAppPath & "\Databases\SWAT_US_Soils.mdb")
+            pSoilsWorkspace = mSwatUtil.openAccessWorkspace(strSWATAppPath & "\Databases\SWAT_US_Soils.mdb")
             pSoilsFeatureWorkspace = pSoilsWorkspace
             pSWTable = pSoilsFeatureWorkspace.OpenTable("Stats_grd_lu")
 

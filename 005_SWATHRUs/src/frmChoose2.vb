@@ -10,7 +10,7 @@ Imports ESRI.ArcGIS.GeoAnalyst
 Imports ESRI.ArcGIS.DataSourcesRaster
 Imports ESRI.ArcGIS.DataSourcesFile
 Imports ESRI.ArcGIS.esriSystem
-Imports System.Data.OleDb
+Imports OleDb
 
 
 ''' <summary>

@@ -1,6 +1,6 @@
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.DataSourcesGDB
-Imports System.Data.OleDb
+Imports OleDb
 
 Public Class frmChoose3
 

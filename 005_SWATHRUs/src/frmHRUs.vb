@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports System.Data.Odbc
-Imports System.Data.OleDb
+Imports OleDb
 Imports ESRI.ArcGIS.ADF
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Geodatabase
@@ -1187,7 +1187,54 @@ GetOut:
         Next i
 
         ' creates the new FIO
-        Dim pTable1 As ITable = LULSfunctions.CreatePGDBTable(pFWS, strName, pFlds)
+        Dim pTable1 As ITable = mSwatUtil.CreatePGDBTable(pFWS, strName, pFlds)
     End Sub
+
+    ''' <summary>
+    ''' The upper limits of the three threshold sliders: 100 in percent (bPercent); in hectares,
+    ''' the area of the largest subbasin of the watershed feature class. MinMaxPercLU follows the
+    ''' land use limit.
+    ''' </summary>
+    Private Sub SetLuThresholds(ByVal bPercent As Boolean)
+        On Error GoTo L0
+        Dim lMax As Integer
+        Dim pFWS As IFeatureWorkspace
+        Dim pFeatureClass As IFeatureClass
+        Dim pCursor As IFeatureCursor
+        Dim pFeature As IFeature
+        Dim pArea As IArea
+
+        lMax = 100
+        If Not bPercent Then
+            lMax = 0
+            pFWS = openAccessWorkspace(m_wsnOutGDB)
+            pFeatureClass = pFWS.OpenFeatureClass("watershed")
+            pCursor = pFeatureClass.Search(Nothing, False)
+            pFeature = pCursor.NextFeature
+            Do While Not pFeature Is Nothing
+                pArea = pFeature.Shape
+                If pArea.Area / 10000 > lMax Then lMax = CInt(Math.Ceiling(pArea.Area / 10000))
+                pFeature = pCursor.NextFeature
+            Loop
+        End If
+        lblLuMax.Text = lMax
+        slLU.Maximum = lMax
+        lblSoilMax.Text = lMax
+        slLS.Maximum = lMax
+        lblSlpMax.Text = lMax
+        slSlp.Maximum = lMax
+        MinMaxPercLU = lMax
+        Exit Sub
+L0:
+        MsgBox(Err.Description)
+    End Sub
+
+    ''' <summary>
+    ''' "Create HRUs": the HRU definition itself is written with the HRU Definition step.
+    ''' </summary>
+    Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        MsgBox("Creating HRUs is not available yet.", MsgBoxStyle.Information, "ArcSWAT")
+    End Sub
+
 
 End Class

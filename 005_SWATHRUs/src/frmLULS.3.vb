@@ -328,9 +328,9 @@ Partial Friend Class frmLULS
                             ' taken as the code column name. A line without a comma makes InStr
                             ' return 0 and Left get a length of -1, which raises an error.
                             sLunameCurrent = Strings.Left(SLTextLine, InStr(SLTextLine, ",") - 1)
-                            sLunameCurrent = Strings.Replace(Trim(sLunameCurrent), """", "")
+                            sLunameCurrent = Strings.Replace(Strings.Trim(sLunameCurrent), """", "")
                             sThirdName = Mid(SLTextLine, InStr(SLTextLine, ",") + 1)
-                            sThirdName = Strings.Replace(Trim(sThirdName), """", "")
+                            sThirdName = Strings.Replace(Strings.Trim(sThirdName), """", "")
                             ' The code column must carry the same name as the grid's column 2
                             ' header, compared without case; otherwise this row stays unfilled and
                             ' no message is shown.
@@ -339,9 +339,9 @@ Partial Friend Class frmLULS
                                     SLTextLine = pStrm.ReadLine()
                                     If SLTextLine Is Nothing Then Exit Do
                                     fldName = (Strings.Left(SLTextLine, InStr(SLTextLine, ",") - 1))
-                                    fldName = Trim(fldName)
+                                    fldName = Strings.Trim(fldName)
                                     sThirdVal = Mid(SLTextLine, InStr(SLTextLine, ",") + 1)
-                                    sThirdVal = Trim(sThirdVal)
+                                    sThirdVal = Strings.Trim(sThirdVal)
                                     If fldName = fldValue Then
                                         Select Case UCase(sThirdName)
                                             ' For STMUID and S5ID the scan goes on after a match,
@@ -392,16 +392,16 @@ Partial Friend Class frmLULS
                             pStrm = New StreamReader(sSoilsTextName)
                             SLTextLine = pStrm.ReadLine()
                             sLunameCurrent = Strings.Left(SLTextLine, InStr(SLTextLine, ",") - 1)
-                            sLunameCurrent = Strings.Replace(Trim(sLunameCurrent), """", "")
+                            sLunameCurrent = Strings.Replace(Strings.Trim(sLunameCurrent), """", "")
 
                             ' Splits a three-column header at its first and last comma. For
                             ' Value,Stmuid,Seqn, InStr gives 6 and InStrRev 13, so Mid takes 13 -
                             ' 6 - 1 = 6 characters from position 7 ("Stmuid") and Right takes 17 -
                             ' 13 = 4 characters ("Seqn").
                             sThirdName = Mid(SLTextLine, InStr(SLTextLine, ",") + 1, InStrRev(SLTextLine, ",") - InStr(SLTextLine, ",") - 1)
-                            sThirdName = Strings.Replace(Trim(sThirdName), """", "")
+                            sThirdName = Strings.Replace(Strings.Trim(sThirdName), """", "")
                             sForthName = Strings.Right(SLTextLine, Len(SLTextLine) - InStrRev(SLTextLine, ","))
-                            sForthName = Strings.Replace(Trim(sForthName), """", "")
+                            sForthName = Strings.Replace(Strings.Trim(sForthName), """", "")
                             ' Both code column names must match the grid headers of columns 2 and
                             ' 3, ignoring case, or nothing is filled for this row.
                             If UCase(sThirdName) = UCase(frmLuSoils.FlexGridSoils.get_TextMatrix(0, 2)) And UCase(sForthName) = UCase(frmLuSoils.FlexGridSoils.get_TextMatrix(0, 3)) Then
@@ -409,11 +409,11 @@ Partial Friend Class frmLULS
                                     SLTextLine = pStrm.ReadLine()
                                     If SLTextLine Is Nothing Then Exit Do
                                     fldName = Strings.Left(SLTextLine, InStr(SLTextLine, ",") - 1)
-                                    fldName = Strings.Replace(Trim(fldName), """", "")
+                                    fldName = Strings.Replace(Strings.Trim(fldName), """", "")
                                     sThirdVal = Mid(SLTextLine, InStr(SLTextLine, ",") + 1, InStrRev(SLTextLine, ",") - InStr(SLTextLine, ",") - 1)
-                                    sThirdVal = Strings.Replace(Trim(sThirdVal), """", "")
+                                    sThirdVal = Strings.Replace(Strings.Trim(sThirdVal), """", "")
                                     sForthVal = Strings.Right(SLTextLine, Len(SLTextLine) - InStrRev(SLTextLine, ","))
-                                    sForthVal = Strings.Replace(Trim(sForthVal), """", "")
+                                    sForthVal = Strings.Replace(Strings.Trim(sForthVal), """", "")
                                     If fldName = fldValue Then
                                         ' The checks depend on the fourth column: with SEQN the
                                         ' third value may have at most 5 characters and the fourth

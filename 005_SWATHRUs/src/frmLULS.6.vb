@@ -1,5 +1,5 @@
 Imports System.IO
-Imports System.Data.OleDb
+Imports OleDb
 
 #Region "ESRI Libraries"
 Imports ESRI.ArcGIS
@@ -309,77 +309,77 @@ Partial Friend Class frmLULS
 
         pFields = New Fields
         pFieldsEdit = pFields
-        ' The count must match the Field_2 assignments below, at indexes 0 to 4. Row values use
+        ' The count must match the Field assignments below, at indexes 0 to 4. Row values use
         ' the same indexes, with OID at 0.
-        pFieldsEdit.FieldCount_2 = 5
+        pFieldsEdit.FieldCount = 5
 
         'OID field
         Dim fieldName As String = "OID"
         pField = New ESRI.ArcGIS.Geodatabase.Field
         pFieldEdit = pField
         With pFieldEdit
-            .Length_2 = 4
-            .Precision_2 = 0
-            .Scale_2 = 0
-            .AliasName_2 = fieldName
-            .Name_2 = fieldName
-            .Type_2 = esriFieldType.esriFieldTypeOID
+            .Length = 4
+            .Precision = 0
+            .Scale = 0
+            .AliasName = fieldName
+            .Name = fieldName
+            .Type = esriFieldType.esriFieldTypeOID
         End With
-        pFieldsEdit.Field_2(0) = pField
+        pFieldsEdit.Field(0) = pField
 
         'SlopeLo Field- Lower bound of the grid
         fieldName = "SlopeLo"
         pField = New Field
         pFieldEdit = pField
         With pFieldEdit
-            .Length_2 = 11
-            .Precision_2 = 11
-            .Scale_2 = 0
-            .AliasName_2 = fieldName
-            .Name_2 = fieldName
-            .Type_2 = esriFieldType.esriFieldTypeDouble
+            .Length = 11
+            .Precision = 11
+            .Scale = 0
+            .AliasName = fieldName
+            .Name = fieldName
+            .Type = esriFieldType.esriFieldTypeDouble
         End With
-        pFieldsEdit.Field_2(1) = pField
+        pFieldsEdit.Field(1) = pField
 
         'SlopeHi Field- Higher bound of the grid
         fieldName = "SlopeHi"
         pField = New ESRI.ArcGIS.Geodatabase.Field
         pFieldEdit = pField
         With pFieldEdit
-            .Length_2 = 11
-            .Precision_2 = 11
-            .Scale_2 = 0
-            .AliasName_2 = fieldName
-            .Name_2 = fieldName
-            .Type_2 = esriFieldType.esriFieldTypeDouble
+            .Length = 11
+            .Precision = 11
+            .Scale = 0
+            .AliasName = fieldName
+            .Name = fieldName
+            .Type = esriFieldType.esriFieldTypeDouble
         End With
-        pFieldsEdit.Field_2(2) = pField
+        pFieldsEdit.Field(2) = pField
 
         'SLOPECLASS Field
         fieldName = "SlopeClass"
         pField = New ESRI.ArcGIS.Geodatabase.Field
         pFieldEdit = pField
         With pFieldEdit
-            .Length_2 = 11
-            .Precision_2 = 11
-            .Scale_2 = 0
-            .AliasName_2 = fieldName
-            .Name_2 = fieldName
-            .Type_2 = esriFieldType.esriFieldTypeDouble
+            .Length = 11
+            .Precision = 11
+            .Scale = 0
+            .AliasName = fieldName
+            .Name = fieldName
+            .Type = esriFieldType.esriFieldTypeDouble
         End With
-        pFieldsEdit.Field_2(3) = pField
+        pFieldsEdit.Field(3) = pField
 
         'SlopeName Field
         fieldName = "SlopeName"
         pField = New ESRI.ArcGIS.Geodatabase.Field
         pFieldEdit = pField
         With pFieldEdit
-            .Length_2 = 12
-            .AliasName_2 = fieldName
-            .Name_2 = fieldName
-            .Type_2 = esriFieldType.esriFieldTypeString
+            .Length = 12
+            .AliasName = fieldName
+            .Name = fieldName
+            .Type = esriFieldType.esriFieldTypeString
         End With
-        pFieldsEdit.Field_2(4) = pField
+        pFieldsEdit.Field(4) = pField
 
         'Create the database table in the project geodatabase
         Dim m_pWsFactory As IWorkspaceFactory = New AccessWorkspaceFactory

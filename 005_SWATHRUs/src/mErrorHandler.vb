@@ -1,4 +1,9 @@
 Module mErrorHandler
+    ''' <summary>The level HandleError is given (as 002's ErrorHandling.LOG_LEVELS).</summary>
+    Public Enum glErrorLevel
+        ES_ERROR = 3
+    End Enum
+
     Public ErrNum As Integer
     Public ErrMsg As String
     Public mvarIsConnected As Boolean

@@ -1283,4 +1283,432 @@ Public Function ExportShapefile(ByVal pExpflayer As ESRI.ArcGIS.Carto.IFeatureLa
 End Function
 #End Region
 
+#Region "Land use and soils"
+
+''' <summary>
+''' The fields that every table of pArray holds (by name), taken from the first table, without
+''' its object ID and shape fields. Counter is set to the number of tables looked at.
+''' </summary>
+Public Function CheckAndAddFieldsToArray(ByVal pArray As IArray) As IArray
+    On Error GoTo ErrHandler
+
+    Dim pFieldsArray As IArray = New ESRI.ArcGIS.esriSystem.ArrayClass
+    Dim pTable As ITable
+    Dim pFields As IFields
+    Dim pField As IField
+    Dim i As Integer
+    Dim j As Integer
+
+    Counter = pArray.Count
+    If Counter = 0 Then
+        CheckAndAddFieldsToArray = pFieldsArray
+        Exit Function
+    End If
+
+    pTable = pArray.Element(0)
+    pFields = pTable.Fields
+    For i = 0 To pFields.FieldCount - 1
+        pField = pFields.Field(i)
+        If pField.Type <> esriFieldType.esriFieldTypeOID And pField.Type <> esriFieldType.esriFieldTypeGeometry Then
+            For j = 1 To Counter - 1
+                pTable = pArray.Element(j)
+                If pTable.FindField(pField.Name) < 0 Then Exit For
+            Next
+            If j = Counter Then pFieldsArray.Add(pField)
+        End If
+    Next
+
+    CheckAndAddFieldsToArray = pFieldsArray
+    Exit Function
+
+ErrHandler:
+    MsgBox(Err.Description, MsgBoxStyle.Information, "CheckAndAddFieldsToArray")
+    CheckAndAddFieldsToArray = New ESRI.ArcGIS.esriSystem.ArrayClass
+End Function
+
+''' <summary>
+''' Deletes the grid ("IRasterDataset") or shapefile ("IFeatureLayer") sName in the folder
+''' sLocation when it is there; sMessage tells what the file is for when it cannot be deleted.
+''' </summary>
+Public Sub DeleteExistentFile(ByVal sLocation As String, ByVal sName As String, ByVal sType As String, ByVal sMessage As String)
+    On Error GoTo ErrHandler
+
+    Dim pWSF As IWorkspaceFactory
+    Dim pDataset As IDataset = Nothing
+
+    Select Case sType
+        Case "IRasterDataset"
+            pWSF = New RasterWorkspaceFactory
+            Dim pRasterWS As IRasterWorkspace
+            pRasterWS = pWSF.OpenFromFile(sLocation, 0)
+            On Error Resume Next
+            pDataset = pRasterWS.OpenRasterDataset(sName)
+            On Error GoTo ErrHandler
+        Case "IFeatureLayer"
+            pWSF = New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory
+            Dim pFeatWS As IFeatureWorkspace
+            pFeatWS = pWSF.OpenFromFile(sLocation, 0)
+            On Error Resume Next
+            pDataset = pFeatWS.OpenFeatureClass(sName)
+            On Error GoTo ErrHandler
+    End Select
+
+    If Not pDataset Is Nothing Then pDataset.Delete()
+    Exit Sub
+
+ErrHandler:
+    MsgBox("The file " & sLocation & sName & " could not be deleted. " & sMessage, MsgBoxStyle.Information, "ArcSWAT")
+End Sub
+
+''' <summary>
+''' Builds the value attribute table of the grid at strRasterPath.
+''' </summary>
+Public Function BuildRasterTable(ByVal strRasterPath As String) As Boolean
+    Dim pGP As ESRI.ArcGIS.Geoprocessor.Geoprocessor = New ESRI.ArcGIS.Geoprocessor.Geoprocessor
+    Dim pBRT As ESRI.ArcGIS.DataManagementTools.BuildRasterAttributeTable = New ESRI.ArcGIS.DataManagementTools.BuildRasterAttributeTable
+    Try
+        pBRT.in_raster = strRasterPath
+        pGP.OverwriteOutput = True
+        pGP.Execute(pBRT, Nothing)
+        pGP = Nothing
+    Catch ex As Exception
+        MsgBox(ex.Message, MsgBoxStyle.Information, "ArcSWAT")
+        Return False
+    End Try
+    Return True
+End Function
+
+''' <summary>
+''' Joins pTable to the attribute table of the raster layer, sKey to sKey, through the shared
+''' pMemRelFact, pRelClass and pDispRC (cleared again when a new grid is opened).
+''' </summary>
+Public Sub JoinTables(ByVal pRasLayer As IRasterLayer, ByVal pTable As ITable, ByVal sKey As String)
+    On Error GoTo ErrHandler
+
+    Dim pDisplayTable As IDisplayTable
+
+    pDisplayTable = pRasLayer
+    pMemRelFact = New MemoryRelationshipClassFactory
+    pRelClass = pMemRelFact.Open("LayertoLay", pTable, sKey, pDisplayTable.DisplayTable, sKey, "forward", "backward", esriRelCardinality.esriRelCardinalityOneToOne)
+    pDispRC = pRasLayer
+    pDispRC.DisplayRelationshipClass(pRelClass, esriJoinType.esriLeftOuterJoin)
+    Exit Sub
+
+ErrHandler:
+    MsgBox(Err.Description, MsgBoxStyle.Information, "JoinTables")
+End Sub
+
+''' <summary>
+''' The folder of a dataset path (without the last separator); StrFileName gets the dataset name.
+''' </summary>
+Public Function strWorkspacePath(ByVal sPath As String) As String
+    Dim i As Integer
+    i = InStrRev(sPath, "\")
+    StrFileName = Mid(sPath, i + 1)
+    If i > 0 Then
+        strWorkspacePath = Left(sPath, i - 1)
+    Else
+        strWorkspacePath = ""
+    End If
+End Function
+
+''' <summary>
+''' False, with a message, when the extents of the grid and the watershed do not meet.
+''' </summary>
+Public Function bCheckOverlap(ByVal pRasterGeoDS As IGeoDataset, ByVal pWshdGeoDS As IGeoDataset) As Boolean
+    Dim pEnv1 As IEnvelope
+    Dim pEnv2 As IEnvelope
+
+    pEnv1 = pRasterGeoDS.Extent
+    pEnv2 = pWshdGeoDS.Extent
+    If pEnv1.XMin > pEnv2.XMax Or pEnv1.XMax < pEnv2.XMin Or pEnv1.YMin > pEnv2.YMax Or pEnv1.YMax < pEnv2.YMin Then
+        MsgBox("There is no overlap with the watershed grid", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "ArcSWAT")
+        bCheckOverlap = False
+    Else
+        bCheckOverlap = True
+    End If
+End Function
+
+''' <summary>
+''' sName, or sName with a number after it, so that no file or folder of that name is in sFolder
+''' (which ends with a separator).
+''' </summary>
+Public Function sGetUniqueName(ByVal sName As String, ByVal sFolder As String) As String
+    Dim i As Integer
+    Dim sTemp As String
+
+    sTemp = sName
+    i = 0
+    Do While Directory.Exists(sFolder) And (Directory.GetFiles(sFolder, sTemp & ".*").Length > 0 Or System.IO.File.Exists(sFolder & sTemp) Or Directory.Exists(sFolder & sTemp))
+        i = i + 1
+        sTemp = sName & i
+    Loop
+    sGetUniqueName = sTemp
+End Function
+
+''' <summary>
+''' The raster dataset sName of the personal geodatabase sMdb.
+''' </summary>
+Public Function OpenGDBRasterDataset(ByVal sMdb As String, ByVal sName As String) As IRasterDataset
+    On Error GoTo ErrHandler
+
+    Dim pRasterWS As IRasterWorkspaceEx
+    pRasterWS = openAccessWorkspace(sMdb)
+    OpenGDBRasterDataset = pRasterWS.OpenRasterDataset(sName)
+    Exit Function
+
+ErrHandler:
+    MsgBox(Err.Description, MsgBoxStyle.Information, "OpenGDBRasterDataset")
+    OpenGDBRasterDataset = Nothing
+End Function
+
+''' <summary>
+''' Gives the database of the connection cn a table sDestTable with the rows of the table
+''' sSourceTable of the database sSourceMdb (an existing one is replaced).
+''' </summary>
+Public Sub CreateLinkedAccessTable(ByVal cn As OleDb.OleDbConnection, ByVal sSourceMdb As String, ByVal sSourceTable As String, ByVal sDestTable As String)
+    Dim cmd As OleDb.OleDbCommand
+    Try
+        If cn.State <> ConnectionState.Open Then cn.Open()
+        Try
+            cmd = New OleDb.OleDbCommand("DROP TABLE " & sDestTable & ";", cn)
+            cmd.ExecuteNonQuery()
+        Catch ex As Exception
+        End Try
+        cmd = New OleDb.OleDbCommand("SELECT * INTO " & sDestTable & " FROM " & sSourceTable & " IN '" & sSourceMdb & "';", cn)
+        cmd.ExecuteNonQuery()
+    Catch ex As Exception
+        MsgBox(ex.Message, MsgBoxStyle.Information, "ArcSWAT")
+    End Try
+End Sub
+
+''' <summary>
+''' Deletes the table sTable of the database sMdb when it is there.
+''' </summary>
+Public Sub DeleteAccessTable(ByVal sTable As String, ByVal sMdb As String)
+    Dim pFWS As IFeatureWorkspace
+    Dim pDataset As IDataset = Nothing
+
+    pFWS = openAccessWorkspace(sMdb)
+    On Error Resume Next
+    pDataset = pFWS.OpenTable(sTable)
+    If Not pDataset Is Nothing Then pDataset.Delete()
+End Sub
+
+''' <summary>
+''' Draws the raster layer by unique value of its cells.
+''' </summary>
+Public Sub ChangeToUVRenderer(ByVal pRasLayer As IRasterLayer)
+    On Error GoTo ErrHandler
+
+    Dim pUVRenderer As IRasterUniqueValueRenderer
+    Dim pRasterRenderer As IRasterRenderer
+
+    pUVRenderer = New RasterUniqueValueRenderer
+    pRasterRenderer = pUVRenderer
+    pRasterRenderer.Raster = pRasLayer.Raster
+    pRasterRenderer.Update()
+    pRasLayer.Renderer = pRasterRenderer
+    Exit Sub
+
+ErrHandler:
+    MsgBox(Err.Description, MsgBoxStyle.Information, "ChangeToUVRenderer")
+End Sub
+
+''' <summary>
+''' Draws the map's raster layer sLayerName by the values of the field sField of its (joined)
+''' table: one class per value under the heading sHeading. sRasterName names the grid in messages.
+''' </summary>
+Public Sub ChangeRenderToUVRenderer(ByVal sRasterName As String, ByVal sField As String, ByVal sHeading As String, ByVal sLayerName As String)
+    On Error GoTo ErrHandler
+
+    Dim pMxDoc As IMxDocument
+    Dim pRasLayer As IRasterLayer = Nothing
+    Dim pUVRenderer As IRasterUniqueValueRenderer
+    Dim pRasterRenderer As IRasterRenderer
+    Dim pTable As ITable
+    Dim pCursor As ICursor
+    Dim pRow As IRow
+    Dim iField As Integer
+    Dim sValue As String
+    Dim lstValues As New List(Of String)
+    Dim i As Integer
+
+    pMxDoc = m_pApp.Document
+    For i = 0 To pMxDoc.FocusMap.LayerCount - 1
+        If pMxDoc.FocusMap.Layer(i).Name = sLayerName And TypeOf pMxDoc.FocusMap.Layer(i) Is IRasterLayer Then
+            pRasLayer = pMxDoc.FocusMap.Layer(i)
+        End If
+    Next
+    If pRasLayer Is Nothing Then
+        MsgBox("No layer " & sLayerName & " for " & sRasterName, MsgBoxStyle.Information, "ArcSWAT")
+        Exit Sub
+    End If
+
+    pTable = CType(pRasLayer, IDisplayTable).DisplayTable
+    iField = pTable.FindField(sField)
+    pUVRenderer = New RasterUniqueValueRenderer
+    pUVRenderer.Field = sField
+    pUVRenderer.HeadingCount = 1
+    pUVRenderer.Heading(0) = sHeading
+    If iField >= 0 Then
+        pCursor = pTable.Search(Nothing, False)
+        pRow = pCursor.NextRow
+        Do While Not pRow Is Nothing
+            sValue = CStr(pRow.Value(iField))
+            If Not lstValues.Contains(sValue) Then lstValues.Add(sValue)
+            pRow = pCursor.NextRow
+        Loop
+    End If
+    pUVRenderer.ClassCount(0) = lstValues.Count
+    For i = 0 To lstValues.Count - 1
+        pUVRenderer.AddValue(0, i, lstValues(i))
+        pUVRenderer.Label(0, i) = lstValues(i)
+    Next
+    pRasterRenderer = pUVRenderer
+    pRasterRenderer.Raster = pRasLayer.Raster
+    pRasterRenderer.Update()
+    pRasLayer.Renderer = pRasterRenderer
+    pMxDoc.UpdateContents()
+    Exit Sub
+
+ErrHandler:
+    MsgBox(Err.Description, MsgBoxStyle.Information, "ChangeRenderToUVRenderer")
+End Sub
+
+''' <summary>
+''' The two-digit state code of the abbreviation sAbbrev ("AL" gives "01"); with sAbbrev empty,
+''' the abbreviation of the code sCode ("01" gives "AL"). "" when neither is known.
+''' </summary>
+Public Function StateDictionary(ByVal sAbbrev As String, ByVal sCode As String) As String
+    Dim sStates() As String = {"AL01", "AK02", "AZ04", "AR05", "CA06", "CO08", "CT09", "DE10", "DC11", "FL12", "GA13", "HI15", _
+        "ID16", "IL17", "IN18", "IA19", "KS20", "KY21", "LA22", "ME23", "MD24", "MA25", "MI26", "MN27", "MS28", "MO29", _
+        "MT30", "NE31", "NV32", "NH33", "NJ34", "NM35", "NY36", "NC37", "ND38", "OH39", "OK40", "OR41", "PA42", "RI44", _
+        "SC45", "SD46", "TN47", "TX48", "UT49", "VT50", "VA51", "WA53", "WV54", "WI55", "WY56", "PR72"}
+    Dim i As Integer
+
+    StateDictionary = ""
+    For i = 0 To UBound(sStates)
+        If sAbbrev <> "" Then
+            If UCase(sAbbrev) = Left(sStates(i), 2) Then StateDictionary = Mid(sStates(i), 3, 2)
+        Else
+            If sCode = Mid(sStates(i), 3, 2) Then StateDictionary = Left(sStates(i), 2)
+        End If
+    Next
+End Function
+
+''' <summary>
+''' The feature class sFeatureClass (e.g. "polygon") of the coverage sCoverage in the folder
+''' strWorkspace.
+''' </summary>
+Public Function OpenCoverage(ByVal strWorkspace As String, ByVal sCoverage As String, ByVal sFeatureClass As String) As IFeatureClass
+    On Error GoTo ErrHandler
+
+    Dim pWSF As IWorkspaceFactory
+    Dim pFeatWS As IFeatureWorkspace
+
+    pWSF = New ESRI.ArcGIS.DataSourcesFile.ArcInfoWorkspaceFactory
+    pFeatWS = pWSF.OpenFromFile(strWorkspace, 0)
+    OpenCoverage = pFeatWS.OpenFeatureClass(sCoverage & ":" & sFeatureClass)
+    Exit Function
+
+ErrHandler:
+    MsgBox(Err.Description, MsgBoxStyle.Information, "OpenCoverage")
+    OpenCoverage = Nothing
+End Function
+
+''' <summary>
+''' The area of all polygons of pFeatureClass in hectares (map units times dblAreaFactor).
+''' </summary>
+Public Function dFeatureClassArea(ByVal pFeatureClass As IFeatureClass) As Double
+    Dim pCursor As IFeatureCursor
+    Dim pFeature As IFeature
+    Dim pArea As IArea
+    Dim dSum As Double
+
+    dSum = 0
+    pCursor = pFeatureClass.Search(Nothing, False)
+    pFeature = pCursor.NextFeature
+    Do While Not pFeature Is Nothing
+        pArea = pFeature.Shape
+        dSum = dSum + pArea.Area
+        pFeature = pCursor.NextFeature
+    Loop
+    dFeatureClassArea = dSum * dblAreaFactor / 10000
+End Function
+
+''' <summary>
+''' Meters per unit of a projected reference, radians per unit of a geographic one, 0 otherwise.
+''' </summary>
+Public Function unit_XYFactor(ByVal pGDS As IGeoDataset) As Double
+    Dim pSR As ISpatialReference
+    Dim pPCS As IProjectedCoordinateSystem
+    Dim pGCS As IGeographicCoordinateSystem
+    Dim dbFactor As Double
+
+    pSR = pGDS.SpatialReference
+    If TypeOf pSR Is IProjectedCoordinateSystem Then
+        pPCS = pSR
+        dbFactor = pPCS.CoordinateUnit.ConversionFactor
+    ElseIf TypeOf pSR Is IGeographicCoordinateSystem Then
+        pGCS = pSR
+        dbFactor = pGCS.CoordinateUnit.ConversionFactor
+    Else
+        dbFactor = 0
+    End If
+    unit_XYFactor = dbFactor
+End Function
+
+''' <summary>
+''' pTable sorted on sFieldName (only the rows of pQueryFilter when one is given).
+''' </summary>
+Public Function pSortedTable(ByVal pTable As ITable, ByVal sFieldName As String, ByVal bAscending As Boolean, ByVal bCaseSensitive As Boolean, Optional ByVal pQueryFilter As IQueryFilter = Nothing) As ITableSort
+    On Error GoTo ErrHandler
+
+    Dim pTableSort As ITableSort
+
+    pTableSort = New TableSortClass
+    With pTableSort
+        .Fields = sFieldName
+        .Ascending(sFieldName) = bAscending
+        .CaseSensitive(sFieldName) = bCaseSensitive
+        If Not pQueryFilter Is Nothing Then .QueryFilter = pQueryFilter
+        .Table = pTable
+    End With
+    pTableSort.Sort(Nothing)
+    pSortedTable = pTableSort
+    Exit Function
+
+ErrHandler:
+    MsgBox(Err.Description)
+End Function
+
+''' <summary>
+''' A new reclassification undoes the overlay and what follows it: MasterProgress NumLuClasses,
+''' DoneSoilLand, DoneWeather and DoneModelSetup go back to 0.
+''' </summary>
+Public Sub ResetMasterProgress_NewReclass()
+    Dim pFWS As IFeatureWorkspace
+    Dim pTable As ITable
+    Dim pCursor As ICursor
+    Dim pRow As IRow
+
+    pFWS = openAccessWorkspace(m_wsnOutGDB)
+    pTable = pFWS.OpenTable("MasterProgress")
+    pCursor = pTable.Search(Nothing, False)
+    pRow = pCursor.NextRow
+    pRow.Value(pTable.FindField("NumLuClasses")) = 0
+    pRow.Value(pTable.FindField("DoneSoilLand")) = 0
+    pRow.Value(pTable.FindField("DoneWeather")) = 0
+    pRow.Value(pTable.FindField("DoneModelSetup")) = 0
+    pRow.Store()
+    bFinishedOverlay = False
+    pCursor = Nothing
+    pRow = Nothing
+    pTable = Nothing
+    pFWS = Nothing
+End Sub
+
+#End Region
+
 End Module

@@ -5,7 +5,7 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.esriSystem
 
 Public Class ArcMapApplication
-    Implements IApplication
+    Implements IApplication, ESRI.ArcGIS.ArcMapUI.IMxApplication
 
     Public Form As MainForm
     Public ReadOnly Doc As ArcMapDocument
@@ -97,6 +97,11 @@ Public Class ArcMapApplication
             If Form IsNot Nothing Then Form.Text = value
         End Set
     End Property
+
+    ''' <summary>The focus map's screen display.</summary>
+    Public Function Display() As Object Implements ESRI.ArcGIS.ArcMapUI.IMxApplication.Display
+        Return Doc.Map.ScreenDisplay()
+    End Function
 
     Public ReadOnly Property Document() As IDocument Implements IApplication.Document
         Get

@@ -34,6 +34,13 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
             Return pName
         End Function
 
+        ''' <summary>A workspace's connection properties from its path (DATABASE).</summary>
+        Public Function ReadConnectionPropertiesFromFile(ByVal fileName As String) As IPropertySet Implements IWorkspaceFactory.ReadConnectionPropertiesFromFile
+            Dim pPropertySet As IPropertySet = New PropertySet
+            pPropertySet.SetProperty("DATABASE", fileName)
+            Return pPropertySet
+        End Function
+
         Public Function IsWorkspace(ByVal fileName As String) As Boolean Implements IWorkspaceFactory.IsWorkspace
             Dim sPath As String = AccessWorkspace.LocalPath(fileName)
             If Not File.Exists(sPath) Then Return False
@@ -284,6 +291,11 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
             Dim pDataset As RasterDataset = RasterStore.OpenFromMdb(m_Path, CStr(p1))
             If pDataset Is Nothing Then Throw New ArgumentException("The raster " & CStr(p1) & " was not found in " & m_Path)
             Return pDataset
+        End Function
+
+        ''' <summary>The names of the datasets of a type.</summary>
+        Public Function DatasetNames(ByVal datasetType As esriDatasetType) As IEnumDatasetName Implements IWorkspace.DatasetNames
+            Return New EnumDatasetName(CType(Me, IWorkspace).Datasets(datasetType))
         End Function
 
         Public ReadOnly Property PathName() As String Implements IWorkspace.PathName

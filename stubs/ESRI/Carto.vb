@@ -206,6 +206,16 @@ Namespace ESRI.ArcGIS.Carto
         Sub Update()
     End Interface
 
+    Public Interface IRasterUniqueValueRenderer
+        Property Field() As String
+        Property HeadingCount() As Integer
+        Property Heading(ByVal index As Integer) As String
+        Property ClassCount(ByVal heading As Integer) As Integer
+        Sub AddValue(ByVal heading As Integer, ByVal [class] As Integer, ByVal value As Object)
+        Property Label(ByVal heading As Integer, ByVal [class] As Integer) As String
+        Function Value(ByVal heading As Integer, ByVal [class] As Integer, ByVal index As Integer) As Object
+    End Interface
+
     Public Interface IRasterStretch
         Property StandardDeviationsParam() As Object
         Property StretchType() As Object

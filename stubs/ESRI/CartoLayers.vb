@@ -12,7 +12,35 @@ Namespace ESRI.ArcGIS.Carto
     ''' <summary>A layer of a feature class: its selection is a selection set of the class.</summary>
     Public Class FeatureLayer
         Implements ILayer, IFeatureLayer, IGeoFeatureLayer, IFeatureSelection, IDataLayer, IDataLayer2,
-            IFeatureLayerDefinition, IIdentify, IGeoDataset, IDataset, ITable
+            IFeatureLayerDefinition, IIdentify, IGeoDataset, IDataset, ITable, IDisplayTable, IDisplayRelationshipClass
+
+        Private m_RelClass As IRelationshipClass
+        Private m_JoinType As esriJoinType
+
+        ''' <summary>The table of the layer as it is shown (a join is kept as a setting).</summary>
+        Public ReadOnly Property DisplayTable() As ITable Implements IDisplayTable.DisplayTable
+            Get
+                Return Me
+            End Get
+        End Property
+
+        ''' <summary>Keeps the join (Nothing removes it).</summary>
+        Public Sub DisplayRelationshipClass(ByVal relClass As IRelationshipClass, ByVal joinType As esriJoinType) Implements IDisplayRelationshipClass.DisplayRelationshipClass
+            m_RelClass = relClass
+            m_JoinType = joinType
+        End Sub
+
+        Public ReadOnly Property RelationshipClass() As IRelationshipClass Implements IDisplayRelationshipClass.RelationshipClass
+            Get
+                Return m_RelClass
+            End Get
+        End Property
+
+        Public ReadOnly Property JoinType() As esriJoinType Implements IDisplayRelationshipClass.JoinType
+            Get
+                Return m_JoinType
+            End Get
+        End Property
 
         Private m_FeatureClass As Object
         Private m_Name As String = ""
@@ -200,6 +228,12 @@ Namespace ESRI.ArcGIS.Carto
 
         ' IGeoDataset
 
+        Public ReadOnly Property Extent() As IEnvelope Implements IGeoDataset.Extent
+            Get
+                Return LayerExtent.Of(Me)
+            End Get
+        End Property
+
         Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
             Get
                 Return CType(m_FeatureClass, IGeoDataset).SpatialReference
@@ -344,7 +378,35 @@ Namespace ESRI.ArcGIS.Carto
 
     ''' <summary>A layer of a raster (and of the dataset it was made from, when there is one).</summary>
     Public Class RasterLayer
-        Implements ILayer, IRasterLayer, IDataLayer, IDataLayer2, IIdentify, IGeoDataset, IDataset, ITable
+        Implements ILayer, IRasterLayer, IDataLayer, IDataLayer2, IIdentify, IGeoDataset, IDataset, ITable, IDisplayTable, IDisplayRelationshipClass
+
+        Private m_RelClass As IRelationshipClass
+        Private m_JoinType As esriJoinType
+
+        ''' <summary>The table of the layer as it is shown (a join is kept as a setting).</summary>
+        Public ReadOnly Property DisplayTable() As ITable Implements IDisplayTable.DisplayTable
+            Get
+                Return Me
+            End Get
+        End Property
+
+        ''' <summary>Keeps the join (Nothing removes it).</summary>
+        Public Sub DisplayRelationshipClass(ByVal relClass As IRelationshipClass, ByVal joinType As esriJoinType) Implements IDisplayRelationshipClass.DisplayRelationshipClass
+            m_RelClass = relClass
+            m_JoinType = joinType
+        End Sub
+
+        Public ReadOnly Property RelationshipClass() As IRelationshipClass Implements IDisplayRelationshipClass.RelationshipClass
+            Get
+                Return m_RelClass
+            End Get
+        End Property
+
+        Public ReadOnly Property JoinType() As esriJoinType Implements IDisplayRelationshipClass.JoinType
+            Get
+                Return m_JoinType
+            End Get
+        End Property
 
         Private m_Raster As Object
         Private m_Dataset As Object
@@ -454,6 +516,12 @@ Namespace ESRI.ArcGIS.Carto
             pArray.Add(New RasterIdentifyObj(If(Double.IsNaN(v), "NoData", v.ToString(Globalization.CultureInfo.InvariantCulture))))
             Return pArray
         End Function
+
+        Public ReadOnly Property Extent() As IEnvelope Implements IGeoDataset.Extent
+            Get
+                Return LayerExtent.Of(Me)
+            End Get
+        End Property
 
         Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
             Get

@@ -105,6 +105,81 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
     End Class
 
+    ''' <summary>Raster cells drawn by unique value: headings of classes, each class holding its
+    ''' values and a label (held as settings; nothing is drawn).</summary>
+    Public Class RasterUniqueValueRenderer
+        Implements IRasterUniqueValueRenderer, IRasterRenderer
+        Private ReadOnly m_Headings As New List(Of String)
+        Private ReadOnly m_Classes As New List(Of List(Of KeyValuePair(Of String, List(Of Object))))
+
+        Public Property Raster() As Object Implements IRasterRenderer.Raster
+        Public Property Field() As String = "Value" Implements IRasterUniqueValueRenderer.Field
+
+        Public Sub Update() Implements IRasterRenderer.Update
+        End Sub
+
+        Public Property HeadingCount() As Integer Implements IRasterUniqueValueRenderer.HeadingCount
+            Get
+                Return m_Headings.Count
+            End Get
+            Set(ByVal value As Integer)
+                While m_Headings.Count < value
+                    m_Headings.Add("")
+                    m_Classes.Add(New List(Of KeyValuePair(Of String, List(Of Object))))
+                End While
+                While m_Headings.Count > value
+                    m_Headings.RemoveAt(m_Headings.Count - 1)
+                    m_Classes.RemoveAt(m_Classes.Count - 1)
+                End While
+            End Set
+        End Property
+
+        Public Property Heading(ByVal index As Integer) As String Implements IRasterUniqueValueRenderer.Heading
+            Get
+                Return m_Headings(index)
+            End Get
+            Set(ByVal value As String)
+                m_Headings(index) = value
+            End Set
+        End Property
+
+        Public Property ClassCount(ByVal heading As Integer) As Integer Implements IRasterUniqueValueRenderer.ClassCount
+            Get
+                Return m_Classes(heading).Count
+            End Get
+            Set(ByVal value As Integer)
+                Dim classes As List(Of KeyValuePair(Of String, List(Of Object))) = m_Classes(heading)
+                While classes.Count < value
+                    classes.Add(New KeyValuePair(Of String, List(Of Object))("", New List(Of Object)))
+                End While
+                While classes.Count > value
+                    classes.RemoveAt(classes.Count - 1)
+                End While
+            End Set
+        End Property
+
+        Public Sub AddValue(ByVal heading As Integer, ByVal [class] As Integer, ByVal value As Object) Implements IRasterUniqueValueRenderer.AddValue
+            m_Classes(heading)([class]).Value.Add(value)
+        End Sub
+
+        Public Property Label(ByVal heading As Integer, ByVal [class] As Integer) As String Implements IRasterUniqueValueRenderer.Label
+            Get
+                Return m_Classes(heading)([class]).Key
+            End Get
+            Set(ByVal value As String)
+                m_Classes(heading)([class]) = New KeyValuePair(Of String, List(Of Object))(value, m_Classes(heading)([class]).Value)
+            End Set
+        End Property
+
+        Public Function Value(ByVal heading As Integer, ByVal [class] As Integer, ByVal index As Integer) As Object Implements IRasterUniqueValueRenderer.Value
+            Return m_Classes(heading)([class]).Value(index)
+        End Function
+    End Class
+
+    Public Class RasterUniqueValueRendererClass
+        Inherits RasterUniqueValueRenderer
+    End Class
+
     ''' <summary>How a selection by shape combines with the current one.</summary>
     Public Class SelectionEnvironment
         Implements ISelectionEnvironment

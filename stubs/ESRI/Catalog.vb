@@ -19,6 +19,8 @@ Namespace ESRI.ArcGIS.Catalog
         ReadOnly Property Name() As String
         ReadOnly Property BaseName() As String
         Function Parent() As Object
+        ReadOnly Property Category() As String
+        ReadOnly Property InternalObjectName() As IName
     End Interface
 
     Public Interface IEnumGxObject
@@ -54,7 +56,14 @@ Namespace ESRI.ArcGIS.Catalog
     ''' <summary>What a catalog dialog lets the user choose.</summary>
     Public Interface IGxObjectFilter
         ReadOnly Property Description() As String
+        ReadOnly Property Name() As String
         Function CanChooseObject(ByVal fullName As String) As Boolean
+    End Interface
+
+    ''' <summary>The filters of a catalog dialog that offers more than one.</summary>
+    Public Interface IGxObjectFilterCollection
+        Sub AddFilter(ByVal filter As IGxObjectFilter, ByVal defaultFilter As Boolean)
+        Sub RemoveAllFilters()
     End Interface
 
     ''' <summary>A catalog item named by its full path, in the Windows form the parts work with.</summary>
@@ -88,6 +97,47 @@ Namespace ESRI.ArcGIS.Catalog
             Dim i As Integer = m_FullName.LastIndexOf("\"c)
             If i < 0 Then Return Nothing
             Return New GxObject(m_FullName.Substring(0, i))
+        End Function
+
+        ''' <summary>The kind of item, as the catalog names it.</summary>
+        Public ReadOnly Property Category() As String Implements IGxObject.Category
+            Get
+                Dim sExt As String = IO.Path.GetExtension(m_FullName).ToLowerInvariant()
+                If sExt = ".shp" Then Return "Shapefile"
+                If sExt = ".dbf" Then Return "dBASE Table"
+                If sExt = ".txt" OrElse sExt = ".csv" Then Return "Text File"
+                If sExt = ".mdb" Then Return "Personal Geodatabase"
+                Dim pDataset As Object = GxDatasets.TryOpen(m_FullName)
+                Dim bInMdb As Boolean = IO.Path.GetDirectoryName(LocalPath(m_FullName)).EndsWith(".mdb", StringComparison.OrdinalIgnoreCase)
+                If TypeOf pDataset Is IRasterDataset Then Return If(bInMdb, "Personal Geodatabase Raster Dataset", "Raster Dataset")
+                If TypeOf pDataset Is IFeatureClass Then Return If(bInMdb, "Personal Geodatabase Feature Class", "Feature Class")
+                If TypeOf pDataset Is ITable Then Return If(bInMdb, "Personal Geodatabase Table", "Table")
+                Return "Folder"
+            End Get
+        End Property
+
+        ''' <summary>The name that opens the item's data.</summary>
+        Public ReadOnly Property InternalObjectName() As IName Implements IGxObject.InternalObjectName
+            Get
+                Return New GxObjectName(m_FullName)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The name of a catalog item: Open gives its dataset.</summary>
+    Public Class GxObjectName
+        Implements IName
+        Private ReadOnly m_FullName As String
+        Friend Sub New(ByVal fullName As String)
+            m_FullName = fullName
+        End Sub
+        Public ReadOnly Property NameString() As Object Implements IName.NameString
+            Get
+                Return m_FullName
+            End Get
+        End Property
+        Public Function Open() As Object Implements IName.Open
+            Return GxDatasets.Open(m_FullName)
         End Function
     End Class
 
@@ -153,6 +203,11 @@ Namespace ESRI.ArcGIS.Catalog
     Public MustInherit Class GxDatasetFilter
         Implements IGxObjectFilter
         Public MustOverride ReadOnly Property Description() As String Implements IGxObjectFilter.Description
+        Public Overridable ReadOnly Property Name() As String Implements IGxObjectFilter.Name
+            Get
+                Return Description
+            End Get
+        End Property
         Public MustOverride Function CanChooseObject(ByVal fullName As String) As Boolean Implements IGxObjectFilter.CanChooseObject
 
         ''' <summary>Whether the path names a feature class of the shape type (any type for esriGeometryAny).</summary>
@@ -177,6 +232,111 @@ Namespace ESRI.ArcGIS.Catalog
 
     Public Class GxFilterRasterDatasetsClass
         Inherits GxFilterRasterDatasets
+    End Class
+
+    ''' <summary>The catalog's names of the filters, as the dialog reports the one chosen.</summary>
+    Partial Public Class GxFilterRasterDatasets
+        Public Overrides ReadOnly Property Name() As String
+            Get
+                Return "Raster Datasets"
+            End Get
+        End Property
+    End Class
+
+    Partial Public Class GxFilterPolygonFeatureClasses
+        Public Overrides ReadOnly Property Name() As String
+            Get
+                Return "Polygon Feature Classes"
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>Tables: dBASE files, tables in a .mdb, text files.</summary>
+    Public Class GxFilterTables
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Tables"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Dim o As Object = GxDatasets.TryOpen(fullName)
+            Return TypeOf o Is ITable AndAlso Not TypeOf o Is IFeatureClass
+        End Function
+    End Class
+
+    Public Class GxFilterTablesClass
+        Inherits GxFilterTables
+    End Class
+
+    ''' <summary>Text files (.txt, .csv).</summary>
+    Public Class GxFilterTextFiles
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Text files"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Dim sExt As String = IO.Path.GetExtension(fullName).ToLowerInvariant()
+            Return (sExt = ".txt" OrElse sExt = ".csv") AndAlso IO.File.Exists(GxObject.LocalPath(fullName.Replace("/"c, "\"c)))
+        End Function
+    End Class
+
+    Public Class GxFilterTextFilesClass
+        Inherits GxFilterTextFiles
+    End Class
+
+    ''' <summary>Tables in a personal geodatabase.</summary>
+    Public Class GxFilterPGDBTables
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Personal Geodatabase tables"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Dim o As Object = GxDatasets.TryOpen(fullName)
+            Return fullName.Replace("/"c, "\"c).ToLowerInvariant().Contains(".mdb\") AndAlso TypeOf o Is ITable AndAlso Not TypeOf o Is IFeatureClass
+        End Function
+    End Class
+
+    Public Class GxFilterPGDBTablesClass
+        Inherits GxFilterPGDBTables
+    End Class
+
+    ''' <summary>Feature classes in a personal geodatabase.</summary>
+    Public Class GxFilterPGDBFeatureClasses
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Personal Geodatabase feature classes"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Return fullName.Replace("/"c, "\"c).ToLowerInvariant().Contains(".mdb\") AndAlso IsFeatureClass(fullName, esriGeometryType.esriGeometryAny)
+        End Function
+    End Class
+
+    Public Class GxFilterPGDBFeatureClassesClass
+        Inherits GxFilterPGDBFeatureClasses
+    End Class
+
+    ''' <summary>Coverages: there are none here, so none can be chosen.</summary>
+    Public Class GxFilterCoverages
+        Inherits GxDatasetFilter
+        Public Overrides ReadOnly Property Description() As String
+            Get
+                Return "Coverages"
+            End Get
+        End Property
+        Public Overrides Function CanChooseObject(ByVal fullName As String) As Boolean
+            Return False
+        End Function
+    End Class
+
+    Public Class GxFilterCoveragesClass
+        Inherits GxFilterCoverages
     End Class
 
     Public Class GxFilterShapefiles
@@ -257,6 +417,11 @@ Namespace ESRI.ArcGIS.Catalog
 
     Public Class GxFilterPersonalGeodatabases
         Implements IGxObjectFilter
+        Public ReadOnly Property Name() As String Implements IGxObjectFilter.Name
+            Get
+                Return Description
+            End Get
+        End Property
         Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
             Get
                 Return "Personal Geodatabases"
@@ -273,6 +438,11 @@ Namespace ESRI.ArcGIS.Catalog
 
     Public Class GxFilterContainersClass
         Implements IGxObjectFilter
+        Public ReadOnly Property Name() As String Implements IGxObjectFilter.Name
+            Get
+                Return Description
+            End Get
+        End Property
         Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
             Get
                 Return "Folders"
@@ -285,6 +455,11 @@ Namespace ESRI.ArcGIS.Catalog
 
     Public Class GxFilterLayers
         Implements IGxObjectFilter
+        Public ReadOnly Property Name() As String Implements IGxObjectFilter.Name
+            Get
+                Return Description
+            End Get
+        End Property
         Public ReadOnly Property Description() As String Implements IGxObjectFilter.Description
             Get
                 Return "Layer files"

@@ -15,10 +15,42 @@ Namespace ESRI.ArcGIS.CatalogUI
         Property ObjectFilter() As IGxObjectFilter
         Property StartingLocation() As Object
         Property Title() As String
+        Property ButtonCaption() As String
+        Property RememberLocation() As Boolean
     End Interface
 
     Public Class GxDialog
-        Implements IGxDialog
+        Implements IGxDialog, IGxObjectFilterCollection
+
+        Private ReadOnly m_Filters As New List(Of IGxObjectFilter)
+
+        Public Property ButtonCaption() As String Implements IGxDialog.ButtonCaption
+        Public Property RememberLocation() As Boolean Implements IGxDialog.RememberLocation
+
+        ''' <summary>Adds a filter; the default one becomes ObjectFilter.</summary>
+        Public Sub AddFilter(ByVal filter As IGxObjectFilter, ByVal defaultFilter As Boolean) Implements IGxObjectFilterCollection.AddFilter
+            m_Filters.Add(filter)
+            If defaultFilter OrElse ObjectFilter Is Nothing Then ObjectFilter = filter
+        End Sub
+
+        Public Sub RemoveAllFilters() Implements IGxObjectFilterCollection.RemoveAllFilters
+            m_Filters.Clear()
+            ObjectFilter = Nothing
+        End Sub
+
+        ''' <summary>With several filters, the one that accepts the path becomes ObjectFilter (the
+        ''' default first); False when none accepts it.</summary>
+        Private Function ChooseFilter(ByVal sPath As String) As Boolean
+            If m_Filters.Count = 0 Then Return ObjectFilter Is Nothing OrElse ObjectFilter.CanChooseObject(sPath)
+            If ObjectFilter IsNot Nothing AndAlso ObjectFilter.CanChooseObject(sPath) Then Return True
+            For Each pFilter As IGxObjectFilter In m_Filters
+                If pFilter.CanChooseObject(sPath) Then
+                    ObjectFilter = pFilter
+                    Return True
+                End If
+            Next
+            Return False
+        End Function
 
         Private m_Name As String
         Private m_FinalLocation As IGxObject
@@ -88,7 +120,7 @@ Namespace ESRI.ArcGIS.CatalogUI
                 frm.AcceptButton = btnOK
                 frm.CancelButton = btnCancel
                 AddHandler btnOK.Click, Sub()
-                                            If bSave OrElse ObjectFilter Is Nothing OrElse ObjectFilter.CanChooseObject(txt.Text) Then
+                                            If bSave OrElse ChooseFilter(txt.Text) Then
                                                 frm.DialogResult = DialogResult.OK
                                             Else
                                                 MessageBox.Show(frm, "Not found: " & txt.Text, frm.Text)

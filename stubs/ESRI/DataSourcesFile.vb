@@ -12,6 +12,13 @@ Namespace ESRI.ArcGIS.DataSourcesFile
     Public Class ArcInfoWorkspaceFactory
         Implements IWorkspaceFactory
 
+        ''' <summary>A workspace's connection properties from its path (DATABASE).</summary>
+        Public Function ReadConnectionPropertiesFromFile(ByVal fileName As String) As IPropertySet Implements IWorkspaceFactory.ReadConnectionPropertiesFromFile
+            Dim pPropertySet As IPropertySet = New PropertySet
+            pPropertySet.SetProperty("DATABASE", fileName)
+            Return pPropertySet
+        End Function
+
         Public Function IsWorkspace(ByVal fileName As String) As Boolean Implements IWorkspaceFactory.IsWorkspace
             Return False
         End Function
@@ -35,6 +42,13 @@ Namespace ESRI.ArcGIS.DataSourcesFile
         Implements IWorkspaceFactory
 
         ''' <summary>Any existing folder is a shapefile workspace.</summary>
+        ''' <summary>A workspace's connection properties from its path (DATABASE).</summary>
+        Public Function ReadConnectionPropertiesFromFile(ByVal fileName As String) As IPropertySet Implements IWorkspaceFactory.ReadConnectionPropertiesFromFile
+            Dim pPropertySet As IPropertySet = New PropertySet
+            pPropertySet.SetProperty("DATABASE", fileName)
+            Return pPropertySet
+        End Function
+
         Public Function IsWorkspace(ByVal fileName As String) As Boolean Implements IWorkspaceFactory.IsWorkspace
             Return Directory.Exists(DataSourcesGDB.AccessWorkspace.LocalPath(fileName))
         End Function

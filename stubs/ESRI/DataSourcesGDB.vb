@@ -29,6 +29,13 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
     Public Class FileGDBWorkspaceFactory
         Implements IWorkspaceFactory
 
+        ''' <summary>A workspace's connection properties from its path (DATABASE).</summary>
+        Public Function ReadConnectionPropertiesFromFile(ByVal fileName As String) As ESRI.ArcGIS.esriSystem.IPropertySet Implements IWorkspaceFactory.ReadConnectionPropertiesFromFile
+            Dim pPropertySet As ESRI.ArcGIS.esriSystem.IPropertySet = New ESRI.ArcGIS.esriSystem.PropertySet
+            pPropertySet.SetProperty("DATABASE", fileName)
+            Return pPropertySet
+        End Function
+
         Public Function IsWorkspace(ByVal fileName As String) As Boolean Implements IWorkspaceFactory.IsWorkspace
             Return False
         End Function

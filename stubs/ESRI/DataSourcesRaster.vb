@@ -18,11 +18,13 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
     Public Interface IRasterBandCollection
         Function Item(ByVal index As Integer) As IRasterBand
         ReadOnly Property Count() As Integer
+        Sub AppendBands(ByVal bands As Object)
         Function SaveAs(ByVal name As String, ByVal workspace As Object, ByVal format As String) As IDataset
     End Interface
 
     Public Interface IRasterProps
         ReadOnly Property Extent() As IEnvelope
+        ReadOnly Property IsInteger() As Boolean
         ReadOnly Property Height() As Integer
         ReadOnly Property MeanCellSize() As IPnt
         ReadOnly Property PixelType() As rstPixelType
@@ -119,6 +121,22 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             Return New RasterBand(Me)
         End Function
 
+        ''' <summary>Bands of other datasets, kept for a merge (RasterGeometryProc.Merge).</summary>
+        Friend ReadOnly AppendedBands As New List(Of Object)
+
+        Public Sub AppendBands(ByVal bands As Object) Implements IRasterBandCollection.AppendBands
+            AppendedBands.Add(bands)
+        End Sub
+
+        ''' <summary>Kept as a setting: cells are read at the nearest cell.</summary>
+        Public Property ResampleMethod() As rstResamplingTypes Implements IRaster.ResampleMethod
+
+        Private ReadOnly Property IGeoDataset_Extent() As IEnvelope Implements IGeoDataset.Extent
+            Get
+                Return CType(Me, IRasterProps).Extent
+            End Get
+        End Property
+
         Public ReadOnly Property Count() As Integer Implements IRasterBandCollection.Count
             Get
                 Return 1
@@ -136,6 +154,12 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
                 Dim pEnv As IEnvelope = New Envelope
                 pEnv.PutCoords(g.XLL, g.YLL, g.XMax, g.YMax)
                 Return pEnv
+            End Get
+        End Property
+
+        Public ReadOnly Property IsInteger() As Boolean Implements IRasterProps.IsInteger
+            Get
+                Return CType(Me, IRasterProps).PixelType <> rstPixelType.PT_FLOAT AndAlso CType(Me, IRasterProps).PixelType <> rstPixelType.PT_DOUBLE
             End Get
         End Property
 
@@ -385,6 +409,12 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             End Get
         End Property
 
+        Public ReadOnly Property IsInteger() As Boolean Implements IRasterProps.IsInteger
+            Get
+                Return CType(Me, IRasterProps).PixelType <> rstPixelType.PT_FLOAT AndAlso CType(Me, IRasterProps).PixelType <> rstPixelType.PT_DOUBLE
+            End Get
+        End Property
+
         Public ReadOnly Property Height() As Integer Implements IRasterProps.Height
             Get
                 Return Props.Height
@@ -603,6 +633,11 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             m_sPath = sPath.TrimEnd("\"c, "/"c)
         End Sub
 
+        ''' <summary>The names of the datasets of a type.</summary>
+        Public Function DatasetNames(ByVal datasetType As esriDatasetType) As IEnumDatasetName Implements IWorkspace.DatasetNames
+            Return New EnumDatasetName(CType(Me, IWorkspace).Datasets(datasetType))
+        End Function
+
         Public ReadOnly Property PathName() As String Implements IWorkspace.PathName
             Get
                 Return m_sPath & "\"
@@ -636,6 +671,13 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
     <System.Runtime.InteropServices.ProgId("esriDataSourcesRaster.RasterWorkspaceFactory")>
     Public Class RasterWorkspaceFactory
         Implements IWorkspaceFactory
+
+        ''' <summary>A workspace's connection properties from its path (DATABASE).</summary>
+        Public Function ReadConnectionPropertiesFromFile(ByVal fileName As String) As IPropertySet Implements IWorkspaceFactory.ReadConnectionPropertiesFromFile
+            Dim pPropertySet As IPropertySet = New PropertySet
+            pPropertySet.SetProperty("DATABASE", fileName)
+            Return pPropertySet
+        End Function
 
         Public Function IsWorkspace(ByVal fileName As String) As Boolean Implements IWorkspaceFactory.IsWorkspace
             Return Directory.Exists(RasterStore.LocalPath(fileName))

@@ -201,6 +201,22 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub AddIndex(ByVal index As IIndex) Implements IFeatureClass.AddIndex
         End Sub
 
+        ''' <summary>The envelope of all features.</summary>
+        Public ReadOnly Property GeoExtent() As IEnvelope Implements IGeoDataset.Extent
+            Get
+                Dim pLayer As New ESRI.ArcGIS.Carto.FeatureLayer
+                pLayer.FeatureClass = Me
+                Return ESRI.ArcGIS.Carto.LayerExtent.Of(pLayer)
+            End Get
+        End Property
+
+        ''' <summary>The alias of a feature class here is its name.</summary>
+        Public ReadOnly Property AliasName() As String Implements IFeatureClass.AliasName
+            Get
+                Return Name
+            End Get
+        End Property
+
         Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
             Get
                 Return SpatialRef
@@ -490,6 +506,13 @@ Namespace ESRI.ArcGIS.Geodatabase
             m_Workspace.RenameFeatureDataset(m_Name, name)
             m_Name = name
         End Sub
+        ''' <summary>A feature dataset keeps no extent of its own here.</summary>
+        Public ReadOnly Property GeoExtent() As IEnvelope Implements IGeoDataset.Extent
+            Get
+                Return Nothing
+            End Get
+        End Property
+
         Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
             Get
                 Return GeometryConvert.SpatialReferenceFromPrj(m_Prj)

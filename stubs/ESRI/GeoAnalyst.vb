@@ -44,6 +44,7 @@ Namespace ESRI.ArcGIS.GeoAnalyst
         Property VerifyType() As Object
         Sub RestoreToPreviousDefaultEnvironment()
         Sub SetAsNewDefaultEnvironment()
+        Sub Reset()
     End Interface
 
     Public Interface IFeatureClassDescriptor
@@ -176,6 +177,14 @@ Namespace ESRI.ArcGIS.GeoAnalyst
             s_Previous.Push(s_Default)
             s_Default = New RasterAnalysis
             s_Default.CopyFrom(Me)
+        End Sub
+
+        ''' <summary>Back to the settings of a new environment with no default set.</summary>
+        Public Sub Reset() Implements IRasterAnalysisEnvironment.Reset
+            CopyFrom(New RasterAnalysis(True))
+        End Sub
+
+        Private Sub New(ByVal bBlank As Boolean)
         End Sub
 
         Public Sub RestoreToPreviousDefaultEnvironment() Implements IRasterAnalysisEnvironment.RestoreToPreviousDefaultEnvironment

@@ -135,6 +135,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
 
     Public Interface IFeatureClass
+        ReadOnly Property AliasName() As String
         Sub AddField(ByVal field As IField)
         Function CreateFeature() As IFeature
         Function CreateFeatureBuffer() As IFeatureBuffer
@@ -227,6 +228,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IGeoDataset
         ReadOnly Property SpatialReference() As Object
+        ReadOnly Property Extent() As IEnvelope
     End Interface
 
     Public Interface IGeoDatasetSchemaEdit
@@ -323,6 +325,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IWorkspace
         Function Datasets(ByVal datasetType As esriDatasetType) As IEnumDataset
+        Function DatasetNames(ByVal datasetType As esriDatasetType) As IEnumDatasetName
         ReadOnly Property PathName() As String
         Function ConnectionProperties() As IPropertySet
     End Interface
@@ -346,6 +349,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
     Public Interface IWorkspaceFactory
         Function IsWorkspace(ByVal fileName As String) As Boolean
+        Function ReadConnectionPropertiesFromFile(ByVal fileName As String) As IPropertySet
         Function Open(ByVal connectionProperties As Object, ByVal hWnd As Integer) As IWorkspace
         Function OpenFromFile(ByVal fileName As String, ByVal hWnd As Integer) As IWorkspace
         Function Create(ByVal parentDirectory As String, ByVal name As String, ByVal connectionProperties As Object, ByVal hWnd As Integer) As IWorkspaceName

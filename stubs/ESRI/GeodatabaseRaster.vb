@@ -24,7 +24,15 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
 
     Public Interface IRaster
+        Property ResampleMethod() As rstResamplingTypes
     End Interface
+
+    Public Enum rstResamplingTypes
+        RSP_NearestNeighbor = 0
+        RSP_BilinearInterpolation = 1
+        RSP_CubicConvolution = 2
+        RSP_Majority = 3
+    End Enum
 
     Public Interface IRasterDataset
         ReadOnly Property CanCopy() As Boolean

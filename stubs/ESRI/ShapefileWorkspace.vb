@@ -452,6 +452,11 @@ Namespace ESRI.ArcGIS.DataSourcesFile
             Return FileBase(name, ".shp") IsNot Nothing
         End Function
 
+        ''' <summary>The names of the datasets of a type.</summary>
+        Public Function DatasetNames(ByVal datasetType As esriDatasetType) As IEnumDatasetName Implements IWorkspace.DatasetNames
+            Return New EnumDatasetName(CType(Me, IWorkspace).Datasets(datasetType))
+        End Function
+
         Public ReadOnly Property PathName() As String Implements IWorkspace.PathName
             Get
                 Return m_Path
