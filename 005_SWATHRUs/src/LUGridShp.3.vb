@@ -227,13 +227,13 @@ ErrHandler:
         End If
 
         Dim pRasterWSD As IRasterDataset
-        Dim pRasterWorkspaceEx As IRasterWorkspaceEx
+        Dim pRasterWorkspace As IRasterWorkspace
         Dim pWorkspaceFactory As IWorkspaceFactory
 
-        pWorkspaceFactory = New AccessWorkspaceFactory
-        pRasterWorkspaceEx = pWorkspaceFactory.OpenFromFile(m_wsnRasGDB & ".mdb", 0)
+        pWorkspaceFactory = New RasterWorkspaceFactory
+        pRasterWorkspace = pWorkspaceFactory.OpenFromFile(m_wsnGrid, 0)
 
-        pRasterWSD = pRasterWorkspaceEx.OpenRasterDataset(m_wsnWshdGrid)
+        pRasterWSD = pRasterWorkspace.OpenRasterDataset(m_wsnWshdGrid)
 
         Dim pRasterLayer As IRasterLayer
         pRasterLayer = New RasterLayer

@@ -68,8 +68,8 @@ Partial Friend Class frmLULS
         pRow = pCursor.NextRow
 
         sTemp = pRow.Value(pRow.Fields.FindField("RasterGDB"))
-        ' RasterGDB is stored relative to the project folder and without the .mdb extension, which
-        ' is appended when the raster is opened. SwatGDB is used exactly as stored.
+        ' RasterGDB is stored relative to the project folder and without the .mdb extension.
+        ' SwatGDB is used exactly as stored.
         m_wsnRasGDB = m_wsnProject & "\" & sTemp
         sTemp = pRow.Value(pRow.Fields.FindField("SwatGDB"))
 
@@ -88,7 +88,7 @@ Partial Friend Class frmLULS
         pFlexTable = Nothing
 
         'Load Min, Max, Mean and STDEV values
-        pRasterDataset = OpenGDBRasterDataset(m_wsnRasGDB & ".mdb", "Slope")
+        pRasterDataset = ws_opendataset(m_wsnGrid, "Slope")
         pRasterBandCol = pRasterDataset
         ' Statistics are read from the first band only.
         pRasBand = pRasterBandCol.Item(0)
@@ -442,8 +442,8 @@ Partial Friend Class frmLULS
         Dim pOutputDs As IRaster
 
         pRasterReclObj = New RasterReclassOp
-        pInRasDataset = OpenGDBRasterDataset(m_wsnRasGDB & ".mdb", "Slope")
-        pMaskRasDataset = OpenGDBRasterDataset(m_wsnRasGDB & ".mdb", "ClipDem")
+        pInRasDataset = ws_opendataset(m_wsnGrid, "Slope")
+        pMaskRasDataset = ws_opendataset(m_wsnGrid, "ClipDem")
 
         pRasterAnalEnv = pRasterReclObj
 

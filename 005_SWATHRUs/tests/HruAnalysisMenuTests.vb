@@ -4,7 +4,7 @@ Imports ESRI.ArcGIS.SystemUI
 Imports Mono.Data.Sqlite
 
 ''' <summary>The "HRU Analysis" menu as the start joins it, on a project made with New SWAT Project.</summary>
-Public Class HruAnalysisMenuTests
+Partial Public Class HruAnalysisMenuTests
     Implements IDisposable
 
     Private ReadOnly m_Dir As String = Path.Combine(Path.GetTempPath(), "hrutest_" & Guid.NewGuid().ToString("N"))

@@ -19,3 +19,17 @@ INSERT INTO TSType (OBJECTID, TSTypeID, Variable, IsRegular, DataType, Interval,
     (4, 4, 'Daily Solar Radiation', -1, 'Cumulative', '1 Day', 'Recorded'),
     (5, 5, 'Daily Relative Humidity', -1, 'Average', '1 Day', 'Recorded'),
     (6, 6, 'Daily Average Wind Speed', -1, 'Average', '1 Day', 'Recorded');
+
+-- USGS land use/land cover codes with the SWAT land use each stands for (005's land use lookup,
+-- "LULC USGS Table": the code in column 1, the land use in column 2).
+CREATE TABLE usgs (
+    OBJECTID INTEGER PRIMARY KEY,
+    LUCODE INTEGER,
+    LANDUSE TEXT(4) COLLATE NOCASE
+);
+INSERT INTO usgs (OBJECTID, LUCODE, LANDUSE) VALUES
+    (1, 11, 'URBN'),
+    (2, 21, 'AGRL'),
+    (3, 22, 'PAST'),
+    (4, 41, 'FRST'),
+    (5, 52, 'WATR');

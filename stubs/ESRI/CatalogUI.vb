@@ -72,8 +72,8 @@ Namespace ESRI.ArcGIS.CatalogUI
             End Get
         End Property
 
-        ''' <summary>Asks for a path; True when the user chose one the filter accepts. A cancelled
-        ''' dialog gives an empty selection.</summary>
+        ''' <summary>Asks for a path; True when the user chose one the filter accepts (its folder
+        ''' becomes FinalLocation). A cancelled dialog gives an empty selection.</summary>
         Public Function DoModalOpen(ByVal parentWindow As Integer, ByRef selection As IEnumGxObject) As Boolean Implements IGxDialog.DoModalOpen
             Dim sPath As String = Ask(False)
             If sPath Is Nothing Then
@@ -81,6 +81,7 @@ Namespace ESRI.ArcGIS.CatalogUI
                 Return False
             End If
             Dim pEnum As New EnumGxObject
+            m_FinalLocation = CType(New GxObject(sPath).Parent(), IGxObject)
             If TypeOf ObjectFilter Is GxDatasetFilter Then
                 pEnum.Add(New GxDataset(sPath))
             Else

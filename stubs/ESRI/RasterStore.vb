@@ -420,8 +420,9 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
         Private s_TempMdb As String
         Private s_TableCount As Integer
 
-        ''' <summary>A new table in this process's scratch geodatabase (for attribute and statistics tables), from column definitions and rows.</summary>
-        Friend Function ScratchTable(ByVal sPrefix As String, ByVal sColumns As String, ByVal rows As List(Of Object())) As ITable
+        ''' <summary>A new table in this process's scratch geodatabase (for attribute and statistics tables), from column definitions and rows;
+        ''' the rows' object IDs count up from iFirstOID.</summary>
+        Friend Function ScratchTable(ByVal sPrefix As String, ByVal sColumns As String, ByVal rows As List(Of Object()), Optional ByVal iFirstOID As Integer = 1) As ITable
             If s_TempMdb Is Nothing Then
                 s_TempMdb = Path.Combine(Path.GetTempPath(), "RasterTables" & Process.GetCurrentProcess().Id & ".mdb")
                 If File.Exists(s_TempMdb) Then File.Delete(s_TempMdb)
@@ -434,17 +435,19 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
                     Using cmd As New SqliteCommand("CREATE TABLE [" & sTable & "] (OBJECTID INTEGER PRIMARY KEY AUTOINCREMENT, " & sColumns & ")", cn, tr)
                         cmd.ExecuteNonQuery()
                     End Using
+                    Dim iOID As Integer = iFirstOID
                     For Each r As Object() In rows
                         Dim sParams As New List(Of String)
                         For k As Integer = 0 To r.Length - 1
                             sParams.Add("@p" & k)
                         Next
-                        Using cmd As New SqliteCommand("INSERT INTO [" & sTable & "] VALUES (NULL, " & String.Join(", ", sParams) & ")", cn, tr)
+                        Using cmd As New SqliteCommand("INSERT INTO [" & sTable & "] VALUES (" & iOID & ", " & String.Join(", ", sParams) & ")", cn, tr)
                             For k As Integer = 0 To r.Length - 1
                                 cmd.Parameters.AddWithValue("@p" & k, r(k))
                             Next
                             cmd.ExecuteNonQuery()
                         End Using
+                        iOID += 1
                     Next
                     tr.Commit()
                 End Using
@@ -453,7 +456,8 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             Return pFWS.OpenTable(sTable)
         End Function
 
-        ''' <summary>The value attribute table of an integer grid: one row per value (ascending) with its cell count.</summary>
+        ''' <summary>The value attribute table of an integer grid: one row per value (ascending) with its cell count;
+        ''' as in a grid's table, the object IDs start at 0.</summary>
         Public Function AttributeTableOf(ByVal g As GridData) As ITable
             Dim counts As New SortedDictionary(Of Long, Long)
             For Each v As Double In g.Values
@@ -467,7 +471,7 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             For Each kv As KeyValuePair(Of Long, Long) In counts
                 rows.Add(New Object() {kv.Key, kv.Value})
             Next
-            Return ScratchTable("VAT", "Value INTEGER, Count INTEGER", rows)
+            Return ScratchTable("VAT", "Value INTEGER, Count INTEGER", rows, 0)
         End Function
 
         ''' <summary>The values among the given ones that satisfy an SQL where clause on field sField (e.g. "Value >= 100").</summary>
