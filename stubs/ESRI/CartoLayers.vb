@@ -9,10 +9,10 @@ Imports ESRI.ArcGIS.DataSourcesRaster
 
 Namespace ESRI.ArcGIS.Carto
 
-    ''' <summary>A layer of a feature class: its selection is a selection set of the class.</summary>
-    Public Class FeatureLayer
-        Implements ILayer, IFeatureLayer, IGeoFeatureLayer, IFeatureSelection, IDataLayer, IDataLayer2,
-            IFeatureLayerDefinition, IIdentify, IGeoDataset, IDataset, ITable, IDisplayTable, IDisplayRelationshipClass
+    ''' <summary>What feature and raster layers share: their display table (the layer's own table,
+    ''' which the layer implements as ITable) and the join kept on it.</summary>
+    Public MustInherit Class JoinableLayer
+        Implements IDisplayTable, IDisplayRelationshipClass
 
         Private m_RelClass As IRelationshipClass
         Private m_JoinType As esriJoinType
@@ -20,7 +20,7 @@ Namespace ESRI.ArcGIS.Carto
         ''' <summary>The table of the layer as it is shown (a join is kept as a setting).</summary>
         Public ReadOnly Property DisplayTable() As ITable Implements IDisplayTable.DisplayTable
             Get
-                Return Me
+                Return CType(Me, ITable)
             End Get
         End Property
 
@@ -41,6 +41,14 @@ Namespace ESRI.ArcGIS.Carto
                 Return m_JoinType
             End Get
         End Property
+    End Class
+
+    ''' <summary>A layer of a feature class: its selection is a selection set of the class.</summary>
+    Public Class FeatureLayer
+        Inherits JoinableLayer
+        Implements ILayer, IFeatureLayer, IGeoFeatureLayer, IFeatureSelection, IDataLayer, IDataLayer2,
+            IFeatureLayerDefinition, IIdentify, IGeoDataset, IDataset, ITable
+
 
         Private m_FeatureClass As Object
         Private m_Name As String = ""
@@ -378,35 +386,9 @@ Namespace ESRI.ArcGIS.Carto
 
     ''' <summary>A layer of a raster (and of the dataset it was made from, when there is one).</summary>
     Public Class RasterLayer
-        Implements ILayer, IRasterLayer, IDataLayer, IDataLayer2, IIdentify, IGeoDataset, IDataset, ITable, IDisplayTable, IDisplayRelationshipClass
+        Inherits JoinableLayer
+        Implements ILayer, IRasterLayer, IDataLayer, IDataLayer2, IIdentify, IGeoDataset, IDataset, ITable
 
-        Private m_RelClass As IRelationshipClass
-        Private m_JoinType As esriJoinType
-
-        ''' <summary>The table of the layer as it is shown (a join is kept as a setting).</summary>
-        Public ReadOnly Property DisplayTable() As ITable Implements IDisplayTable.DisplayTable
-            Get
-                Return Me
-            End Get
-        End Property
-
-        ''' <summary>Keeps the join (Nothing removes it).</summary>
-        Public Sub DisplayRelationshipClass(ByVal relClass As IRelationshipClass, ByVal joinType As esriJoinType) Implements IDisplayRelationshipClass.DisplayRelationshipClass
-            m_RelClass = relClass
-            m_JoinType = joinType
-        End Sub
-
-        Public ReadOnly Property RelationshipClass() As IRelationshipClass Implements IDisplayRelationshipClass.RelationshipClass
-            Get
-                Return m_RelClass
-            End Get
-        End Property
-
-        Public ReadOnly Property JoinType() As esriJoinType Implements IDisplayRelationshipClass.JoinType
-            Get
-                Return m_JoinType
-            End Get
-        End Property
 
         Private m_Raster As Object
         Private m_Dataset As Object

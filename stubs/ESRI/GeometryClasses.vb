@@ -312,17 +312,13 @@ Namespace ESRI.ArcGIS.Geometry
         End Sub
     End Module
 
-    Public Class Multipoint
+    ''' <summary>A geometry made of one list of vertices (a multipoint, a path or a ring): its point
+    ''' collection and its move.</summary>
+    Public MustInherit Class VertexGeometry
         Inherits GeometryBase
-        Implements IMultipoint, IPointCollection
+        Implements IPointCollection
 
         Friend ReadOnly Vertices As New List(Of Vertex)
-
-        Public Overrides ReadOnly Property GeometryType() As esriGeometryType
-            Get
-                Return esriGeometryType.esriGeometryMultipoint
-            End Get
-        End Property
 
         Public Sub AddPoint(ByVal inPoint As IPoint, Optional ByVal before As Object = Nothing, Optional ByVal after As Object = Nothing) Implements IPointCollection.AddPoint
             Vertices.Add(Vertex.Of(inPoint))
@@ -350,6 +346,24 @@ Namespace ESRI.ArcGIS.Geometry
             End Get
         End Property
 
+        Friend Overrides Sub Shift(ByVal dx As Double, ByVal dy As Double)
+            For Each v As Vertex In Vertices
+                v.X += dx
+                v.Y += dy
+            Next
+        End Sub
+    End Class
+
+    Public Class Multipoint
+        Inherits VertexGeometry
+        Implements IMultipoint
+
+        Public Overrides ReadOnly Property GeometryType() As esriGeometryType
+            Get
+                Return esriGeometryType.esriGeometryMultipoint
+            End Get
+        End Property
+
         Friend Overrides Function ToNtsGeometry() As NG.Geometry
             Dim pts As New List(Of NG.Point)
             For Each v As Vertex In Vertices
@@ -362,13 +376,6 @@ Namespace ESRI.ArcGIS.Geometry
             Vertices.Clear()
             For Each c As NG.Coordinate In g.Coordinates
                 Vertices.Add(New Vertex(c.X, c.Y))
-            Next
-        End Sub
-
-        Friend Overrides Sub Shift(ByVal dx As Double, ByVal dy As Double)
-            For Each v As Vertex In Vertices
-                v.X += dx
-                v.Y += dy
             Next
         End Sub
     End Class
@@ -435,10 +442,8 @@ Namespace ESRI.ArcGIS.Geometry
 
     ''' <summary>A connected run of vertices: the part of a polyline (Path) or of a polygon (Ring).</summary>
     Public MustInherit Class CurvePart
-        Inherits GeometryBase
-        Implements IPath, IPointCollection, ISegmentCollection
-
-        Friend ReadOnly Vertices As New List(Of Vertex)
+        Inherits VertexGeometry
+        Implements IPath, ISegmentCollection
 
         Public ReadOnly Property FromPoint() As IPoint Implements ICurve.FromPoint
             Get
@@ -463,32 +468,6 @@ Namespace ESRI.ArcGIS.Geometry
             outPoint.SpatialReference = SpatialReference
         End Sub
 
-        Public Sub AddPoint(ByVal inPoint As IPoint, Optional ByVal before As Object = Nothing, Optional ByVal after As Object = Nothing) Implements IPointCollection.AddPoint
-            Vertices.Add(Vertex.Of(inPoint))
-        End Sub
-
-        Public Sub RemovePoints(ByVal index As Integer, ByVal count As Integer) Implements IPointCollection.RemovePoints
-            Vertices.RemoveRange(index, count)
-        End Sub
-
-        Public ReadOnly Property EnumVertices() As IEnumVertex Implements IPointCollection.EnumVertices
-            Get
-                Return New EnumVertex(New List(Of List(Of Vertex)) From {Vertices}, SpatialReference)
-            End Get
-        End Property
-
-        Public ReadOnly Property Point(ByVal index As Integer) As IPoint Implements IPointCollection.Point
-            Get
-                Return Vertices(index).ToPoint(SpatialReference)
-            End Get
-        End Property
-
-        Public ReadOnly Property PointCount() As Integer Implements IPointCollection.PointCount
-            Get
-                Return Vertices.Count
-            End Get
-        End Property
-
         ''' <summary>Adds a segment at the end: its start point when the part does not already end there, then its end point.</summary>
         Public Sub AddSegment(ByVal inSegment As ISegment, Optional ByVal before As Object = Nothing, Optional ByVal after As Object = Nothing) Implements ISegmentCollection.AddSegment
             Dim pFrom As IPoint = inSegment.FromPoint
@@ -505,13 +484,6 @@ Namespace ESRI.ArcGIS.Geometry
             If TypeOf g.GetGeometryN(0) Is NG.Polygon Then coords = DirectCast(g.GetGeometryN(0), NG.Polygon).ExteriorRing.Coordinates
             For Each c As NG.Coordinate In coords
                 Vertices.Add(New Vertex(c.X, c.Y))
-            Next
-        End Sub
-
-        Friend Overrides Sub Shift(ByVal dx As Double, ByVal dy As Double)
-            For Each v As Vertex In Vertices
-                v.X += dx
-                v.Y += dy
             Next
         End Sub
     End Class
