@@ -94,14 +94,58 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
         End Sub
     End Class
 
+    ''' <summary>The edit session of a workspace kept in a file or folder: it only records that it is
+    ''' open (a session belongs to the file, not to one open workspace); every write goes straight
+    ''' to the file.</summary>
+    Public MustInherit Class FileWorkspaceEdit
+        Implements IWorkspaceEdit
+
+        Private Shared ReadOnly s_Editing As New HashSet(Of String)
+
+        ''' <summary>The local path of the workspace's file or folder.</summary>
+        Protected MustOverride ReadOnly Property EditKey() As String
+
+        Public Sub StartEditing(ByVal withUndoRedo As Boolean) Implements IWorkspaceEdit.StartEditing
+            s_Editing.Add(EditKey)
+        End Sub
+        Public Sub StopEditing(ByVal saveEdits As Boolean) Implements IWorkspaceEdit.StopEditing
+            s_Editing.Remove(EditKey)
+        End Sub
+        Public Sub StartEditOperation() Implements IWorkspaceEdit.StartEditOperation
+        End Sub
+        Public Sub StopEditOperation() Implements IWorkspaceEdit.StopEditOperation
+        End Sub
+        Public Sub AbortEditOperation() Implements IWorkspaceEdit.AbortEditOperation
+        End Sub
+        Public Sub HasEdits(ByRef hasEdits As Boolean) Implements IWorkspaceEdit.HasEdits
+            hasEdits = False
+        End Sub
+        Public Sub HasRedos(ByRef hasRedos As Boolean) Implements IWorkspaceEdit.HasRedos
+            hasRedos = False
+        End Sub
+        Public Sub HasUndos(ByRef hasUndos As Boolean) Implements IWorkspaceEdit.HasUndos
+            hasUndos = False
+        End Sub
+        Public ReadOnly Property IsBeingEdited() As Boolean Implements IWorkspaceEdit.IsBeingEdited
+            Get
+                Return s_Editing.Contains(EditKey)
+            End Get
+        End Property
+    End Class
+
     ''' <summary>An open personal geodatabase.</summary>
     Public Class AccessWorkspace
-        Implements IWorkspace, IFeatureWorkspace, IWorkspace2, IDataset, IWorkspaceEdit, IRasterWorkspaceEx
+        Inherits FileWorkspaceEdit
+        Implements IWorkspace, IFeatureWorkspace, IWorkspace2, IDataset, IRasterWorkspaceEx
 
         Private ReadOnly m_Path As String
         Friend ReadOnly m_Store As MdbStore
-        ''' <summary>The geodatabases in an edit session (a session belongs to the file, not to one open workspace).</summary>
-        Private Shared ReadOnly s_Editing As New HashSet(Of String)
+
+        Protected Overrides ReadOnly Property EditKey() As String
+            Get
+                Return LocalPath(m_Path)
+            End Get
+        End Property
 
         ''' <summary>sPath is kept as the code gave it (PathName gives it back); files are reached through LocalPath.</summary>
         Friend Sub New(ByVal sPath As String)
@@ -349,34 +393,6 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
         Public Sub Rename(ByVal name As String) Implements IDataset.Rename
             Throw New NotSupportedException("A geodatabase is renamed as a file.")
         End Sub
-
-        ' An edit session only records that it is open: every write goes straight to the file.
-        Public Sub StartEditing(ByVal withUndoRedo As Boolean) Implements IWorkspaceEdit.StartEditing
-            s_Editing.Add(LocalPath(m_Path))
-        End Sub
-        Public Sub StopEditing(ByVal saveEdits As Boolean) Implements IWorkspaceEdit.StopEditing
-            s_Editing.Remove(LocalPath(m_Path))
-        End Sub
-        Public Sub StartEditOperation() Implements IWorkspaceEdit.StartEditOperation
-        End Sub
-        Public Sub StopEditOperation() Implements IWorkspaceEdit.StopEditOperation
-        End Sub
-        Public Sub AbortEditOperation() Implements IWorkspaceEdit.AbortEditOperation
-        End Sub
-        Public Sub HasEdits(ByRef hasEdits As Boolean) Implements IWorkspaceEdit.HasEdits
-            hasEdits = False
-        End Sub
-        Public Sub HasRedos(ByRef hasRedos As Boolean) Implements IWorkspaceEdit.HasRedos
-            hasRedos = False
-        End Sub
-        Public Sub HasUndos(ByRef hasUndos As Boolean) Implements IWorkspaceEdit.HasUndos
-            hasUndos = False
-        End Sub
-        Public ReadOnly Property IsBeingEdited() As Boolean Implements IWorkspaceEdit.IsBeingEdited
-            Get
-                Return s_Editing.Contains(LocalPath(m_Path))
-            End Get
-        End Property
     End Class
 
 End Namespace

@@ -350,15 +350,21 @@ Namespace ESRI.ArcGIS.DataSourcesFile
 
     ''' <summary>A folder of shapefiles and dBASE tables.</summary>
     Public Class ShapefileWorkspace
-        Implements IWorkspace, IFeatureWorkspace, IWorkspace2, IDataset, IWorkspaceEdit
+        Inherits DataSourcesGDB.FileWorkspaceEdit
+        Implements IWorkspace, IFeatureWorkspace, IWorkspace2, IDataset
 
         Private ReadOnly m_Path As String
-        Private Shared ReadOnly s_Editing As New HashSet(Of String)
 
         ''' <summary>sPath is kept as the code gave it (PathName gives it back).</summary>
         Friend Sub New(ByVal sPath As String)
             m_Path = sPath.TrimEnd("\"c, "/"c)
         End Sub
+
+        Protected Overrides ReadOnly Property EditKey() As String
+            Get
+                Return Folder
+            End Get
+        End Property
 
         Private ReadOnly Property Folder() As String
             Get
@@ -508,34 +514,6 @@ Namespace ESRI.ArcGIS.DataSourcesFile
         Public Sub Rename(ByVal name As String) Implements IDataset.Rename
             Throw New NotSupportedException("A shapefile workspace is renamed as a folder.")
         End Sub
-
-        ' An edit session only records that it is open: every write goes straight to the files.
-        Public Sub StartEditing(ByVal withUndoRedo As Boolean) Implements IWorkspaceEdit.StartEditing
-            s_Editing.Add(Folder)
-        End Sub
-        Public Sub StopEditing(ByVal saveEdits As Boolean) Implements IWorkspaceEdit.StopEditing
-            s_Editing.Remove(Folder)
-        End Sub
-        Public Sub StartEditOperation() Implements IWorkspaceEdit.StartEditOperation
-        End Sub
-        Public Sub StopEditOperation() Implements IWorkspaceEdit.StopEditOperation
-        End Sub
-        Public Sub AbortEditOperation() Implements IWorkspaceEdit.AbortEditOperation
-        End Sub
-        Public Sub HasEdits(ByRef hasEdits As Boolean) Implements IWorkspaceEdit.HasEdits
-            hasEdits = False
-        End Sub
-        Public Sub HasRedos(ByRef hasRedos As Boolean) Implements IWorkspaceEdit.HasRedos
-            hasRedos = False
-        End Sub
-        Public Sub HasUndos(ByRef hasUndos As Boolean) Implements IWorkspaceEdit.HasUndos
-            hasUndos = False
-        End Sub
-        Public ReadOnly Property IsBeingEdited() As Boolean Implements IWorkspaceEdit.IsBeingEdited
-            Get
-                Return s_Editing.Contains(Folder)
-            End Get
-        End Property
     End Class
 
 End Namespace
