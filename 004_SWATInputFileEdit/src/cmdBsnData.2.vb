@@ -8,9 +8,7 @@ Namespace SWAT_InputFileEdit
 ''' Toolbar command that opens the basin-wide input editor. The Guid must match the first ComClass
 ''' ID, since changing either registers a new COM class and existing toolbar placements lose it.
 ''' </summary>
-<Guid("30440172-FD29-4814-B3D9-66B2DCE26327"), _
- ClassInterface(ClassInterfaceType.None), _
- ProgId("SWAT_InputFileEdit.cmdBsnData"), _
+<ProgId("SWAT_InputFileEdit.cmdBsnData"), _
  ComClass("30440172-FD29-4814-B3D9-66B2DCE26327", "34139CFC-9AC4-41E7-9D62-8833A52E732D", "ADB44695-919B-4579-B45D-8722C193191B")> _
 Public Class cmdBsnData
     Implements ICommand

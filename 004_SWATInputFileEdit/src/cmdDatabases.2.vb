@@ -10,9 +10,7 @@ Namespace SWAT_InputFileEdit
 ''' Opens the database editor. Unlike most commands here, it is gated on the project database file
 ''' existing, not on model setup being done.
 ''' </summary>
-<Guid("AC5F7938-F810-447F-8CBE-1B469F792D75"), _
- ProgId("SWAT_InputFileEdit.cmdDatabases"), _
- ClassInterface(ClassInterfaceType.None), _
+<ProgId("SWAT_InputFileEdit.cmdDatabases"), _
  ComClass("AC5F7938-F810-447F-8CBE-1B469F792D75", "DC563C6E-308A-4E12-8742-857A013BCC40", "E173D49A-60E3-4657-9A8B-6591ADEC9092")> _
 Public Class cmdDatabases
 

@@ -8,9 +8,7 @@ Namespace SWAT_InputFileEdit
 ''' Opens the point source selection form set up for inlets. It shares frmSelPtSrc and its global
 ''' variable with cmdPointSource.
 ''' </summary>
-<Guid("4056FDD8-2E8F-49BD-AB38-93E530DE5C91")> _
 <ComClass("4056FDD8-2E8F-49BD-AB38-93E530DE5C91", "670FE32E-98BE-4E2A-BAF2-8A7A501C687F", "7B920A6C-BEB6-48FC-8B3A-6DA8BD03499A")> _
-<ClassInterface(ClassInterfaceType.None)> _
 <ProgId("SWAT_InputFileEdit.cmdInlet")> _
 Public Class cmdInlet
     Implements ICommand

@@ -7,9 +7,7 @@ Namespace SWAT_InputFileEdit
 ''' Opens the form that brings the second model into the project. Enabled only while the shared
 ''' setup flag is set.
 ''' </summary>
-<ClassInterface(ClassInterfaceType.None), _
- Guid("bd09bbd0-e0bc-40f8-a29b-0bf2c2b3d898"), _
- ProgId("SWAT_InputFileEdit.cmdIntegrateApex"), _
+<ProgId("SWAT_InputFileEdit.cmdIntegrateApex"), _
  ComClass("bd09bbd0-e0bc-40f8-a29b-0bf2c2b3d898", "1cd28a28-0b2d-4d93-91f7-634d504788af", "7c0b4868-1ddd-452b-9085-597cd6e95367")> _
 Public Class cmdIntegrateApex
     Implements ICommand

@@ -7,9 +7,7 @@ Namespace SWAT_InputFileEdit
 ''' Opens the land use update editor. The Guid must stay equal to the first ComClass ID.
 ''' </summary>
 <ProgId("SWAT_InputFileEdit.cmdLupData"), _
- ClassInterface(ClassInterfaceType.None), _
- ComClass("f0ba946c-c7f7-4247-abe5-efba0227740a", "5ab16eac-996e-4a0e-9485-7f22f04310f1", "6f42e1a8-69f7-472e-845b-5f79e63d4108"), _
- Guid("f0ba946c-c7f7-4247-abe5-efba0227740a")> _
+ ComClass("f0ba946c-c7f7-4247-abe5-efba0227740a", "5ab16eac-996e-4a0e-9485-7f22f04310f1", "6f42e1a8-69f7-472e-845b-5f79e63d4108")> _
 Public Class cmdLupData
     Implements ICommand
 

@@ -11,9 +11,7 @@ Namespace SWAT_InputFileEdit
 ''' Point source command. Its Enabled getter also refreshes the project globals the other editors
 ''' use: the app folder, the database paths, the text input/output folder and bSetup.
 ''' </summary>
-<Guid("1A96D358-E18D-44E7-829B-8B839E58B931"), _
- ClassInterface(ClassInterfaceType.None), _
- ProgId("SWAT_InputFileEdit.cmdPointSource"), _
+<ProgId("SWAT_InputFileEdit.cmdPointSource"), _
  ComClass("1A96D358-E18D-44E7-829B-8B839E58B931", "0FBC5DAD-69E8-492B-A988-E55F1D4C51B9", "680E45F7-5A93-45DE-BEF0-AE7F717C3823")> _
 Public Class cmdPointSource
     Implements ICommand
@@ -76,8 +74,6 @@ Public Class cmdPointSource
 
             fso = CreateObject("Scripting.FileSystemObject")
 
-            ' m_pApp is not set in this class. It relies on the OnCreate of cmdDatabases or
-            ' cmdSubbasinsData having run.
             m_wsnOutGDB = m_pApp.Caption
 
             If fso.FileExists(m_wsnOutGDB) = False Then
@@ -126,6 +122,10 @@ Public Class cmdPointSource
             m_wsnSwatGDB = SwatGDBName
 
             m_wsnTextInOut = m_wsnProject & "\Scenarios\Default\TxtInOut"
+
+            ' The text writers (007) read the paths of their own module.
+            SWAT_InputFileGen.Module1.m_wsnProject = m_wsnProject : SWAT_InputFileGen.Module1.m_wsnOutGDB = m_wsnOutGDB
+            SWAT_InputFileGen.Module1.m_wsnSwatGDB = m_wsnSwatGDB : SWAT_InputFileGen.Module1.m_wsnTextInOut = m_wsnTextInOut
 
             ' Only the value 1 counts as setup done.
             If pRow.Value(pRow.Fields.FindField("DoneModelSetup")) = 1 Then
@@ -193,6 +193,7 @@ Public Class cmdPointSource
     End Sub
 
     Public Sub OnCreate(ByVal hook As Object) Implements ICommand.OnCreate
+        m_pApp = hook
     End Sub
 
     Public ReadOnly Property Tooltip() As String Implements ICommand.Tooltip

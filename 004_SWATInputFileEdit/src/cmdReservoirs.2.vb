@@ -8,9 +8,7 @@ Namespace SWAT_InputFileEdit
 ''' Opens the reservoir selection form. Enabled only once the project's model setup is recorded as
 ''' done.
 ''' </summary>
-<Guid("BAEC1410-5DFA-4C85-BF02-9E83B8439BD5"), _
- ClassInterface(ClassInterfaceType.None), _
- ProgId("SWAT_InputFileEdit.cmdReservoirs"), _
+<ProgId("SWAT_InputFileEdit.cmdReservoirs"), _
  ComClass("BAEC1410-5DFA-4C85-BF02-9E83B8439BD5", "156511EA-6391-4397-9222-43416302B2FD", "CED12A97-4C98-416B-8D75-CAF66073BAEB")> _
 Public Class cmdReservoirs
     Implements ICommand

@@ -12,9 +12,7 @@ Namespace SWAT_InputFileEdit
 ''' Opens the subbasin input editor. This is one of two commands here that keep the application hook
 ''' others depend on.
 ''' </summary>
-<Guid("E0705A1A-A1D3-4322-989B-0DEA93F40EB6"), _
- ClassInterface(ClassInterfaceType.None), _
- ProgId("SWAT_InputFileEdit.cmdSubbasinsData"), _
+<ProgId("SWAT_InputFileEdit.cmdSubbasinsData"), _
  ComClass("E0705A1A-A1D3-4322-989B-0DEA93F40EB6", "F1C288DD-9010-4F95-9EC3-AEFCE542D799", "D4F710E7-03B7-4B4F-B5F0-7ED41F9ACA17")> _
 Public Class cmdSubbasinsData
     Implements ICommand

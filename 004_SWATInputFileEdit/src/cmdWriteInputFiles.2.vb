@@ -8,9 +8,7 @@ Namespace SWAT_InputFileEdit
 ''' Opens the form that rewrites the model's input files. Reg and Unreg sit inside the ICommand
 ''' region but are not ICommand members.
 ''' </summary>
-<ClassInterface(ClassInterfaceType.None), _
- Guid("69B2C972-FBCB-41D4-9EF2-49D5F5249838"), _
- ProgId("SWAT_InputFileEdit.cmdWriteInputFiles"), _
+<ProgId("SWAT_InputFileEdit.cmdWriteInputFiles"), _
  ComClass("69B2C972-FBCB-41D4-9EF2-49D5F5249838", "33E965C4-D225-4419-923D-F8ADFACF19D5", "A1551876-E640-4A3D-8E2C-069DDE1645B8")> _
 Public Class cmdWriteInputFiles
     Implements ICommand

@@ -8,9 +8,7 @@ Namespace SWAT_InputFileEdit
 ''' Opens the water quality input editor. The Guid must stay equal to the first ComClass ID, or
 ''' existing toolbar placements lose the command.
 ''' </summary>
-<Guid("931F1FDD-072F-402F-B76C-9767669F6142"), _
- ClassInterface(ClassInterfaceType.None), _
- ProgId("SWAT_InputFileEdit.cmdWwqData"), _
+<ProgId("SWAT_InputFileEdit.cmdWwqData"), _
  ComClass("931F1FDD-072F-402F-B76C-9767669F6142", "07FCD9EC-FE24-4447-9143-3E761CD251B9", "789C6CAE-FF47-453A-A5E9-60AFB1F5A37A")> _
 Public Class cmdWwqData
     Implements ICommand

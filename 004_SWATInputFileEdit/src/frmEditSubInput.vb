@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports OleDb
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.DataSourcesGDB
 Imports SWAT_InputFileGen.Module1

@@ -11,8 +11,8 @@ Public Class frmLookUpSCS
     ''' <summary>
     ''' These hold the most recent query, so tbSCS always matches what the grid shows.
     ''' </summary>
-    Public cmdSCSInput As System.Data.OleDb.OleDbCommand
-    Public adpSCSInput As System.Data.OleDb.OleDbDataAdapter
+    Public cmdSCSInput As OleDb.OleDbCommand
+    Public adpSCSInput As OleDb.OleDbDataAdapter
     Public dsSCSInput As System.Data.DataSet
     Public tbSCS As System.Data.DataTable
 
@@ -29,9 +29,9 @@ Public Class frmLookUpSCS
             ' The WHERE literal must match the stored CONDITION text exactly, trailing colon
             ' included, not the combo item text. Doubled quotes become one quote inside the VB
             ' string.
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT CROP, A, B, C, D FROM mgtscs WHERE CONDITION = ""Fallow:""", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT CROP, A, B, C, D FROM mgtscs WHERE CONDITION = ""Fallow:""", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
@@ -40,81 +40,81 @@ Public Class frmLookUpSCS
             ' columns.
             dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
         ElseIf cboCondition.SelectedItem = "Row Crop" Then
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT CROP, COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Row crop:"" ORDER BY CROP, COVER", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT CROP, COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Row crop:"" ORDER BY CROP, COVER", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
             tbSCS = dsSCSInput.Tables("mgtscs")
             dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
         ElseIf cboCondition.SelectedItem = "Small Grain" Then
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT CROP, COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Small Grain:"" ORDER BY CROP, COVER", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT CROP, COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Small Grain:"" ORDER BY CROP, COVER", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
             tbSCS = dsSCSInput.Tables("mgtscs")
             dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
         ElseIf cboCondition.SelectedItem = "Close-seeded" Then
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT CROP, COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""CLose-seeded:"" ORDER BY CONSUB, CROP, COVER", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT CROP, COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""CLose-seeded:"" ORDER BY CONSUB, CROP, COVER", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
             tbSCS = dsSCSInput.Tables("mgtscs")
             dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
         ElseIf cboCondition.SelectedItem = "Pasture or Range" Then
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT CROP, COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Pasture or Range:"" ORDER BY CROP, COVER", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT CROP, COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Pasture or Range:"" ORDER BY CROP, COVER", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
             tbSCS = dsSCSInput.Tables("mgtscs")
             dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
         ElseIf cboCondition.SelectedItem = "Meadow" Then
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Meadow:"" ORDER BY COVER", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Meadow:"" ORDER BY COVER", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
             tbSCS = dsSCSInput.Tables("mgtscs")
             dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
         ElseIf cboCondition.SelectedItem = "Woods" Then
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Woods:"" ORDER BY COVER", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT COVER, A, B, C, D FROM mgtscs WHERE CONDITION = ""Woods:"" ORDER BY COVER", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
             tbSCS = dsSCSInput.Tables("mgtscs")
             dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
         ElseIf cboCondition.SelectedItem = "Farmsteads" Then
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT A, B, C, D FROM mgtscs WHERE CONDITION = ""Farmsteads:""", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT A, B, C, D FROM mgtscs WHERE CONDITION = ""Farmsteads:""", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
             tbSCS = dsSCSInput.Tables("mgtscs")
             dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
         ElseIf cboCondition.SelectedItem = "Roads (dirt)" Then
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT  A, B, C, D FROM mgtscs WHERE CONDITION = ""Roads(dirt)""", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT  A, B, C, D FROM mgtscs WHERE CONDITION = ""Roads(dirt)""", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
             tbSCS = dsSCSInput.Tables("mgtscs")
             dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
         ElseIf cboCondition.SelectedItem = "Roads (hard surface)" Then
-            cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT  A, B, C, D FROM mgtscs WHERE CONDITION = ""Roads(hard surface)""", cnSwatInput)
+            cmdSCSInput = New OleDb.OleDbCommand("SELECT  A, B, C, D FROM mgtscs WHERE CONDITION = ""Roads(hard surface)""", cnSwatInput)
             cmdSCSInput.CommandTimeout = 30
-            adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+            adpSCSInput = New OleDb.OleDbDataAdapter
             adpSCSInput.SelectCommand = cmdSCSInput
             dsSCSInput = New System.Data.DataSet
             adpSCSInput.Fill(dsSCSInput, "mgtscs")
@@ -127,9 +127,9 @@ Public Class frmLookUpSCS
         ' The Fallow table is loaded here so the grid and tbSCS are filled before the user picks
         ' anything. OK reads tbSCS and the current grid cell.
         cboCondition.Text = "Fallow"
-        cmdSCSInput = New System.Data.OleDb.OleDbCommand("SELECT CROP, A, B, C, D FROM mgtscs WHERE CONDITION = ""Fallow:""", cnSwatInput)
+        cmdSCSInput = New OleDb.OleDbCommand("SELECT CROP, A, B, C, D FROM mgtscs WHERE CONDITION = ""Fallow:""", cnSwatInput)
         cmdSCSInput.CommandTimeout = 30
-        adpSCSInput = New System.Data.OleDb.OleDbDataAdapter
+        adpSCSInput = New OleDb.OleDbDataAdapter
         adpSCSInput.SelectCommand = cmdSCSInput
         dsSCSInput = New System.Data.DataSet
         adpSCSInput.Fill(dsSCSInput, "mgtscs")
@@ -172,7 +172,7 @@ Public Class frmLookUpSCS
             frmUrbanEditForm.txtCN2D.Text = Format(dgSCS.Item(rowcur, colCND), "###")
         End If
 
-        System.Windows.Forms.Form.ActiveForm.Close()
+        Me.Close()
     End Sub
 
 End Class

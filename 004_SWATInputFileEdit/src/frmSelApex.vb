@@ -1,4 +1,4 @@
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Windows.Forms.MessageBox
 Imports System.Math
 Imports SWAT_InputFileGen.Module1

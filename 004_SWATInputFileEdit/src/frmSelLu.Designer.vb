@@ -1,4 +1,5 @@
 Namespace SWAT_InputFileEdit
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmSelLu
     Inherits System.Windows.Forms.Form
 

@@ -1,5 +1,5 @@
 Imports System.Data
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Math
 Imports SWAT_InputFileGen.Module1
 

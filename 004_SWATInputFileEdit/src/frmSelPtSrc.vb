@@ -1,4 +1,4 @@
-Imports System.Data.OleDb 'Provides classes for accessing a database from a managed environment
+Imports OleDb 'Provides classes for accessing a database from a managed environment
 Imports System.Math 'Provides constants and static methods for trigonometric, logarithmic, and other common mathematical functions
 Imports System.Collections.Generic 'Defines interfaces and classes that define strongly typed generic collections
 Imports SWAT_InputFileGen.Module1

@@ -1,5 +1,5 @@
 Imports SWAT_InputFileGen.Module1
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Drawing.Drawing2D
 
 Namespace SWAT_InputFileEdit

@@ -13,8 +13,6 @@ Namespace SWAT_InputFileEdit
 ''' again.
 ''' </summary>
 <ComClass("7093185D-53F8-4C4A-9351-E27015D0FEF7", "7BF82207-93BA-433C-81D4-EAB8D35E28EE", "D51427C4-F410-4B5A-8240-567392F2AC82"), _
-  Guid("7093185D-53F8-4C4A-9351-E27015D0FEF7"), _
-  ClassInterface(ClassInterfaceType.None), _
   ProgId("SWAT_InputFileEdit.mnuEditInputTables")> _
 Public Class mnuEditInputTables
     Implements ESRI.ArcGIS.SystemUI.IMenuDef

@@ -12,8 +12,6 @@ Namespace SWAT_InputFileEdit
 ''' submenu.
 ''' </summary>
 <ComClass("923E2F5B-8A47-43E4-8D03-490A401B6C67", "29962715-AC04-4FF8-A6F7-0A0EAD4AB5B5", "03DF72DD-D880-4EBD-A8B5-4A4D57D09700"), _
-  Guid("923E2F5B-8A47-43E4-8D03-490A401B6C67"), _
-  ClassInterface(ClassInterfaceType.None), _
   ProgId("SWAT_InputFileEdit.mnuEditWsData")> _
 Public Class mnuEditWsData
     Implements ESRI.ArcGIS.SystemUI.IMenuDef

@@ -1191,49 +1191,134 @@ GetOut:
     End Sub
 
     ''' <summary>
-    ''' The upper limits of the three threshold sliders: 100 in percent (bPercent); in hectares,
-    ''' the area of the largest subbasin of the watershed feature class. MinMaxPercLU follows the
-    ''' land use limit.
+    ''' The upper limits of the three threshold sliders, in percent (bPercent) or in hectares: the
+    ''' largest land use threshold that leaves a land use in every subbasin of the overlay (uncomb),
+    ''' kept in MinMaxPercLU; likewise a soil in every land use of a subbasin and a slope class in
+    ''' every soil of a land use.
     ''' </summary>
     Private Sub SetLuThresholds(ByVal bPercent As Boolean)
         On Error GoTo L0
-        Dim lMax As Integer
-        Dim pFWS As IFeatureWorkspace
-        Dim pFeatureClass As IFeatureClass
-        Dim pCursor As IFeatureCursor
-        Dim pFeature As IFeature
-        Dim pArea As IArea
+        Dim tbHru As DataTable = UncombTable(cnSwatInput)
 
-        lMax = 100
-        If Not bPercent Then
-            lMax = 0
-            pFWS = openAccessWorkspace(m_wsnOutGDB)
-            pFeatureClass = pFWS.OpenFeatureClass("watershed")
-            pCursor = pFeatureClass.Search(Nothing, False)
-            pFeature = pCursor.NextFeature
-            Do While Not pFeature Is Nothing
-                pArea = pFeature.Shape
-                If pArea.Area / 10000 > lMax Then lMax = CInt(Math.Ceiling(pArea.Area / 10000))
-                pFeature = pCursor.NextFeature
-            Loop
-        End If
-        lblLuMax.Text = lMax
-        slLU.Maximum = lMax
-        lblSoilMax.Text = lMax
-        slLS.Maximum = lMax
-        lblSlpMax.Text = lMax
-        slSlp.Maximum = lMax
-        MinMaxPercLU = lMax
+        MinMaxPercLU = Math.Floor(MinMaxClass(tbHru, New String() {"SUBBASIN"}, New String() {"LU"}, bPercent))
+        slLU.Maximum = MinMaxPercLU
+        lblLuMax.Text = slLU.Maximum
+        slLS.Maximum = Math.Floor(MinMaxClass(tbHru, New String() {"SUBBASIN", "LU"}, New String() {"SOIL"}, bPercent))
+        lblSoilMax.Text = slLS.Maximum
+        slSlp.Maximum = Math.Floor(MinMaxClass(tbHru, New String() {"SUBBASIN", "LU", "SOIL"}, New String() {"SLP"}, bPercent))
+        lblSlpMax.Text = slSlp.Maximum
         Exit Sub
 L0:
         MsgBox(Err.Description)
     End Sub
 
     ''' <summary>
-    ''' "Create HRUs": the HRU definition itself is written with the HRU Definition step.
+    ''' "Create HRUs": the overlay's combinations (uncomb) chosen per subbasin by the HRU definition
+    ''' give the table hrus (one row per HRU), the HRU report when chkWriteReport is checked, and
+    ''' MasterProgress NumHRUs and DoneSoilLand = 1. Thresholds, exemptions and then the land use
+    ''' splits apply to Multiple HRUs and to a target number of HRUs.
     ''' </summary>
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        MsgBox("Creating HRUs is not available yet.", MsgBoxStyle.Information, "ArcSWAT")
+        Dim tbHru As DataTable
+        Dim dicSub As Dictionary(Of String, Double)
+        Dim colExempt As New List(Of String)
+        Dim pSQLcommand As OleDbCommand
+        Dim adpHru As New OleDbDataAdapter
+        Dim dsHru As New DataSet
+        Dim pRow As DataRow
+        Dim sDefinition As String
+        Dim sSub As String = ""
+        Dim lHru, i As Integer
+
+        Try
+            Me.Cursor = Cursors.WaitCursor
+            tbHru = UncombTable(cnSwatInput)
+            dicSub = SubbasinAreas(tbHru)
+            For i = 0 To lstExempt.Items.Count - 1
+                colExempt.Add(lstExempt.Items(i))
+            Next i
+            adpHru.SelectCommand = New OleDbCommand("SELECT LANDUSE, SUBLU, PERCENT FROM SplitHrus;", cnSwatInput)
+            adpHru.Fill(dsHru, "tblSplit")
+
+            If optDom2.Checked Then
+                sDefinition = optDom2.Text
+                ApplyThreshold(tbHru, New String() {"SUBBASIN"}, New String() {"LU", "SOIL", "SLP"}, Double.MaxValue, True, Nothing)
+            ElseIf optDominant.Checked Then
+                sDefinition = optDominant.Text
+                ApplyThreshold(tbHru, New String() {"SUBBASIN"}, New String() {"LU"}, Double.MaxValue, True, Nothing)
+                ApplyThreshold(tbHru, New String() {"SUBBASIN", "LU"}, New String() {"SOIL"}, Double.MaxValue, True, Nothing)
+                ApplyThreshold(tbHru, New String() {"SUBBASIN", "LU", "SOIL"}, New String() {"SLP"}, Double.MaxValue, True, Nothing)
+            Else
+                If optTargCount.Checked Then
+                    sDefinition = optTargCount.Text & ": " & Val(txtHruCount.Text)
+                    ApplyTargetCount(tbHru, Val(txtHruCount.Text), dicSub, colExempt)
+                Else
+                    sDefinition = optPerc.Text & ", thresholds (" & IIf(optPct.Checked, "%", "ha") & "): land use " & slLU.Value & ", soil " & slLS.Value & ", slope " & slSlp.Value
+                    ApplyThreshold(tbHru, New String() {"SUBBASIN"}, New String() {"LU"}, slLU.Value, optPct.Checked, colExempt)
+                    ApplyThreshold(tbHru, New String() {"SUBBASIN", "LU"}, New String() {"SOIL"}, slLS.Value, optPct.Checked, Nothing)
+                    ApplyThreshold(tbHru, New String() {"SUBBASIN", "LU", "SOIL"}, New String() {"SLP"}, slSlp.Value, optPct.Checked, Nothing)
+                End If
+                sDefinition = sDefinition & vbCrLf & "Land use threshold exemptions: " & String.Join(", ", colExempt.ToArray())
+                sDefinition = sDefinition & vbCrLf & "Land use splits:"
+                For Each pRow In dsHru.Tables("tblSplit").Rows
+                    sDefinition = sDefinition & " " & pRow("LANDUSE") & ">" & pRow("SUBLU") & " " & pRow("PERCENT") & "%"
+                Next
+                ApplySplits(tbHru, dsHru.Tables("tblSplit"))
+            End If
+
+            'write the hrus table, numbered in each subbasin
+            DeleteAccessTable("hrus", m_wsnOutGDB)
+            pSQLcommand = New OleDbCommand("CREATE TABLE hrus (OID COUNTER, SUBBASIN Long, HRU Long, LANDUSE Text(4), SOIL Text(60), SLP Text(30), SLOPE Double, AREA Double, ARSUB Double, HRU_FR Double, UNIQUECOMB Text(100), HRU_ID Long, HRU_GIS Text(9));", cnSwatInput)
+            pSQLcommand.ExecuteNonQuery()
+            tbHru.DefaultView.Sort = "SUBBASIN, LANDUSE, SOIL, SLP"
+            tbHru = tbHru.DefaultView.ToTable()
+            tbHru.Columns.Add("HRU")
+            tbHru.Columns.Add("HRU_GIS")
+            For i = 0 To tbHru.Rows.Count - 1
+                pRow = tbHru.Rows(i)
+                If CStr(pRow("SUBBASIN")) <> sSub Then lHru = 0
+                sSub = CStr(pRow("SUBBASIN"))
+                lHru = lHru + 1
+                pRow("HRU") = lHru
+                pRow("HRU_GIS") = sStringFnameHRUs(sSub, lHru)
+                pSQLcommand = New OleDbCommand("INSERT INTO hrus (SUBBASIN, HRU, LANDUSE, SOIL, SLP, SLOPE, AREA, ARSUB, HRU_FR, UNIQUECOMB, HRU_ID, HRU_GIS) Values(?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?);", cnSwatInput)
+                pSQLcommand.Parameters.AddWithValue("@SUBBASIN", pRow("SUBBASIN"))
+                pSQLcommand.Parameters.AddWithValue("@HRU", lHru)
+                pSQLcommand.Parameters.AddWithValue("@LANDUSE", pRow("LANDUSE"))
+                pSQLcommand.Parameters.AddWithValue("@SOIL", pRow("SOIL"))
+                pSQLcommand.Parameters.AddWithValue("@SLP", pRow("SLP"))
+                pSQLcommand.Parameters.AddWithValue("@SLOPE", pRow("SLOPE"))
+                pSQLcommand.Parameters.AddWithValue("@AREA", pRow("AREA"))
+                pSQLcommand.Parameters.AddWithValue("@ARSUB", dicSub(sSub))
+                pSQLcommand.Parameters.AddWithValue("@HRU_FR", pRow("AREA") / dicSub(sSub))
+                pSQLcommand.Parameters.AddWithValue("@UNIQUECOMB", pRow("LANDUSE") & "_" & pRow("SOIL") & "_" & pRow("SLP"))
+                pSQLcommand.Parameters.AddWithValue("@HRU_ID", i + 1)
+                pSQLcommand.Parameters.AddWithValue("@HRU_GIS", pRow("HRU_GIS"))
+                pSQLcommand.ExecuteNonQuery()
+            Next i
+
+            If chkWriteReport.Checked Then
+                WriteHruReport(m_wsnProject & "\Watershed\text\HRULandUseSoilsReport.txt", tbHru, dicSub, sDefinition)
+            End If
+
+            'MasterProgress: the number of HRUs (a field older projects lack) and the step done
+            adpHru.SelectCommand = New OleDbCommand("SELECT * FROM MasterProgress;", cnSwatInput)
+            adpHru.Fill(dsHru, "tblProgress")
+            If Not dsHru.Tables("tblProgress").Columns.Contains("NumHRUs") Then
+                pSQLcommand = New OleDbCommand("ALTER TABLE MasterProgress ADD COLUMN NumHRUs long;", cnSwatInput)
+                pSQLcommand.ExecuteNonQuery()
+            End If
+            pSQLcommand = New OleDbCommand("UPDATE MasterProgress SET NumHRUs = ?, DoneSoilLand = 1;", cnSwatInput)
+            pSQLcommand.Parameters.AddWithValue("@NumHRUs", tbHru.Rows.Count)
+            pSQLcommand.ExecuteNonQuery()
+            Me.Cursor = Cursors.Default
+
+            MsgBox("HRU definition completed: " & tbHru.Rows.Count & " HRUs in " & dicSub.Count & " subbasins.", MsgBoxStyle.Information, "ArcSWAT")
+            Me.Close()
+        Catch ex As Exception
+            Me.Cursor = Cursors.Default
+            MsgBox(ex.Message, MsgBoxStyle.Information, "ArcSWAT")
+        End Try
     End Sub
 
 

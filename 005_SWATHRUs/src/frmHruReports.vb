@@ -44,7 +44,8 @@ L0:
         ' "C:\proj". With no backslash, Left gets length -1 and raises an error.
         sFilePath = Microsoft.VisualBasic.Left(m_pApp.Caption, InStrRev(m_pApp.Caption, "\") - 1)
         sFilePath = sFilePath & "\Watershed\text\"
-        prs = System.Diagnostics.Process.Start("notepad.exe", sFilePath & sFile)
+        ' Started straight from the PATH (no shell), the path in quotes as one argument.
+        prs = System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("notepad.exe", """" & sFilePath & sFile & """") With {.UseShellExecute = False})
 	End Sub
 
 	Private Sub lstReports_SelectedValueChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstReports.SelectedValueChanged

@@ -284,6 +284,21 @@ Partial Friend Class frmLULS
 #Region "Landuse Table Reclassify Code"
 
 
+    'Define the SWAT land use of one grid value by hand: a click on its LandUseSwat cell opens the
+    'crop/urban chooser, which writes the chosen code into FlexGridLU(iCellRow, iCellCol)
+    Private Sub FlexGridLU_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlexGridLU.Click
+        On Error GoTo ErrHandler
+        iCellRow = FlexGridLU.Row
+        iCellCol = FlexGridLU.Col
+        If iCellRow < 1 Or iCellCol <> 2 Then Exit Sub
+
+        frmChoose1Form = New frmChoose1
+        frmChoose1Form.ShowDialog()
+        Exit Sub
+ErrHandler:
+        MsgBox(Err.Description)
+    End Sub
+
     Private Sub cmdLookUpLU_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdLookUpLU.Click
         On Error GoTo ErrHandler
         FileClose(2)

@@ -162,6 +162,93 @@ Partial Friend Class frmLULS
 Err_cmdOpen4_Click:
 1222:   MsgBox(Err.Description)
     End Sub
+    Private Sub cmdReclassify2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReclassify2.Click
+        'write the soils of the chosen soil option into the soils lookup table and redisplay the soil grid
+        On Error GoTo err_reclassify2
+
+        Dim j As Integer
+        Dim maxfield As Integer
+        Dim strRasterName As String
+        Dim sSoil As String
+        maxfield = FlexGridSoils.Rows
+
+        For j = 1 To maxfield - 1
+            If FlexGridSoils.get_TextMatrix(j, 2) = "" Then
+                MsgBox("The grid value " & FlexGridSoils.get_TextMatrix(j, 0) & " has not been defined." & vbCr & "Please define this Grid Value", MsgBoxStyle.Critical, "Undefined Value")
+                Exit Sub
+            End If
+        Next
+        'the soils must be in the soils database of the chosen option (CheckSoilCodes names a missing one)
+        If Not CheckSoilCodes(sSoilOption, maxfield - 1) Then Exit Sub
+        'disable frame5
+        frame5.Enabled = False
+        '---------------------------------------------------------
+        'Reset Control Variables for new passes
+        ResetMasterProgress_NewReclass()
+
+        Dim m_MxDocument As IMxDocument
+        Dim pRasLayer As IRasterLayer
+        m_MxDocument = m_pApp.Document
+
+        'get the soil grid name from its full path
+        strRasterName = Mid(lblSoilsGrid.Text, InStrRev(lblSoilsGrid.Text, "\") + 1)
+
+        'remove any previous join from the soil layer
+        For j = 0 To m_MxDocument.FocusMap.LayerCount - 1
+            If m_MxDocument.FocusMap.Layer(j).Name = strRasterName Or m_MxDocument.FocusMap.Layer(j).Name = sLandSoilLyrName Then
+                pRasLayer = m_MxDocument.FocusMap.Layer(j)
+                pDispRC = pRasLayer
+                pDispRC.DisplayRelationshipClass(Nothing, esriJoinType.esriLeftOuterJoin)
+                pDispRC = Nothing
+            End If
+        Next
+        ChangeToUVRenderer(pRasLayer)
+
+        Dim pRCTab As ITable
+        Dim pInFeatWSF As IWorkspaceFactory
+        Dim pInFeatWS As IFeatureWorkspace
+        Dim ReclassRow As IRow
+        '-------------------------------------------------------------
+        'write the soils into the Soil field of the soils lookup table
+        pInFeatWSF = New ShapefileWorkspaceFactory
+        pInFeatWS = pInFeatWSF.OpenFromFile(sTablesLocation, 0)
+        pRCTab = pInFeatWS.OpenTable(sTableLSJoinName)
+        For j = 0 To pRCTab.RowCount(Nothing) - 1
+            ReclassRow = pRCTab.GetRow(j)
+            sSoil = FlexGridSoils.get_TextMatrix(j + 1, 2)
+            'the STATSGO choices of two codes name the soil by both
+            If FlexGridSoils.Cols > 3 Then sSoil = sSoil & "-" & FlexGridSoils.get_TextMatrix(j + 1, 3)
+            ReclassRow.Value(8) = sSoil
+            ReclassRow.Store()
+        Next
+
+        ' join the Table to the soil layer
+        Dim pDisplayTable As IDisplayTable
+        Dim pJoinFactory As IMemoryRelationshipClassFactory
+        Dim pRelationshipClass As IRelationshipClass
+        Dim pDisplayRelClass As IDisplayRelationshipClass
+        pDisplayTable = pRasLayer
+        pJoinFactory = New MemoryRelationshipClassFactory
+        pRelationshipClass = pJoinFactory.Open("LayertoLay", pRCTab, "ObjectID", pDisplayTable.DisplayTable, "Rowid", "forward", "backward", esriRelCardinality.esriRelCardinalityOneToMany)
+        pDisplayRelClass = pRasLayer
+        pDisplayRelClass.DisplayRelationshipClass(pRelationshipClass, esriJoinType.esriLeftInnerJoin)
+        m_MxDocument.UpdateContents()
+
+        'Update the soil layer renderer
+        ChangeRenderToUVRenderer(strRasterName, "Soil", "Classes", sLandSoilLyrName)
+        m_MxDocument.UpdateContents()
+        m_MxDocument.ActiveView.Refresh()
+        bReclassLS = True
+
+        MsgBox("Soil reclassify completed!", MsgBoxStyle.Information, "ArcSWAT")
+        If (bReclassLU And bReclassLS And bReclassSlope) Then
+            cmdOverlay.Enabled = True
+        End If
+        Exit Sub
+
+err_reclassify2:
+        MsgBox(Err.Description & " in cmdReclassify2", MsgBoxStyle.Exclamation, "ArcSWAT")
+    End Sub
     Private Sub cmdReclassify_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdReclassify.Click
         'write the user's land use classes into the lookup table and redisplay the land use grid
         On Error GoTo err_reclassify

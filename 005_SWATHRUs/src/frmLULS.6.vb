@@ -544,6 +544,18 @@ Partial Friend Class frmLULS
     End Sub
 
 
+    Private Sub cmdOverlay_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOverlay.Click
+
+        System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        bFinishedOverlay = OverlayLandUseSoilsSlope(chkReport.Checked, chkFullHru.Checked)
+        System.Windows.Forms.Cursor.Current = Cursors.Default
+
+        If bFinishedOverlay = True Then
+            MsgBox("Overlay of land use, soils and slope completed!", MsgBoxStyle.Information, "ArcSWAT")
+        End If
+
+    End Sub
+
 #Region "CLOSE FORM"
 
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click

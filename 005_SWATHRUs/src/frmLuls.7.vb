@@ -27,6 +27,21 @@ Partial Friend Class frmLULS
     End Sub
 
 
+    'Define the user soil of one grid value by hand: a click on its Name cell opens the user soil
+    'chooser, which writes the chosen soil into FlexGridSoils(iCellRow2, iCellCol2)
+    Private Sub FlexGridSoils_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlexGridSoils.Click
+        On Error GoTo ErrHandler
+        iCellRow2 = FlexGridSoils.Row
+        iCellCol2 = FlexGridSoils.Col
+        If iCellRow2 < 1 Or iCellCol2 <> 2 Or LULSvariables.sSoilOption <> "name" Then Exit Sub
+
+        frmChoose3Form = New frmChoose3
+        frmChoose3Form.ShowDialog()
+        Exit Sub
+ErrHandler:
+        MsgBox(Err.Description)
+    End Sub
+
     Private Sub optSSURGO_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optSSURGO.Click
         Try
             If LULSvariables.pJoinCVAT2 Is Nothing Then Exit Sub
@@ -52,10 +67,10 @@ Partial Friend Class frmLULS
 
             iValue = LULSvariables.pJoinCVAT2.FindField("VALUE")
 
-            ' Only the first row is checked. If its Mukey is a single space, every row is filled;
+            ' Only the first row is checked. If its Mukey is blank, every row is filled;
             ' otherwise the table is left as it is.
             pcrow = ptable.GetRow(0)
-            If pcrow.Value(iField) = " " Then
+            If Trim(pcrow.Value(iField) & "") = "" Then
                 pcrow = Nothing
                 pValueCurs = ptable.Update(Nothing, False)
                 pcrow = pValueCurs.NextRow

@@ -1517,7 +1517,8 @@ End Sub
 
 ''' <summary>
 ''' Draws the map's raster layer sLayerName by the values of the field sField of its (joined)
-''' table: one class per value under the heading sHeading. sRasterName names the grid in messages.
+''' table: one class per value under the heading sHeading. With no layer of that name yet, the layer of
+''' the grid sRasterName takes the name sLayerName.
 ''' </summary>
 Public Sub ChangeRenderToUVRenderer(ByVal sRasterName As String, ByVal sField As String, ByVal sHeading As String, ByVal sLayerName As String)
     On Error GoTo ErrHandler
@@ -1540,6 +1541,15 @@ Public Sub ChangeRenderToUVRenderer(ByVal sRasterName As String, ByVal sField As
             pRasLayer = pMxDoc.FocusMap.Layer(i)
         End If
     Next
+    'the grid's own layer (named sRasterName) is given the name sLayerName
+    If pRasLayer Is Nothing Then
+        For i = 0 To pMxDoc.FocusMap.LayerCount - 1
+            If pMxDoc.FocusMap.Layer(i).Name = sRasterName And TypeOf pMxDoc.FocusMap.Layer(i) Is IRasterLayer Then
+                pRasLayer = pMxDoc.FocusMap.Layer(i)
+                pRasLayer.Name = sLayerName
+            End If
+        Next
+    End If
     If pRasLayer Is Nothing Then
         MsgBox("No layer " & sLayerName & " for " & sRasterName, MsgBoxStyle.Information, "ArcSWAT")
         Exit Sub

@@ -24,6 +24,12 @@ Partial Public Class HruAnalysisMenuTests
             f.Dispose()
         Next
         m_User.Dispose()
+        ' The parts set the raster analysis default environment (mask, extent) for the rest of the
+        ' session, as in ArcMap; each test's project starts from none.
+        Dim pEnv As New ESRI.ArcGIS.GeoAnalyst.RasterAnalysis
+        For i As Integer = 1 To 100
+            pEnv.RestoreToPreviousDefaultEnvironment()
+        Next
         m_App.ShutdownExtensions()
         m_Form.Dispose()
         SqliteConnection.ClearAllPools()

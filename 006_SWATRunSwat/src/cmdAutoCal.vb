@@ -1,5 +1,5 @@
 Imports ESRI.ArcGIS.SystemUI
-Imports ESRI.ArcGIS.Utility.CATIDs
+Imports ESRI.ArcGIS.ADF.CATIDs
 Imports System.Runtime.InteropServices
 Imports Scripting
 Namespace SWAT_RunSwat

@@ -6,13 +6,10 @@ Imports ESRI.ArcGIS.Framework
 
 Namespace SWAT_RunSwat
 ''' <summary>
-''' The Guid attribute must equal the first ComClass GUID, the class ID. The ProgId is the string
-''' mnuSimulation uses to place this command. Changing either breaks the menu entry until the add-in
-''' is registered again.
+''' The first ComClass GUID is the class ID. The ProgId is the string mnuSimulation uses to place
+''' this command. Changing either breaks the menu entry until the add-in is registered again.
 ''' </summary>
-<Guid("D506F63F-C054-4E1B-B0D4-3B10D4B232CC"), _
-ClassInterface(ClassInterfaceType.None), _
-ComClass("D506F63F-C054-4E1B-B0D4-3B10D4B232CC", "7555D3DB-5E55-48CD-A3E2-C75C1382A6B8", "AE296043-CA30-49C8-83D0-7E3E5B5BC41B"), _
+<ComClass("D506F63F-C054-4E1B-B0D4-3B10D4B232CC", "7555D3DB-5E55-48CD-A3E2-C75C1382A6B8", "AE296043-CA30-49C8-83D0-7E3E5B5BC41B"), _
 ProgId("SWAT_RunSWAT.cmdManualCal")> Public Class cmdManualCal
     Implements ICommand
 

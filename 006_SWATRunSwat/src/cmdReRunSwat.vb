@@ -56,9 +56,8 @@ Public Class cmdReRunSwat
             Dim MyFolder As Scripting.Folder
             ' The instance made from this CLSID is held as a Scripting.FileSystemObject, and the
             ' member calls below rely on that interface.
-            Dim clsid As New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228")
 
-            FSO = Activator.CreateInstance(Marshal.GetTypeFromCLSID(clsid))
+            FSO = CreateObject("Scripting.FileSystemObject")
 
             ' bSwatAutoCal is shared with cmdReports, so it is reset before each scan rather than
             ' keeping an earlier result.

@@ -76,9 +76,8 @@ Public Class cmdReports
             Dim FolderCollection As Scripting.Folders
             Dim SubFolder As Scripting.Folder
             Dim MyFolder As Scripting.Folder
-            Dim clsid As New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228")
 
-            FSO = Activator.CreateInstance(Marshal.GetTypeFromCLSID(clsid))
+            FSO = CreateObject("Scripting.FileSystemObject")
 
             ' Both flags are shared. cmdReRunSwat.Enabled also writes bSwatAutoCal, so whichever
             ' getter ran last decides its value.

@@ -18,11 +18,11 @@ Public Class cmdSensitivity
     <ComRegisterFunction()> _
     Public Shared Sub Reg(ByVal regKey As String)
         ' Registering under MxCommands lets ArcMap list the command.
-        ESRI.ArcGIS.Utility.CATIDs.MxCommands.Register(regKey)
+        ESRI.ArcGIS.ADF.CATIDs.MxCommands.Register(regKey)
     End Sub
     <ComUnregisterFunction()> _
     Public Shared Sub Unreg(ByVal regKey As String)
-        ESRI.ArcGIS.Utility.CATIDs.MxCommands.Unregister(regKey)
+        ESRI.ArcGIS.ADF.CATIDs.MxCommands.Unregister(regKey)
     End Sub
 
 #End Region

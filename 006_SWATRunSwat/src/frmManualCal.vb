@@ -1,5 +1,5 @@
 Imports System.ComponentModel
-Imports System.Data.OleDb
+Imports OleDb
 Imports SWAT_InputFileGen
 
 Namespace SWAT_RunSwat
@@ -214,7 +214,7 @@ Public Class frmManualCal
         ' only when it is closed.
         cnSwatInput.Close()
 
-        System.Windows.Forms.Form.ActiveForm.Close()
+        Me.Close()
 
     End Sub
 

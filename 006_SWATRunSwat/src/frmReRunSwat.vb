@@ -13,9 +13,9 @@ Public Class frmReRunSwat
 
     Public dsSwatInput As DataSet
     Public tbCio As DataTable
-    Public adpCio As System.Data.OleDb.OleDbDataAdapter
-    Public cmdCio As System.Data.OleDb.OleDbCommand
-    Public cmdUpdateCio As System.Data.OleDb.OleDbCommand
+    Public adpCio As OleDb.OleDbDataAdapter
+    Public cmdCio As OleDb.OleDbCommand
+    Public cmdUpdateCio As OleDb.OleDbCommand
     Private m_strHelpItem As String = ""
     Private m_HelpItem As New MenuItem
     Private m_HelpItemLoc As String = ""
@@ -50,19 +50,19 @@ Public Class frmReRunSwat
         If optBest.Checked = True Then
             ' iclb codes: 4 = best simulation, 5 = good simulations, 6 = uncertainty. cmdWrite is
             ' only enabled once a mode is checked, so the Else branch means uncertainty.
-            cmdUpdateCio = New System.Data.OleDb.OleDbCommand("UPDATE cio SET iclb = " & 4, cnSwatInput)
+            cmdUpdateCio = New OleDb.OleDbCommand("UPDATE cio SET iclb = " & 4, cnSwatInput)
         ElseIf optGood.Checked = True Then
-            cmdUpdateCio = New System.Data.OleDb.OleDbCommand("UPDATE cio SET iclb = " & 5, cnSwatInput)
+            cmdUpdateCio = New OleDb.OleDbCommand("UPDATE cio SET iclb = " & 5, cnSwatInput)
         Else
-            cmdUpdateCio = New System.Data.OleDb.OleDbCommand("UPDATE cio SET iclb = " & 6, cnSwatInput)
+            cmdUpdateCio = New OleDb.OleDbCommand("UPDATE cio SET iclb = " & 6, cnSwatInput)
         End If
         cmdUpdateCio.CommandTimeout = 30
         ' No WHERE clause, so every row of cio gets the new iclb.
         cmdUpdateCio.ExecuteNonQuery()
 
-        cmdCio = New System.Data.OleDb.OleDbCommand("SELECT * FROM cio;", cnSwatInput)
+        cmdCio = New OleDb.OleDbCommand("SELECT * FROM cio;", cnSwatInput)
         cmdCio.CommandTimeout = 30
-        adpCio = New System.Data.OleDb.OleDbDataAdapter
+        adpCio = New OleDb.OleDbDataAdapter
         adpCio.SelectCommand = cmdCio
         dsSwatInput = New DataSet()
         ' The table is re-read after the update so the regenerated control file carries the new
@@ -77,10 +77,10 @@ Public Class frmReRunSwat
 
     Private Sub lstSims_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstSims.SelectedValueChanged
         If (lstSims.SelectedItem <> "") Then grpReRun.Enabled = True Else grpReRun.Enabled = False
-        strSimDBase = m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TablesIn\" & mInputFileEdit_Functions.FileName(m_wsnOutGDB, False)
+        strSimDBase = m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TablesIn\" & FileName(m_wsnOutGDB, False)
         strSimText = m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\"
         ' The connection stays open for cmdWrite and cmdCancel to use.
-        cnSwatInput = New System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strSimDBase)
+        cnSwatInput = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strSimDBase)
         cnSwatInput.Open()
     End Sub
 

@@ -84,7 +84,7 @@ Public Class frmReports
         lstReport.Items.Clear()
 
         If cboAnalysis.SelectedItem = "Auto-calibration" Then
-            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\Sceobjf.out") Then
+            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\sceobjf.out") Then
                 lstReport.Items.Add("Objective functions values for each optimization run")
             End If
             If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\scerespons.out") Then
@@ -96,19 +96,19 @@ Public Class frmReports
             If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\sceparobj.out") Then
                 lstReport.Items.Add("Parameter values of all simulation runs and global optimization criterion")
             End If
-            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\Uncobjf.good") Then
+            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\uncobjf.good") Then
                 lstReport.Items.Add("Objective function values for the good parameter sets in 'goodpar.out'")
             End If
-            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\Senspar.out") Then
+            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\senspar.out") Then
                 lstReport.Items.Add("Parameter values")
             End If
             If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\parasolout.out") Then
                 lstReport.Items.Add("Detailed output for each optimization loop and uncertainty outputs")
             End If
-            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\Goodpar.out") Then
+            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\goodpar.out") Then
                 lstReport.Items.Add("The good parameter values")
             End If
-            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\Bestpar.out") Then
+            If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\bestpar.out") Then
                 lstReport.Items.Add("The best parameter values")
             End If
         End If
@@ -145,8 +145,7 @@ Public Class frmReports
         Dim folderPath As String
         Dim oShell As New Process
         ' Each Case must match a caption added in cboAnalysis_SelectedValueChanged character for
-        ' character; a caption with no Case leaves fileName empty. The file name casing differs
-        ' from the FileExists checks, which relies on case-insensitive file names.
+        ' character; a caption with no Case leaves fileName empty.
         Select Case lstReport.SelectedItem
             Case "Objective functions values for each optimization run"
                 fileName = "sceobjf.out"
@@ -159,7 +158,7 @@ Public Class frmReports
             Case "Objective function values for the good parameter sets in 'goodpar.out'"
                 fileName = "uncobjf.good"
             Case "Parameter values"
-                fileName = "Senspar.out"
+                fileName = "senspar.out"
             Case "Detailed output for each optimization loop and uncertainty outputs"
                 fileName = "parasolout.out"
             Case "The good parameter values"

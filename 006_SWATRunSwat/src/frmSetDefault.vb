@@ -1,7 +1,7 @@
 Imports System
 Imports System.Data
 Imports System.Windows.Forms
-Imports System.Data.OleDb
+Imports OleDb
 Imports SWAT_InputFileGen.mSwatFunctions
 
 Namespace SWAT_RunSwat

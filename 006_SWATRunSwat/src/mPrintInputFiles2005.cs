@@ -1,15 +1,19 @@
 using System;
 using System.IO;
 using System.Data;
-using System.Data.OleDb;
+using OleDb;
 using Microsoft.VisualBasic;
 using ESRI.ArcGIS.Framework;
 using System.Runtime.InteropServices;
 using Scripting;
+using mInputFileEdit_Functions = SWAT_InputFileGen.mSwatFunctions;
+using mRunSwat_Variables = SWAT_InputFileGen.Module1;
+using File = System.IO.File;
+using CompareMethod = Microsoft.VisualBasic.CompareMethod;
 
-namespace SWAT_RunSwat
+namespace SWAT_InputFileGen
 {
-    internal static class mPrintInputFiles2005
+    public static partial class mPrintInputFiles2005
     {
         private static IApplication m_App;
 

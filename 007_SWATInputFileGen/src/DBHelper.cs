@@ -1,5 +1,5 @@
 using System;
-using System.Data.OleDb;
+using OleDb;
 using System.Data;
 
 namespace SWAT_InputFileGen

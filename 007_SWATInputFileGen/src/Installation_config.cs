@@ -49,7 +49,7 @@ namespace SWAT_InputFileGen
 		/// neither known folder holds ESRIRegAsm, it shows a message and returns without
 		/// registering, and the setup still counts as finished.
 		/// </summary>
-		public override void Install(IDictionary stateSaver)
+		public override void Install(System.Collections.IDictionary stateSaver)
 		{
 			try
 			{
@@ -107,7 +107,7 @@ namespace SWAT_InputFileGen
 		/// <summary>
 		/// Mirrors Install, adding /u so ESRIRegAsm unregisters the same DLL path.
 		/// </summary>
-		public override void Uninstall(IDictionary savedState)
+		public override void Uninstall(System.Collections.IDictionary savedState)
 		{
 			try
 			{

@@ -9,9 +9,8 @@ using System.Data.SqlClient;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using System.Runtime.CompilerServices;
-using ESRI.ArcGIS.DataSourcesOleDB;
 using ESRI.ArcGIS.Display;
-using System.Data.OleDb;
+using OleDb;
 using Scripting;
 
 //*************************************************************************
@@ -90,8 +89,8 @@ namespace SWAT_InputFileGen
 		//******* Form Declarations **************************
 		public static frmUpdateDatabase frmUpdateDatabaseForm;
 		public static frmTSTypeData frmTSTypeDataForm;
-		public static frmWeather frmWeatherForm;
-		public static frmWriteTables frmWriteTablesForm;
+		public static frmWeatherDataDefinition frmWeatherDataDefinitionForm;
+		public static Form frmWriteTablesForm;
 		
 		//********** Misc Variables ***********************************
 		public static frmManning frmManningForm;

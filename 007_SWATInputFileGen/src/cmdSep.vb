@@ -8,8 +8,6 @@ Namespace SWAT_InputFileGen
 ''' old class no longer find it.
 ''' </summary>
 <System.Runtime.InteropServices.ComVisible(True)> _
-<System.Runtime.InteropServices.Guid("6ccf037e-e5da-4cf3-9494-01908dd6f962")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <Microsoft.VisualBasic.ComClass("6ccf037e-e5da-4cf3-9494-01908dd6f962", "52049985-8c13-48b9-ad8a-064f229680fb", "4eb7ffbe-873f-43dc-9e8a-4dc7470273d8")> _
 <System.Runtime.InteropServices.ProgId("SWAT_InputFileGen.cmdSep")> _
 Public Class cmdSep

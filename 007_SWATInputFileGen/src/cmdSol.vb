@@ -12,8 +12,6 @@ Namespace SWAT_InputFileGen
 <System.Runtime.InteropServices.ComVisible(True)> _
 <Microsoft.VisualBasic.ComClass("08F60852-B55A-4549-AE8C-216B6B82CC6C", "95B7B6CD-3849-4FF4-9840-1BC410079126", "EE3459DE-F1D8-45B1-AF10-5F949D59FC88")> _
 <System.Runtime.InteropServices.ProgId("SWAT_InputFileGen.cmdSol")> _
-<System.Runtime.InteropServices.Guid("08F60852-B55A-4549-AE8C-216B6B82CC6C")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class cmdSol
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

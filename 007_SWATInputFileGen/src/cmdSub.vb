@@ -10,8 +10,6 @@ Namespace SWAT_InputFileGen
 <System.Runtime.InteropServices.ComVisible(True)> _
 <Microsoft.VisualBasic.ComClass("E35BAA50-4FCD-447D-A98C-8126313CAFC6", "F7EBD691-9013-4D7B-8F7D-FAA77CD337CB", "6842E66E-784D-447C-A9B7-6D79C50A32BB")> _
 <System.Runtime.InteropServices.ProgId("SWAT_InputFileGen.cmdSub")> _
-<System.Runtime.InteropServices.Guid("E35BAA50-4FCD-447D-A98C-8126313CAFC6")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class cmdSub
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -10,8 +10,6 @@ Namespace SWAT_InputFileGen
 <System.Runtime.InteropServices.ComVisible(True)> _
 <Microsoft.VisualBasic.ComClass("4DE4986F-979F-4B0C-A9DF-CE6451D98C19", "BCC710B8-C9B5-4CD8-96CE-66CD0A6E369F", "CBA18B89-0899-4CB9-8EC5-39C8245AE5DD")> _
 <System.Runtime.InteropServices.ProgId("SWAT_InputFileGen.cmdSwq")> _
-<System.Runtime.InteropServices.Guid("4DE4986F-979F-4B0C-A9DF-CE6451D98C19")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class cmdSwq
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -19,9 +19,7 @@ Namespace SWAT_InputFileGen
 '==========================================================
 <System.Runtime.InteropServices.ComVisible(True)> _
 <System.Runtime.InteropServices.ProgId("SWAT_InputFileGen.cmdWeather")> _
-<System.Runtime.InteropServices.Guid("10C11082-A100-40AD-A09F-C5697C9DB201")> _
 <Microsoft.VisualBasic.ComClass("10C11082-A100-40AD-A09F-C5697C9DB201", "02EDC3CE-59A4-4C1F-8286-1A6D78239F00", "B0199BAC-037F-4EBE-893F-69B6E5A276BE")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class cmdWeather
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -9,9 +9,7 @@ Namespace SWAT_InputFileGen
 ''' </summary>
 <System.Runtime.InteropServices.ComVisible(True)> _
 <Microsoft.VisualBasic.ComClass("26BC03C7-0473-4F8B-BEE6-E4AD18E9B472", "BC97942D-FD49-4375-B0D0-BE254A186395", "AAE0CA12-6ACD-4BFA-9286-DA6913EE99C2")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 <System.Runtime.InteropServices.ProgId("SWAT_InputFileGen.cmdWgn")> _
-<System.Runtime.InteropServices.Guid("26BC03C7-0473-4F8B-BEE6-E4AD18E9B472")> _
 Public Class cmdWgn
     Implements ESRI.ArcGIS.SystemUI.ICommand
 

@@ -11,7 +11,6 @@ using ESRI.ArcGIS.Carto;
 using ESRI.ArcGIS.CartoUI;
 using ESRI.ArcGIS.Controls;
 using ESRI.ArcGIS.DataSourcesGDB;
-using ESRI.ArcGIS.DataSourcesOleDB;
 using ESRI.ArcGIS.Display;
 using ESRI.ArcGIS.Framework;
 using ESRI.ArcGIS.Geodatabase;
@@ -20,6 +19,7 @@ using ESRI.ArcGIS.Geoprocessor;
 using ESRI.ArcGIS.SystemUI;
 using AxAcroPDFLib;
 using AxMSFlexGridLib;
+using Point = System.Drawing.Point;
 
 namespace SWAT_InputFileGen
 {
@@ -344,6 +344,34 @@ namespace SWAT_InputFileGen
             try
             {
                 cb4 = "changed";
+            }
+            catch (Exception exc)
+            {
+                ProjectData.SetProjectError(exc);
+                Interaction.MsgBox("Error:" + Conversions.ToString(Information.Err().Number) + "-" + Information.Err().Description + "\r\n" + Information.Err().Source, MsgBoxStyle.OkOnly, null);
+                ProjectData.ClearProjectError();
+            }
+        }
+
+        /// <summary>
+        /// Takes the four choices (their places in the lists) and sets the shared type code of the
+        /// series: WGTSType is the place of the interval ("1 Day" is 16), for sVariable, and
+        /// WGTSType1 the same for sVariable1 (the minimum temperature).
+        /// </summary>
+        private void cmdOK_Click(object sender, EventArgs e)
+        {
+            try
+            {
+                valCb1 = Combo1.FindStringExact(Combo1.Text);
+                valCb2 = Combo2.FindStringExact(Combo2.Text);
+                valCb3 = Combo3.FindStringExact(Combo3.Text);
+                valCb4 = Combo4.FindStringExact(Combo4.Text);
+                Module1.WGTSType = valCb3;
+                if (sVariable1 != "")
+                {
+                    Module1.WGTSType1 = valCb3;
+                }
+                this.Close();
             }
             catch (Exception exc)
             {

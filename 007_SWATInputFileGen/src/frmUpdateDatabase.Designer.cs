@@ -5,7 +5,7 @@ using System.Windows;
 using System.Windows.Forms;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
-using System.Data.OleDb;
+using OleDb;
 using SWAT_InputFileGen;
 
 

@@ -9,7 +9,7 @@ namespace SWAT_InputFileGen
     {
 
         #region private members
-        private System.Data.OleDb.OleDbConnection cnSWAT2012Default;
+        private OleDb.OleDbConnection cnSWAT2012Default;
         
         private void frmUpdateDatabase_FormClosing(object sender, System.Windows.Forms.FormClosingEventArgs e)
         {
@@ -22,7 +22,7 @@ namespace SWAT_InputFileGen
 
             // The default SWAT2012.mdb under the application path is the source of every range and
             // reference table; it stays open until the form closes.
-            cnSWAT2012Default = new System.Data.OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;" + "Data Source=" + Module1.strSWATAppPath + @"\Databases\SWAT2012.mdb");
+            cnSWAT2012Default = new OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;" + "Data Source=" + Module1.strSWATAppPath + @"\Databases\SWAT2012.mdb");
             cnSWAT2012Default.Open();
 
             // Only input tables present in the project are offered; mgt is detected through mgt1
@@ -117,18 +117,18 @@ namespace SWAT_InputFileGen
         /// </summary>
         private void CheckTable(string strValTable, ref string strRangeTable)
         {
-            System.Data.OleDb.OleDbDataAdapter ad;
-            System.Data.OleDb.OleDbCommand cmd = new System.Data.OleDb.OleDbCommand("SELECT * FROM " + strRangeTable + ";", cnSWAT2012Default);
+            OleDb.OleDbDataAdapter ad;
+            OleDb.OleDbCommand cmd = new OleDb.OleDbCommand("SELECT * FROM " + strRangeTable + ";", cnSWAT2012Default);
             cmd.CommandTimeout = 30;
-            ad = new System.Data.OleDb.OleDbDataAdapter();
+            ad = new OleDb.OleDbDataAdapter();
             ad.SelectCommand = cmd;
             System.Collections.DictionaryEntry de;
             var rstRange = new System.Data.DataTable();
             ad.Fill(rstRange);
 
-            cmd = new System.Data.OleDb.OleDbCommand("SELECT * FROM " + strValTable + ";", Module1.cnSwatInput);
+            cmd = new OleDb.OleDbCommand("SELECT * FROM " + strValTable + ";", Module1.cnSwatInput);
             cmd.CommandTimeout = 30;
-            ad = new System.Data.OleDb.OleDbDataAdapter();
+            ad = new OleDb.OleDbDataAdapter();
             ad.SelectCommand = cmd;
             System.Data.DataTable rstVal = new System.Data.DataTable();
             ad.Fill(rstVal);
@@ -147,7 +147,7 @@ namespace SWAT_InputFileGen
                     if (mSwatFunctions.AccessTableExists2(ref Module1.cnSwatInput, ref strTableName))
                     {
                         string strSQL = "DROP TABLE wgn;";
-                        cmd = new System.Data.OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
+                        cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
                         cmd.CommandTimeout = 30;
                         cmd.ExecuteNonQuery();
                     }
@@ -163,14 +163,14 @@ namespace SWAT_InputFileGen
                         // DROP TABLE throws if the range table is missing in the project parameter
                         // database, so this path assumes it already exists there.
                         string strSQL = "DROP TABLE " + strRangeTable + ";";
-                        cmd = new System.Data.OleDb.OleDbCommand(strSQL, Module1.cnSwatParam);
+                        cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatParam);
                         cmd.CommandTimeout = 30;
                         cmd.ExecuteNonQuery();
                         // SELECT INTO runs on the default connection and writes into the project
                         // parameter database by path; the target must not exist, hence the DROP
                         // first.
                         strSQL = "SELECT * INTO " + strRangeTable + " IN '" + Module1.m_wsnSwatGDB + "' FROM " + strRangeTable + ";";
-                        cmd = new System.Data.OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
+                        cmd = new OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
                         cmd.CommandTimeout = 30;
                         cmd.ExecuteNonQuery();
 
@@ -228,7 +228,7 @@ namespace SWAT_InputFileGen
                         // FORMAT is used verbatim as the Jet column type, so it must be a valid
                         // type clause such as INTEGER or TEXT(n).
                         string strSQL = "ALTER TABLE " + strValTable + " ADD COLUMN " + strVar + " " + strType + ";";
-                        cmd = new System.Data.OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
+                        cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
                         cmd.CommandTimeout = 30;
                         cmd.ExecuteNonQuery();
 
@@ -246,7 +246,7 @@ namespace SWAT_InputFileGen
                             // -2.5 as -3.
                             int dblVal = Convert.ToInt32(Math.Round(Conversion.Int(Default)));
                             strSQL = "UPDATE " + strValTable + " SET " + strVar + " = " + Convert.ToString(dblVal) + ";";
-                            cmd = new System.Data.OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
+                            cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
                             cmd.CommandTimeout = 30;
                             cmd.ExecuteNonQuery();
                         }
@@ -256,7 +256,7 @@ namespace SWAT_InputFileGen
                             // range table's Default, though that Default was still converted to
                             // double above and must parse.
                             strSQL = "UPDATE " + strValTable + " SET " + strVar + " = '';";
-                            cmd = new System.Data.OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
+                            cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
                             cmd.CommandTimeout = 30;
                             cmd.ExecuteNonQuery();
                         }
@@ -266,7 +266,7 @@ namespace SWAT_InputFileGen
                             // locale a default like 0.5 becomes "0,5" and the UPDATE statement
                             // breaks.
                             strSQL = "UPDATE " + strValTable + " SET " + strVar + " = " + Convert.ToString(Default) + ";";
-                            cmd = new System.Data.OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
+                            cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
                             cmd.CommandTimeout = 30;
                             cmd.ExecuteNonQuery();
                         }
@@ -286,11 +286,11 @@ namespace SWAT_InputFileGen
                         Module1.cnSwatParam.Open();
                     }
                     string strSQL = "DROP TABLE " + strRangeTable + ";";
-                    cmd = new System.Data.OleDb.OleDbCommand(strSQL, Module1.cnSwatParam);
+                    cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatParam);
                     cmd.CommandTimeout = 30;
                     cmd.ExecuteNonQuery();
                     strSQL = "SELECT * INTO " + strRangeTable + " IN '" + Module1.m_wsnSwatGDB + "' FROM " + strRangeTable + ";";
-                    cmd = new System.Data.OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
+                    cmd = new OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
                     cmd.CommandTimeout = 30;
                     cmd.ExecuteNonQuery();
                 }
@@ -303,7 +303,7 @@ namespace SWAT_InputFileGen
 
         private void cmdUpdate_Click(object sender, System.EventArgs e)
         {
-            System.Data.OleDb.OleDbCommand cmd;
+            OleDb.OleDbCommand cmd;
             string strValTable = null;
             // Errors are shown to the user rather than propagated.
             try
@@ -407,7 +407,7 @@ namespace SWAT_InputFileGen
                 {
                     strValTable = "lidrng";
                     string strSQL = "SELECT * INTO " + strValTable + " IN '" + Module1.m_wsnSwatGDB + "' FROM " + strValTable + ";";
-                    cmd = new System.Data.OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
+                    cmd = new OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
                     cmd.CommandTimeout = 30;
                     cmd.ExecuteNonQuery();
                 }
@@ -420,7 +420,7 @@ namespace SWAT_InputFileGen
                 {
                     strValTable = "ElevationBandrng";
                     string strSQL = "SELECT * INTO " + strValTable + " IN '" + Module1.m_wsnSwatGDB + "' FROM " + strValTable + ";";
-                    cmd = new System.Data.OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
+                    cmd = new OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
                     cmd.CommandTimeout = 30;
                     cmd.ExecuteNonQuery();
                 }
@@ -439,13 +439,13 @@ namespace SWAT_InputFileGen
                 if (mSwatFunctions.AccessTableExists2(ref Module1.cnSwatParam, ref strTableName))
                 {
                     string strSQL = "DROP TABLE tblOutputVars;";
-                    cmd = new System.Data.OleDb.OleDbCommand(strSQL, Module1.cnSwatParam);
+                    cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatParam);
                     cmd.CommandTimeout = 30;
                     cmd.ExecuteNonQuery();
                 }
                 {
                     string strSQL = "SELECT * INTO tblOutputVars IN '" + Module1.m_wsnSwatGDB + "' FROM tblOutputVars;";
-                    cmd = new System.Data.OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
+                    cmd = new OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
                     cmd.CommandTimeout = 30;
                     cmd.ExecuteNonQuery();
                 }

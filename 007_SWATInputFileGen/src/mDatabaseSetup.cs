@@ -20,7 +20,6 @@ using Microsoft.VisualBasic;
 using System.Runtime.CompilerServices;
 using System.Collections.Generic;
 using Scripting;
-using ESRI.ArcGIS.DataSourcesOleDB;
 
 //************************************************************
 //This module contains subroutines and functions for the

@@ -20,6 +20,22 @@ INSERT INTO TSType (OBJECTID, TSTypeID, Variable, IsRegular, DataType, Interval,
     (5, 5, 'Daily Relative Humidity', -1, 'Average', '1 Day', 'Recorded'),
     (6, 6, 'Daily Average Wind Speed', -1, 'Average', '1 Day', 'Recorded');
 
+-- Weather generator stations (007 Weather Stations: each subbasin takes the nearest one). Latitude
+-- and longitude as the stand-in's projection gives them (it keeps coordinates as they are): near
+-- the test watershed of 008's DEM.
+CREATE TABLE userwgn (
+    OBJECTID INTEGER PRIMARY KEY,
+    STATION TEXT(50) COLLATE NOCASE,
+    WLATITUDE DOUBLE,
+    WLONGITUDE DOUBLE,
+    WELEV DOUBLE,
+    RAIN_YRS DOUBLE
+);
+INSERT INTO userwgn (OBJECTID, STATION, WLATITUDE, WLONGITUDE, WELEV, RAIN_YRS) VALUES
+    (1, 'WGN_NORTH', 4000800, 500300, 140, 20),
+    (2, 'WGN_EAST', 4000600, 500800, 135, 20),
+    (3, 'WGN_FAR', 3990000, 490000, 200, 20);
+
 -- USGS land use/land cover codes with the SWAT land use each stands for (005's land use lookup,
 -- "LULC USGS Table": the code in column 1, the land use in column 2).
 CREATE TABLE usgs (
@@ -33,3 +49,245 @@ INSERT INTO usgs (OBJECTID, LUCODE, LANDUSE) VALUES
     (3, 22, 'PAST'),
     (4, 41, 'FRST'),
     (5, 52, 'WATR');
+
+-- The lookup's NLCD 1992, NLCD 2001/2006 and Cropland Data Layer options: code, land use.
+CREATE TABLE nlcd_lu (
+    OBJECTID INTEGER PRIMARY KEY,
+    LUCODE INTEGER,
+    LANDUSE TEXT(4) COLLATE NOCASE
+);
+INSERT INTO nlcd_lu (OBJECTID, LUCODE, LANDUSE) VALUES
+    (1, 11, 'WATR'), (2, 21, 'URBN'), (3, 41, 'FRST'), (4, 81, 'PAST'), (5, 82, 'AGRL');
+CREATE TABLE nlcd2001_lu (
+    OBJECTID INTEGER PRIMARY KEY,
+    LUCODE INTEGER,
+    LANDUSE TEXT(4) COLLATE NOCASE
+);
+INSERT INTO nlcd2001_lu (OBJECTID, LUCODE, LANDUSE) VALUES
+    (1, 11, 'WATR'), (2, 21, 'URBN'), (3, 41, 'FRST'), (4, 81, 'PAST'), (5, 82, 'AGRL');
+CREATE TABLE CDL_lu (
+    OBJECTID INTEGER PRIMARY KEY,
+    LUCODE INTEGER,
+    LANDUSE TEXT(4) COLLATE NOCASE
+);
+INSERT INTO CDL_lu (OBJECTID, LUCODE, LANDUSE) VALUES
+    (1, 1, 'CORN'), (2, 5, 'SOYB'), (3, 111, 'WATR'), (4, 121, 'URBN'), (5, 141, 'FRST');
+
+-- Land covers and plants (crop) and urban land uses (urban): every land use of the lookup must be
+-- one of their CPNM or URBNAME; the hand edit of a land use lists code and name (CROPNAME, URBFLNM).
+CREATE TABLE crop (
+    OBJECTID INTEGER PRIMARY KEY,
+    ICNUM INTEGER,
+    CPNM TEXT(4) COLLATE NOCASE,
+    IDC INTEGER,
+    CROPNAME TEXT(30) COLLATE NOCASE
+);
+INSERT INTO crop (OBJECTID, ICNUM, CPNM, IDC, CROPNAME) VALUES
+    (1, 1, 'AGRL', 4, 'Agricultural Land-Generic'),
+    (2, 2, 'PAST', 6, 'Pasture'),
+    (3, 3, 'FRST', 7, 'Forest-Mixed'),
+    (4, 4, 'WATR', 6, 'Water'),
+    (5, 5, 'CORN', 4, 'Corn'),
+    (6, 6, 'SOYB', 1, 'Soybean');
+CREATE TABLE urban (
+    OBJECTID INTEGER PRIMARY KEY,
+    IUNUM INTEGER,
+    URBNAME TEXT(4) COLLATE NOCASE,
+    URBFLNM TEXT(55) COLLATE NOCASE
+);
+INSERT INTO urban (OBJECTID, IUNUM, URBNAME, URBFLNM) VALUES
+    (1, 1, 'URBN', 'Residential'),
+    (2, 2, 'URHD', 'Residential-High Density'),
+    (3, 3, 'UCOM', 'Commercial');
+
+-- User soils: the soils a project defines by name (005's UserSoil choice checks its soil names
+-- against SNAM, and lists them to pick one for a row of the soil grid).
+CREATE TABLE usersoil (
+    OBJECTID INTEGER PRIMARY KEY,
+    MUID TEXT(10) COLLATE NOCASE,
+    SEQN INTEGER,
+    SNAM TEXT(30) COLLATE NOCASE,
+    S5ID TEXT(6) COLLATE NOCASE
+);
+INSERT INTO usersoil (OBJECTID, MUID, SEQN, SNAM, S5ID) VALUES
+    (1, '1', 1, 'LOAMA', ''),
+    (2, '2', 1, 'SILTB', ''),
+    (3, '3', 1, 'CLAYC', '');
+
+-- 004 Edit SWAT Input: the parameter-database editors (Databases) edit these tables; each column's
+-- row in its range table (CRNAME, MIN_, MAX_, DEF) bounds the value an editor accepts. The range
+-- tables of the project tables (bsn, wwq, res, pp) bound the Watershed Data, Reservoirs and Point
+-- Source editors. CN2A..CN2D: curve numbers of the crop and urban land uses (SCS lookup).
+ALTER TABLE crop ADD COLUMN CN2A DOUBLE;
+ALTER TABLE crop ADD COLUMN CN2B DOUBLE;
+ALTER TABLE crop ADD COLUMN CN2C DOUBLE;
+ALTER TABLE crop ADD COLUMN CN2D DOUBLE;
+ALTER TABLE urban ADD COLUMN CN2A DOUBLE;
+ALTER TABLE urban ADD COLUMN CN2B DOUBLE;
+ALTER TABLE urban ADD COLUMN CN2C DOUBLE;
+ALTER TABLE urban ADD COLUMN CN2D DOUBLE;
+CREATE TABLE fert (OBJECTID INTEGER PRIMARY KEY, IFNUM INTEGER, FERTNM TEXT(8) COLLATE NOCASE, FMINN DOUBLE, FMINP DOUBLE);
+INSERT INTO fert (OBJECTID, IFNUM, FERTNM, FMINN, FMINP) VALUES (1, 1, 'Elem-N', 1, 0), (2, 2, 'Elem-P', 0, 1);
+CREATE TABLE pest (OBJECTID INTEGER PRIMARY KEY, IPNUM INTEGER, PESTNAME TEXT(17) COLLATE NOCASE, SKOC DOUBLE, WOF DOUBLE);
+INSERT INTO pest (OBJECTID, IPNUM, PESTNAME, SKOC, WOF) VALUES (1, 1, 'Atrazine', 100, 0.45);
+CREATE TABLE till (OBJECTID INTEGER PRIMARY KEY, ITNUM INTEGER, TILLNM TEXT(8) COLLATE NOCASE, EFFMIX DOUBLE, DEPTIL DOUBLE);
+INSERT INTO till (OBJECTID, ITNUM, TILLNM, EFFMIX, DEPTIL) VALUES (1, 1, 'ZERO', 0.05, 10);
+CREATE TABLE septwq (OBJECTID INTEGER PRIMARY KEY, IST INTEGER, SPTNAME TEXT(20) COLLATE NOCASE, SPTFULLNAME TEXT(70), IDSPTTYPE INTEGER, SPTQ DOUBLE, BOD DOUBLE, TSS DOUBLE, TN DOUBLE, NH4 DOUBLE, NO3 DOUBLE, NO2 DOUBLE, ORGN DOUBLE, TP DOUBLE, PO4 DOUBLE, ORGP DOUBLE, FCOLI DOUBLE);
+INSERT INTO septwq (OBJECTID, IST, SPTNAME, SPTFULLNAME, IDSPTTYPE, SPTQ, BOD, TSS, TN, NH4, NO3, NO2, ORGN, TP, PO4, ORGP, FCOLI) VALUES (1, 1, 'Generic', 'Generic type septic system', 1, 0.227, 129, 178, 60.2, 41.1, 0.4, 0, 18.7, 10.4, 5.6, 4.8, 1E7);
+CREATE TABLE lid (OBJECTID INTEGER PRIMARY KEY, LID_NAME TEXT(20) COLLATE NOCASE, LID_FARAC DOUBLE);
+INSERT INTO lid (OBJECTID, LID_NAME, LID_FARAC) VALUES (1, 'Green roof', 0.1);
+CREATE TABLE usersoilrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO usersoilrng (CRNAME, MIN_, MAX_, DEF) VALUES ('SEQN', 1, 99, 'Sequence number');
+CREATE TABLE croprng (OBJECTID INTEGER PRIMARY KEY, CNUM INTEGER, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO croprng (CNUM, CRNAME, MIN_, MAX_, DEF) VALUES (1, 'IDC', 1, 7, 'Land cover/plant classification'),
+    (2, 'CN2A', 0, 100, 'Curve number, soil group A'), (3, 'CN2B', 0, 100, 'Curve number, soil group B'),
+    (4, 'CN2C', 0, 100, 'Curve number, soil group C'), (5, 'CN2D', 0, 100, 'Curve number, soil group D');
+CREATE TABLE urbanrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO urbanrng (CRNAME, MIN_, MAX_, DEF) VALUES ('CN2A', 0, 100, 'Curve number, soil group A'),
+    ('CN2B', 0, 100, 'Curve number, soil group B'), ('CN2C', 0, 100, 'Curve number, soil group C'), ('CN2D', 0, 100, 'Curve number, soil group D');
+CREATE TABLE fertrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO fertrng (CRNAME, MIN_, MAX_, DEF) VALUES ('FMINN', 0, 1, 'Fraction of mineral N'), ('FMINP', 0, 1, 'Fraction of mineral P');
+CREATE TABLE pestrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO pestrng (CRNAME, MIN_, MAX_, DEF) VALUES ('SKOC', 0, 1000000, 'Soil adsorption coefficient'), ('WOF', 0, 1, 'Wash-off fraction');
+CREATE TABLE tillrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO tillrng (CRNAME, MIN_, MAX_, DEF) VALUES ('EFFMIX', 0, 1, 'Mixing efficiency'), ('DEPTIL', 0, 500, 'Depth of mixing (mm)');
+CREATE TABLE userwgnrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO userwgnrng (CRNAME, MIN_, MAX_, DEF) VALUES ('WELEV', -200, 9000, 'Elevation (m)'), ('RAIN_YRS', 0, 100, 'Years of maximum half-hour rain records');
+CREATE TABLE mgtscs (OBJECTID INTEGER PRIMARY KEY, CONDITION TEXT(30) COLLATE NOCASE, CONSUB INTEGER, CROP TEXT(60), COVER TEXT(60), A DOUBLE, B DOUBLE, C DOUBLE, D DOUBLE);
+INSERT INTO mgtscs (CONDITION, CONSUB, CROP, COVER, A, B, C, D) VALUES ('Fallow:', NULL, 'Bare soil', NULL, 77, 86, 91, 94), ('Row crop:', NULL, 'Straight row', 'Good', 67, 78, 85, 89),
+    ('Small Grain:', NULL, 'Straight row', 'Good', 63, 75, 83, 87), ('CLose-seeded:', 1, 'Straight row', 'Good', 58, 72, 81, 85), ('Pasture or Range:', NULL, 'Pasture', 'Good', 39, 61, 74, 80),
+    ('Meadow:', NULL, NULL, 'Good', 30, 58, 71, 78), ('Woods:', NULL, NULL, 'Good', 30, 55, 70, 77), ('Farmsteads:', NULL, NULL, NULL, 59, 74, 82, 86),
+    ('Roads(dirt)', NULL, NULL, NULL, 72, 82, 87, 89), ('Roads(hard surface)', NULL, NULL, NULL, 74, 84, 90, 92);
+CREATE TABLE septwqrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO septwqrng (CRNAME, MIN_, MAX_, DEF) VALUES ('SPTQ', 0, 1, 'Septic effluent flow (m3/capita/day)');
+CREATE TABLE lidrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO lidrng (CRNAME, MIN_, MAX_, DEF) VALUES ('LID_FARAC', 0, 1, 'Fraction of area');
+CREATE TABLE bsnrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO bsnrng (CRNAME, MIN_, MAX_, DEF) VALUES ('SFTMP', -20, 20, 'Snowfall temperature'), ('SURLAG', 0.05, 24, 'Surface runoff lag coefficient'), ('IEVENT', 0, 1, 'Rainfall/runoff code');
+CREATE TABLE wwqrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO wwqrng (CRNAME, MIN_, MAX_, DEF) VALUES ('LAO', 1, 2, 'Light averaging option'), ('AI0', 10, 100, 'Ratio of chlorophyll-a to algal biomass');
+CREATE TABLE resrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO resrng (CRNAME, MIN_, MAX_, DEF) VALUES ('RES_ESA', 0, 5000, 'Emergency spillway surface area (ha)'), ('RES_EVOL', 0, 1000000, 'Emergency spillway volume (10^4 m3)');
+CREATE TABLE pprng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO pprng (CRNAME, MIN_, MAX_, DEF) VALUES ('TYPE', 7, 11, 'Data type: 11 constant, 8 annual, 7 monthly, 10 daily records'), ('FLOCNST', 0, 1000000, 'Constant daily flow (m3)'), ('SEDCNST', 0, 1000000, 'Constant daily sediment (t)');
+CREATE TABLE autoinpar (OBJECTID INTEGER PRIMARY KEY, PARAMETER TEXT(20) COLLATE NOCASE, TabName TEXT(10) COLLATE NOCASE, IMET INTEGER, Type INTEGER, MIN_ DOUBLE, MAX_ DOUBLE);
+INSERT INTO autoinpar (PARAMETER, TabName, IMET, Type, MIN_, MAX_) VALUES ('SURLAG', 'BSN', 2, 1, -3, 6), ('GWQMN', 'GW', 1, 2, 0, 5000), ('ALPHA_BF', 'GW', 2, 2, -0.04, 0.5), ('CN2', 'MGT1', 3, 3, 0.75, 1.15), ('ESCO', 'HRU', 2, 3, -0.2, 0.05), ('SOL_AWC', 'SOL', 3, 3, 0.75, 1.25);
+
+-- 007 Write Input Tables: each writer builds its project table from its range table: CRNAME (a
+-- column; REPEAT_VAR > 1 gives CRNAME1..n), FORMAT (its Jet type) and Default (its value where the
+-- project has none), keys first. defaultmgt: the operations every land cover of the crop table gets
+-- (plant, then harvest and kill, by fraction of heat units). usersoil: the layers of its soils;
+-- crop OV_N: Manning's n of overland flow (the defaults of Write All's question).
+CREATE TABLE solrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO solrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('HRU', 'INTEGER', 1, NULL, NULL, NULL, 'HRU'),
+    ('LANDUSE', 'TEXT(4)', 1, NULL, NULL, NULL, 'Land use'), ('SOIL', 'TEXT(60)', 1, NULL, NULL, NULL, 'Soil'), ('SLOPE_CD', 'TEXT(30)', 1, NULL, NULL, NULL, 'Slope class'),
+    ('SNAM', 'TEXT(30)', 1, NULL, NULL, NULL, 'Soil name'), ('NLAYERS', 'INTEGER', 1, 1, 1, 10, 'Number of layers'), ('HYDGRP', 'TEXT(1)', 1, NULL, NULL, NULL, 'Hydrologic soil group'),
+    ('SOL_ZMX', 'DOUBLE', 1, 0, 0, 3500, 'Maximum rooting depth (mm)'), ('ANION_EXCL', 'DOUBLE', 1, 0.5, 0.01, 1, 'Fraction of porosity from which anions are excluded'),
+    ('SOL_Z', 'DOUBLE', 10, 0, 0, 3500, 'Depth to bottom of layer (mm)'), ('SOL_BD', 'DOUBLE', 10, 0, 0.9, 2.5, 'Moist bulk density (g/cm3)'),
+    ('SOL_AWC', 'DOUBLE', 10, 0, 0, 1, 'Available water capacity (mm/mm)'), ('SOL_K', 'DOUBLE', 10, 0, 0, 2000, 'Saturated hydraulic conductivity (mm/hr)');
+ALTER TABLE usersoil ADD COLUMN NLAYERS INTEGER;
+ALTER TABLE usersoil ADD COLUMN HYDGRP TEXT(1);
+ALTER TABLE usersoil ADD COLUMN SOL_ZMX DOUBLE;
+ALTER TABLE usersoil ADD COLUMN SOL_Z1 DOUBLE;
+ALTER TABLE usersoil ADD COLUMN SOL_Z2 DOUBLE;
+ALTER TABLE usersoil ADD COLUMN SOL_BD1 DOUBLE;
+ALTER TABLE usersoil ADD COLUMN SOL_BD2 DOUBLE;
+ALTER TABLE usersoil ADD COLUMN SOL_AWC1 DOUBLE;
+ALTER TABLE usersoil ADD COLUMN SOL_AWC2 DOUBLE;
+ALTER TABLE usersoil ADD COLUMN SOL_K1 DOUBLE;
+ALTER TABLE usersoil ADD COLUMN SOL_K2 DOUBLE;
+UPDATE usersoil SET NLAYERS = 2, HYDGRP = 'B', SOL_ZMX = 1000, SOL_Z1 = 300, SOL_Z2 = 1000, SOL_BD1 = 1.4, SOL_BD2 = 1.5, SOL_AWC1 = 0.15, SOL_AWC2 = 0.12, SOL_K1 = 20, SOL_K2 = 10 WHERE SNAM = 'LOAMA';
+UPDATE usersoil SET NLAYERS = 2, HYDGRP = 'C', SOL_ZMX = 1200, SOL_Z1 = 250, SOL_Z2 = 1200, SOL_BD1 = 1.35, SOL_BD2 = 1.45, SOL_AWC1 = 0.2, SOL_AWC2 = 0.18, SOL_K1 = 8, SOL_K2 = 4 WHERE SNAM = 'SILTB';
+UPDATE usersoil SET NLAYERS = 2, HYDGRP = 'D', SOL_ZMX = 900, SOL_Z1 = 200, SOL_Z2 = 900, SOL_BD1 = 1.3, SOL_BD2 = 1.4, SOL_AWC1 = 0.14, SOL_AWC2 = 0.13, SOL_K1 = 2, SOL_K2 = 1 WHERE SNAM = 'CLAYC';
+ALTER TABLE crop ADD COLUMN OV_N DOUBLE;
+UPDATE crop SET OV_N = CASE CPNM WHEN 'PAST' THEN 0.15 WHEN 'FRST' THEN 0.1 WHEN 'WATR' THEN 0.01 ELSE 0.14 END;
+UPDATE crop SET CN2A = 67, CN2B = 77, CN2C = 83, CN2D = 87 WHERE CPNM IN ('AGRL', 'CORN', 'SOYB');
+UPDATE crop SET CN2A = 49, CN2B = 69, CN2C = 79, CN2D = 84 WHERE CPNM = 'PAST';
+UPDATE crop SET CN2A = 36, CN2B = 60, CN2C = 73, CN2D = 79 WHERE CPNM = 'FRST';
+UPDATE crop SET CN2A = 92, CN2B = 92, CN2C = 92, CN2D = 92 WHERE CPNM = 'WATR';
+CREATE TABLE wgnrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO wgnrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('STATION', 'TEXT(50)', 1, NULL, NULL, NULL, 'Weather generator station'),
+    ('WLATITUDE', 'DOUBLE', 1, 0, -90, 90, 'Latitude'), ('WLONGITUDE', 'DOUBLE', 1, 0, -180, 180, 'Longitude'), ('WELEV', 'DOUBLE', 1, 0, -200, 9000, 'Elevation (m)'),
+    ('RAIN_YRS', 'DOUBLE', 1, 10, 0, 100, 'Years of maximum half-hour rain records'), ('TMPMX', 'DOUBLE', 12, 0, -30, 50, 'Average maximum air temperature by month (C)'),
+    ('TMPMN', 'DOUBLE', 12, 0, -40, 40, 'Average minimum air temperature by month (C)'), ('PCPMM', 'DOUBLE', 12, 0, 0, 600, 'Average precipitation by month (mm)');
+CREATE TABLE subrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO subrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('SUB_KM', 'DOUBLE', 1, 0, 0, 100000, 'Area (km2)'),
+    ('SUB_LAT', 'DOUBLE', 1, 0, -90, 90, 'Latitude'), ('SUB_ELEV', 'DOUBLE', 1, 0, -200, 9000, 'Elevation (m)'), ('HRUTOT', 'INTEGER', 1, 0, 1, 10000, 'Number of HRUs'),
+    ('IRGAGE', 'INTEGER', 1, 0, 0, 1000, 'Rain gage'), ('ITGAGE', 'INTEGER', 1, 0, 0, 1000, 'Temperature gage'), ('PLAPS', 'DOUBLE', 1, 0, -1000, 1000, 'Precipitation lapse rate (mm/km)'),
+    ('TLAPS', 'DOUBLE', 1, 0, -10, 10, 'Temperature lapse rate (C/km)'), ('CH_L1', 'DOUBLE', 1, 0, 0, 500, 'Longest tributary channel length (km)'), ('CH_S1', 'DOUBLE', 1, 0, 0, 10, 'Tributary channel slope (m/m)'),
+    ('CH_W1', 'DOUBLE', 1, 0, 0, 1000, 'Tributary channel width (m)'), ('CH_K1', 'DOUBLE', 1, 0, 0, 300, 'Tributary channel conductivity (mm/hr)'), ('CH_N1', 'DOUBLE', 1, 0.014, 0.01, 30, 'Tributary channel Manning''s n');
+CREATE TABLE hrurng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO hrurng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('HRU', 'INTEGER', 1, NULL, NULL, NULL, 'HRU'),
+    ('LANDUSE', 'TEXT(4)', 1, NULL, NULL, NULL, 'Land use'), ('SOIL', 'TEXT(60)', 1, NULL, NULL, NULL, 'Soil'), ('SLOPE_CD', 'TEXT(30)', 1, NULL, NULL, NULL, 'Slope class'),
+    ('HRU_FR', 'DOUBLE', 1, 0, 0, 1, 'Fraction of subbasin area'), ('SLSUBBSN', 'DOUBLE', 1, 50, 10, 150, 'Average slope length (m)'), ('HRU_SLP', 'DOUBLE', 1, 0, 0, 1, 'Average slope steepness (m/m)'),
+    ('OV_N', 'DOUBLE', 1, 0.1, 0.01, 30, 'Manning''s n for overland flow'), ('CANMX', 'DOUBLE', 1, 0, 0, 100, 'Maximum canopy storage (mm)'),
+    ('ESCO', 'DOUBLE', 1, 0.95, 0, 1, 'Soil evaporation compensation factor'), ('EPCO', 'DOUBLE', 1, 1, 0, 1, 'Plant uptake compensation factor');
+CREATE TABLE rterng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO rterng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('CH_W2', 'DOUBLE', 1, 0, 0, 1000, 'Main channel width (m)'),
+    ('CH_D', 'DOUBLE', 1, 0, 0, 30, 'Main channel depth (m)'), ('CH_S2', 'DOUBLE', 1, 0, 0, 10, 'Main channel slope (m/m)'), ('CH_L2', 'DOUBLE', 1, 0, 0, 500, 'Main channel length (km)'),
+    ('CH_N2', 'DOUBLE', 1, 0.014, 0, 0.3, 'Main channel Manning''s n'), ('CH_K2', 'DOUBLE', 1, 0, 0, 500, 'Main channel conductivity (mm/hr)'),
+    ('CH_COV1', 'DOUBLE', 1, 0, -0.05, 0.6, 'Channel erodibility factor'), ('CH_COV2', 'DOUBLE', 1, 0, -0.001, 1, 'Channel cover factor'), ('ALPHA_BNK', 'DOUBLE', 1, 0, 0, 1, 'Bank storage baseflow factor');
+CREATE TABLE gwrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO gwrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('HRU', 'INTEGER', 1, NULL, NULL, NULL, 'HRU'),
+    ('LANDUSE', 'TEXT(4)', 1, NULL, NULL, NULL, 'Land use'), ('SOIL', 'TEXT(60)', 1, NULL, NULL, NULL, 'Soil'), ('SLOPE_CD', 'TEXT(30)', 1, NULL, NULL, NULL, 'Slope class'),
+    ('SHALLST', 'DOUBLE', 1, 1000, 0, 50000, 'Initial shallow aquifer water (mm)'), ('DEEPST', 'DOUBLE', 1, 1000, 0, 50000, 'Initial deep aquifer water (mm)'),
+    ('GW_DELAY', 'DOUBLE', 1, 31, 0, 500, 'Groundwater delay (days)'), ('ALPHA_BF', 'DOUBLE', 1, 0.048, 0, 1, 'Baseflow alpha factor'),
+    ('GWQMN', 'DOUBLE', 1, 1000, 0, 5000, 'Threshold depth for return flow (mm)'), ('GW_REVAP', 'DOUBLE', 1, 0.02, 0.02, 0.2, 'Revap coefficient'),
+    ('REVAPMN', 'DOUBLE', 1, 750, 0, 1000, 'Threshold depth for revap (mm)'), ('RCHRG_DP', 'DOUBLE', 1, 0.05, 0, 1, 'Deep aquifer percolation fraction');
+CREATE TABLE wusrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO wusrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'),
+    ('WUPND', 'DOUBLE', 12, 0, 0, 10000, 'Water removed from ponds by month (10^4 m3/day)'), ('WURCH', 'DOUBLE', 12, 0, 0, 10000, 'Water removed from the reach by month (10^4 m3/day)'),
+    ('WUSHAL', 'DOUBLE', 12, 0, 0, 10000, 'Water removed from the shallow aquifer by month (10^4 m3/day)'), ('WUDEEP', 'DOUBLE', 12, 0, 0, 10000, 'Water removed from the deep aquifer by month (10^4 m3/day)');
+CREATE TABLE mgt1rng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO mgt1rng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('HRU', 'INTEGER', 1, NULL, NULL, NULL, 'HRU'),
+    ('LANDUSE', 'TEXT(4)', 1, NULL, NULL, NULL, 'Land use'), ('SOIL', 'TEXT(60)', 1, NULL, NULL, NULL, 'Soil'), ('SLOPE_CD', 'TEXT(30)', 1, NULL, NULL, NULL, 'Slope class'),
+    ('PLANT_ID', 'INTEGER', 1, 0, 0, 200, 'Land cover (crop ICNUM)'), ('IGRO', 'INTEGER', 1, 0, 0, 1, 'Land cover growing at the start'), ('BIOMIX', 'DOUBLE', 1, 0.2, 0, 1, 'Biological mixing efficiency'),
+    ('CN2', 'DOUBLE', 1, 70, 35, 98, 'Curve number II'), ('USLE_P', 'DOUBLE', 1, 1, 0, 1, 'USLE support practice factor'),
+    ('IURBAN', 'INTEGER', 1, 0, 0, 2, 'Urban simulation code'), ('URBLU', 'INTEGER', 1, 0, 0, 100, 'Urban land type (urban IUNUM)'), ('NROT', 'INTEGER', 1, 0, 0, 50, 'Years of rotation');
+CREATE TABLE mgt2rng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO mgt2rng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('HRU', 'INTEGER', 1, NULL, NULL, NULL, 'HRU'),
+    ('LANDUSE', 'TEXT(4)', 1, NULL, NULL, NULL, 'Land use'), ('SOIL', 'TEXT(60)', 1, NULL, NULL, NULL, 'Soil'), ('SLOPE_CD', 'TEXT(30)', 1, NULL, NULL, NULL, 'Slope class'),
+    ('YEAR', 'INTEGER', 1, 1, 1, 100, 'Rotation year'), ('MONTH', 'INTEGER', 1, 0, 0, 12, 'Month'), ('DAY', 'INTEGER', 1, 0, 0, 31, 'Day'),
+    ('HUSC', 'DOUBLE', 1, 0, 0, 2, 'Fraction of heat units'), ('MGT_OP', 'INTEGER', 1, 0, 0, 17, 'Operation code'), ('OP_NUM', 'INTEGER', 1, 0, 0, 1000, 'Operation number'),
+    ('PLANT_ID', 'INTEGER', 1, 0, 0, 200, 'Plant (crop ICNUM)'), ('HEAT_UNITS', 'DOUBLE', 1, 1800, 0, 3500, 'Heat units to maturity'), ('CNOP', 'DOUBLE', 1, 0, 0, 100, 'Curve number of the operation');
+CREATE TABLE defaultmgt (OBJECTID INTEGER PRIMARY KEY, OP_NUM INTEGER, MGT_OP INTEGER, HUSC DOUBLE);
+INSERT INTO defaultmgt (OP_NUM, MGT_OP, HUSC) VALUES (1, 1, 0.15), (2, 5, 1.2);
+CREATE TABLE chmrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO chmrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('HRU', 'INTEGER', 1, NULL, NULL, NULL, 'HRU'),
+    ('LANDUSE', 'TEXT(4)', 1, NULL, NULL, NULL, 'Land use'), ('SOIL', 'TEXT(60)', 1, NULL, NULL, NULL, 'Soil'), ('SLOPE_CD', 'TEXT(30)', 1, NULL, NULL, NULL, 'Slope class'),
+    ('SOL_NO3', 'DOUBLE', 10, 0, 0, 100, 'Initial nitrate by layer (mg/kg)'), ('SOL_ORGN', 'DOUBLE', 10, 0, 0, 10000, 'Initial organic N by layer (mg/kg)'),
+    ('SOL_LABP', 'DOUBLE', 10, 5, 0, 100, 'Initial labile P by layer (mg/kg)'), ('SOL_ORGP', 'DOUBLE', 10, 0, 0, 4000, 'Initial organic P by layer (mg/kg)');
+CREATE TABLE pndrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO pndrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('PND_FR', 'DOUBLE', 1, 0, 0, 1, 'Fraction of subbasin draining into ponds'),
+    ('PND_PSA', 'DOUBLE', 1, 0, 0, 5000, 'Pond principal spillway surface area (ha)'), ('PND_PVOL', 'DOUBLE', 1, 0, 0, 10000, 'Pond principal spillway volume (10^4 m3)'), ('WET_FR', 'DOUBLE', 1, 0, 0, 1, 'Fraction of subbasin draining into wetlands');
+CREATE TABLE swqrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO swqrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('RS1', 'DOUBLE', 1, 1, 0.15, 1.82, 'Algal settling rate (m/day)'),
+    ('RS2', 'DOUBLE', 1, 0.05, 0.001, 0.1, 'Benthic source rate for dissolved P'), ('RS3', 'DOUBLE', 1, 0.5, 0, 1, 'Benthic source rate for NH4-N'),
+    ('BC1', 'DOUBLE', 1, 0.55, 0.1, 1, 'Rate constant for oxidation of NH4 (1/day)'), ('BC2', 'DOUBLE', 1, 1.1, 0.2, 2, 'Rate constant for oxidation of NO2 (1/day)');
+CREATE TABLE seprng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO seprng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('HRU', 'INTEGER', 1, NULL, NULL, NULL, 'HRU'),
+    ('LANDUSE', 'TEXT(4)', 1, NULL, NULL, NULL, 'Land use'), ('SOIL', 'TEXT(60)', 1, NULL, NULL, NULL, 'Soil'), ('SLOPE_CD', 'TEXT(30)', 1, NULL, NULL, NULL, 'Slope class'),
+    ('ISEP_TYP', 'INTEGER', 1, 0, 0, 30, 'Septic system type (septwq IQNUM)'), ('ISEP_IYR', 'INTEGER', 1, 0, 0, 3000, 'Year the septic system began'),
+    ('ISEP_OPT', 'INTEGER', 1, 1, 1, 2, 'Septic system condition'), ('SEP_CAP', 'DOUBLE', 1, 0, 0, 100, 'Persons per septic system');
+CREATE TABLE opsrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO opsrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('HRU', 'INTEGER', 1, NULL, NULL, NULL, 'HRU'),
+    ('LANDUSE', 'TEXT(4)', 1, NULL, NULL, NULL, 'Land use'), ('SOIL', 'TEXT(60)', 1, NULL, NULL, NULL, 'Soil'), ('SLOPE_CD', 'TEXT(30)', 1, NULL, NULL, NULL, 'Slope class'),
+    ('IYEAR', 'INTEGER', 1, 1, 1, 3000, 'Year'), ('MONTH', 'INTEGER', 1, 1, 1, 12, 'Month'), ('DAY', 'INTEGER', 1, 1, 1, 31, 'Day'), ('MGT_OP', 'INTEGER', 1, 0, 0, 10, 'Operation code');
+CREATE TABLE ciorng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
+INSERT INTO ciorng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('NBYR', 'INTEGER', 1, 1, 1, 200, 'Years simulated'), ('IYR', 'INTEGER', 1, 2000, 1800, 2100, 'First year simulated'),
+    ('IDAF', 'INTEGER', 1, 1, 1, 366, 'First day simulated'), ('IDAL', 'INTEGER', 1, 366, 1, 366, 'Last day simulated'), ('NYSKIP', 'INTEGER', 1, 0, 0, 100, 'Years skipped in the output'),
+    ('IPRINT', 'INTEGER', 1, 1, 0, 2, 'Print code (0 monthly, 1 daily, 2 yearly)'), ('PCPSIM', 'INTEGER', 1, 2, 1, 2, 'Rainfall: 1 gages, 2 simulated'),
+    ('TMPSIM', 'INTEGER', 1, 2, 1, 2, 'Temperature: 1 gages, 2 simulated'), ('SLRSIM', 'INTEGER', 1, 2, 1, 2, 'Solar radiation: 1 gages, 2 simulated'),
+    ('RHSIM', 'INTEGER', 1, 2, 1, 2, 'Relative humidity: 1 gages, 2 simulated'), ('WNDSIM', 'INTEGER', 1, 2, 1, 2, 'Wind speed: 1 gages, 2 simulated'),
+    ('NRGAGE', 'INTEGER', 1, 0, 0, 1000, 'Rain gages'), ('NTGAGE', 'INTEGER', 1, 0, 0, 1000, 'Temperature gages'),
+    ('ICLB', 'INTEGER', 1, 0, 0, 6, 'Analysis: 0 none, 1 sensitivity, 2 calibration, 4-6 rerun best/good/uncertainty');
+ALTER TABLE bsnrng ADD COLUMN FORMAT TEXT(20);
+ALTER TABLE bsnrng ADD COLUMN REPEAT_VAR INTEGER;
+ALTER TABLE bsnrng ADD COLUMN "Default" DOUBLE;
+UPDATE bsnrng SET FORMAT = 'DOUBLE', REPEAT_VAR = 1, "Default" = CASE CRNAME WHEN 'SFTMP' THEN 1 WHEN 'SURLAG' THEN 4 ELSE 0 END;
+UPDATE bsnrng SET FORMAT = 'INTEGER' WHERE CRNAME = 'IEVENT';
+ALTER TABLE wwqrng ADD COLUMN FORMAT TEXT(20);
+ALTER TABLE wwqrng ADD COLUMN REPEAT_VAR INTEGER;
+ALTER TABLE wwqrng ADD COLUMN "Default" DOUBLE;
+UPDATE wwqrng SET FORMAT = 'DOUBLE', REPEAT_VAR = 1, "Default" = CASE CRNAME WHEN 'LAO' THEN 2 ELSE 50 END;
+UPDATE wwqrng SET FORMAT = 'INTEGER' WHERE CRNAME = 'LAO';

@@ -10,17 +10,18 @@ Imports ESRI.ArcGIS.DataSourcesRaster
 Namespace ESRI.ArcGIS.Carto
 
     ''' <summary>What feature and raster layers share: their display table (the layer's own table,
-    ''' which the layer implements as ITable) and the join kept on it.</summary>
+    ''' which the layer implements as ITable, with the fields of the table joined to it) and the join kept on it.</summary>
     Public MustInherit Class JoinableLayer
         Implements IDisplayTable, IDisplayRelationshipClass
 
         Private m_RelClass As IRelationshipClass
         Private m_JoinType As esriJoinType
 
-        ''' <summary>The table of the layer as it is shown (a join is kept as a setting).</summary>
+        ''' <summary>The table of the layer as it is shown: its own table, or with a join the joined table.</summary>
         Public ReadOnly Property DisplayTable() As ITable Implements IDisplayTable.DisplayTable
             Get
-                Return CType(Me, ITable)
+                If m_RelClass Is Nothing Then Return CType(Me, ITable)
+                Return JoinedTable.Of(m_RelClass, m_JoinType)
             End Get
         End Property
 

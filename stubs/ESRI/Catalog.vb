@@ -1,8 +1,8 @@
 ' Stand-in for ArcObjects (ESRI.ArcGIS.Catalog): catalog items named by their full path (in the
 ' Windows form the parts work with), the filters of the catalog dialog, layer files and the catalog.
 ' A dataset item opens its data through the workspace factories: a name in a .mdb through the
-' Access factory, a .shp or .dbf through the shapefile factory, anything else as a grid through the
-' raster factory.
+' Access factory, a .shp or .dbf through the shapefile factory, a .txt or .csv as a table of its lines,
+' anything else as a grid through the raster factory.
 
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geodatabase
@@ -179,6 +179,7 @@ Namespace ESRI.ArcGIS.Catalog
                     Return CType(pWorkspace, IFeatureWorkspace).OpenTable(sName)
                 End Try
             End If
+            If sExt = ".txt" OrElse sExt = ".csv" Then Return TextTable(GxObject.LocalPath(sFullName))
             If sExt = ".shp" OrElse sExt = ".dbf" Then
                 Dim pFactory As IWorkspaceFactory = New ShapefileWorkspaceFactory
                 Dim pWorkspace As IFeatureWorkspace = CType(pFactory.OpenFromFile(sFolder, 0), IFeatureWorkspace)
@@ -187,6 +188,28 @@ Namespace ESRI.ArcGIS.Catalog
             End If
             Dim pRasterFactory As IWorkspaceFactory = New RasterWorkspaceFactory
             Return CType(pRasterFactory.OpenFromFile(sFolder, 0), IRasterWorkspace).OpenRasterDataset(sName)
+        End Function
+
+        ''' <summary>A comma-separated text file with a header line of field names, as a table
+        ''' (its rows copied into a scratch table, every field text; no object ID field, the header's fields alone).</summary>
+        Private Function TextTable(ByVal sFile As String) As ITable
+            Dim lines As String() = IO.File.ReadAllLines(sFile)
+            Dim names As String() = lines(0).Split(","c)
+            Dim cols As New List(Of String)
+            For Each sName As String In names
+                cols.Add("[" & sName.Trim() & "] TEXT(255)")
+            Next
+            Dim rows As New List(Of Object())
+            For i As Integer = 1 To lines.Length - 1
+                If lines(i).Trim() = "" Then Continue For
+                Dim parts As String() = lines(i).Split(","c)
+                Dim values(names.Length - 1) As Object
+                For k As Integer = 0 To names.Length - 1
+                    values(k) = If(k < parts.Length, CObj(parts(k).Trim()), DBNull.Value)
+                Next
+                rows.Add(values)
+            Next
+            Return RasterStore.ScratchTable(IO.Path.GetFileNameWithoutExtension(sFile), String.Join(", ", cols), rows, 1, False)
         End Function
 
         ''' <summary>The dataset at the path, or Nothing.</summary>

@@ -370,7 +370,7 @@ Namespace ESRI.ArcGIS.GeoAnalyst
     End Class
 
     Public Class FeatureClassDescriptor
-        Implements IFeatureClassDescriptor
+        Implements IFeatureClassDescriptor, IGeoDataset
         Friend m_FeatureClass As IFeatureClass
         Friend m_Filter As IQueryFilter
         Friend m_Field As String = ""
@@ -381,6 +381,18 @@ Namespace ESRI.ArcGIS.GeoAnalyst
             m_Filter = queryFilter
             m_Field = If(fieldName, "")
         End Sub
+
+        ''' <summary>The feature class's extent and spatial reference.</summary>
+        Public ReadOnly Property Extent() As IEnvelope Implements IGeoDataset.Extent
+            Get
+                Return CType(m_FeatureClass, IGeoDataset).Extent
+            End Get
+        End Property
+        Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
+            Get
+                Return CType(m_FeatureClass, IGeoDataset).SpatialReference
+            End Get
+        End Property
     End Class
 
     Public Class FeatureClassDescriptorClass

@@ -421,8 +421,8 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
         Private s_TableCount As Integer
 
         ''' <summary>A new table in this process's scratch geodatabase (for attribute and statistics tables), from column definitions and rows;
-        ''' the rows' object IDs count up from iFirstOID.</summary>
-        Friend Function ScratchTable(ByVal sPrefix As String, ByVal sColumns As String, ByVal rows As List(Of Object()), Optional ByVal iFirstOID As Integer = 1) As ITable
+        ''' the rows' object IDs count up from iFirstOID (below 0: each row's first value is its object ID); without bOIDField the table has no object ID field.</summary>
+        Friend Function ScratchTable(ByVal sPrefix As String, ByVal sColumns As String, ByVal rows As List(Of Object()), Optional ByVal iFirstOID As Integer = 1, Optional ByVal bOIDField As Boolean = True) As ITable
             If s_TempMdb Is Nothing Then
                 s_TempMdb = Path.Combine(Path.GetTempPath(), "RasterTables" & Process.GetCurrentProcess().Id & ".mdb")
                 If File.Exists(s_TempMdb) Then File.Delete(s_TempMdb)
@@ -432,7 +432,7 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             Using cn As New SqliteConnection("Data Source=" & s_TempMdb)
                 cn.Open()
                 Using tr As SqliteTransaction = cn.BeginTransaction()
-                    Using cmd As New SqliteCommand("CREATE TABLE [" & sTable & "] (OBJECTID INTEGER PRIMARY KEY AUTOINCREMENT, " & sColumns & ")", cn, tr)
+                    Using cmd As New SqliteCommand("CREATE TABLE [" & sTable & "] (" & If(bOIDField, "OBJECTID INTEGER PRIMARY KEY AUTOINCREMENT, ", "") & sColumns & ")", cn, tr)
                         cmd.ExecuteNonQuery()
                     End Using
                     Dim iOID As Integer = iFirstOID
@@ -441,7 +441,7 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
                         For k As Integer = 0 To r.Length - 1
                             sParams.Add("@p" & k)
                         Next
-                        Using cmd As New SqliteCommand("INSERT INTO [" & sTable & "] VALUES (" & iOID & ", " & String.Join(", ", sParams) & ")", cn, tr)
+                        Using cmd As New SqliteCommand("INSERT INTO [" & sTable & "] VALUES (" & If(iFirstOID < 0 OrElse Not bOIDField, "", iOID & ", ") & String.Join(", ", sParams) & ")", cn, tr)
                             For k As Integer = 0 To r.Length - 1
                                 cmd.Parameters.AddWithValue("@p" & k, r(k))
                             Next

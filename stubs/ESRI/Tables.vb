@@ -89,6 +89,12 @@ Namespace ESRI.ArcGIS.Geodatabase
             For i As Integer = 0 To m_Fields.Count - 1
                 If String.Equals(m_Fields(i).Name, name, StringComparison.OrdinalIgnoreCase) Then Return i
             Next
+            ' A joined table's fields carry their table's name ("LUArea.Areaper", "landuse.vat:Value");
+            ' the bare field name finds the first of them.
+            For i As Integer = 0 To m_Fields.Count - 1
+                Dim s As String = m_Fields(i).Name
+                If s.EndsWith("." & name, StringComparison.OrdinalIgnoreCase) OrElse s.EndsWith(":" & name, StringComparison.OrdinalIgnoreCase) Then Return i
+            Next
             Return -1
         End Function
         Private Function IFields_Field(ByVal index As Integer) As IField Implements IFields.Field
@@ -537,6 +543,14 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Sub
         ''' <summary>Schema locks are not kept: every change goes straight to the data.</summary>
         Public Sub ChangeSchemaLock(ByVal schemaLock As esriSchemaLock) Implements ISchemaLock.ChangeSchemaLock
+        End Sub
+    End Class
+
+    ''' <summary>A row made with New RowClass: of no table, with no values.</summary>
+    Public Class RowClass
+        Inherits Row
+        Public Sub New()
+            MyBase.New(Nothing, New Object() {})
         End Sub
     End Class
 

@@ -205,7 +205,11 @@ Namespace AxMSFlexGridLib
             Row = e.RowIndex
             Col = e.ColumnIndex
             OnClick(EventArgs.Empty)
+            RaiseEvent ClickEvent(Me, EventArgs.Empty)
         End Sub
+
+        ''' <summary>The control's Click under the name C# callers use.</summary>
+        Public Event ClickEvent As EventHandler
 
         Private Sub Grid_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
             If e.RowIndex < 1 Or e.ColumnIndex < 0 Then Return

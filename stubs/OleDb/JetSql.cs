@@ -45,12 +45,15 @@ namespace OleDb
         public string Column;       // AlterColumn/AddCounter: the column
         public string ColumnType;   // AlterColumn: the new SQLite column type
         public string InFile;       // SelectInto/InsertIn: the database named by IN '<file>'
+        public string FromFile;     // SelectInto: the database of FROM t IN '<file>'
     }
 
     internal static class JetSql
     {
         /// <summary>Schema name under which the database of an IN '&lt;file&gt;' clause is attached.</summary>
         internal const string AttachName = "jetin";
+        /// <summary>Schema name of the database of a FROM t IN '&lt;file&gt;' clause.</summary>
+        internal const string FromName = "jetfrom";
 
         // ---------------------------------------------------------------- tokens
 
@@ -262,6 +265,16 @@ namespace OleDb
             }
             else if (first.Is("SELECT"))
             {
+                int from = FindTop(toks, sig, 1, "FROM");
+                if (from > 0 && from + 3 < sig.Count && toks[sig[from + 1]].IsName
+                    && toks[sig[from + 2]].Is("IN") && toks[sig[from + 3]].Kind == TokKind.Str)
+                {
+                    // … FROM t IN '<file>': t of that database (before INTO's tokens go)
+                    plan.FromFile = toks[sig[from + 3]].Text;
+                    string table = toks[sig[from + 1]].Text;
+                    toks.RemoveRange(sig[from + 2], sig[from + 3] - sig[from + 2] + 1);
+                    toks[sig[from + 1]] = new Tok(TokKind.Word, FromName + "." + Q(table));
+                }
                 int into = FindTop(toks, sig, 1, "INTO");
                 if (into > 0 && into + 1 < sig.Count && toks[sig[into + 1]].IsName)
                 {

@@ -100,7 +100,7 @@ namespace OleDb
             {
                 switch (plan.Kind)
                 {
-                    case PlanKind.SelectInto: return SelectInto(plan);
+                    case PlanKind.SelectInto: return InDatabase(plan.FromFile, () => SelectInto(plan), JetSql.FromName);
                     case PlanKind.InsertIn: return InDatabase(plan.InFile, () => Run(plan.Sql));
                     case PlanKind.AlterColumn: AlterColumn(plan); return -1;
                     case PlanKind.AddCounter: AddCounter(plan); return -1;
@@ -172,14 +172,14 @@ namespace OleDb
         }
 
         /// <summary>Runs action with the database of an IN '&lt;file&gt;' clause attached.</summary>
-        private int InDatabase(string file, Func<int> action)
+        private int InDatabase(string file, Func<int> action, string name = JetSql.AttachName)
         {
             if (file == null) return action();
             string path = OleDbConnection.ResolvePath(file);
             if (!System.IO.File.Exists(path))
                 throw new OleDbException("Could not find file '" + file + "'.");
             SqliteConnection c = connection.Sqlite;
-            using (var attach = new SqliteCommand("ATTACH DATABASE @file AS " + JetSql.AttachName, c))
+            using (var attach = new SqliteCommand("ATTACH DATABASE @file AS " + name, c))
             {
                 attach.Parameters.Add(new SqliteParameter("@file", path));
                 attach.ExecuteNonQuery();
@@ -190,7 +190,7 @@ namespace OleDb
             }
             finally
             {
-                using (var detach = new SqliteCommand("DETACH DATABASE " + JetSql.AttachName, c))
+                using (var detach = new SqliteCommand("DETACH DATABASE " + name, c))
                     detach.ExecuteNonQuery();
             }
         }

@@ -172,6 +172,12 @@ Namespace Scripting
             Next
         End Sub
 
+        Public ReadOnly Property Count() As Integer
+            Get
+                Return m_items.Count
+            End Get
+        End Property
+
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return m_items.GetEnumerator()
         End Function

@@ -1,0 +1,33 @@
+Namespace SWAT_InputFileEdit
+''' <summary>
+''' Edits low impact development records: from Databases the lid table of the parameter database,
+''' from Subbasins Data the lid records of the chosen subbasin in the project database.
+''' </summary>
+Public Class frmLIDEdit
+    Inherits frmRecordEdit
+
+    Public Sub New()
+        MyBase.New("lid", "lidrng", "", frmEditSubInputForm Is Nothing OrElse Not frmEditSubInputForm.Visible)
+        Me.Text = "Edit Low Impact Development (LID)"
+        If Not m_bParamDB Then
+            FilterSubInput(False)
+            AddHelper("Detention Pond", Function()
+                                     frmDPDForm = New frmDPDEdit
+                                     Return frmDPDForm
+                                 End Function)
+            AddHelper("Wet Pond", Function()
+                                     frmWPDForm = New frmWPDEdit
+                                     Return frmWPDForm
+                                 End Function)
+            AddHelper("Retention Irrigation Basin", Function()
+                                     frmRIBForm = New frmRIBEdit
+                                     Return frmRIBForm
+                                 End Function)
+            AddHelper("Sand Filter Bed", Function()
+                                     frmSFBForm = New frmSFBEdit
+                                     Return frmSFBForm
+                                 End Function)
+        End If
+    End Sub
+End Class
+End Namespace
