@@ -5,6 +5,8 @@ set -e
 cd "$(dirname "$0")"
 dotnet build ArcSWAT.slnx -nologo -v minimal
 export MONO_IOMAP=all
+# As the start does: the parts put their scratch grids in TEMP, which Windows always sets.
+export TEMP="${TEMP:-/tmp}"
 XUNIT=$(ls -d "$HOME"/.nuget/packages/xunit.runner.console/2.9.3/tools/net48 2>/dev/null || ls -d /opt/nuget/packages/xunit.runner.console/2.9.3/tools/net48)
 run() {
     if [ -n "$DISPLAY" ]; then "$@"; else xvfb-run -a "$@"; fi

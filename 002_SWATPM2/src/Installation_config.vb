@@ -133,7 +133,7 @@ Imports System.Runtime.InteropServices
     ''' </summary>
     Public Shared Function ExecuteCommand(ByVal Command1 As String, ByVal Command2 As String, ByVal Timeout As Integer) As Integer
         Try
-            Dim MyProcess As New System.Diagnostics.ProcessStartInfo(Command1, Command2)
+            Dim MyProcess As New System.Diagnostics.ProcessStartInfo(Command1.Trim(""""c).Replace("\", "/"), Command2)
             Dim ProcessObj As System.Diagnostics.Process
             MyProcess.CreateNoWindow = True
             ' UseShellExecute must be False for CreateNoWindow to take effect.

@@ -137,7 +137,7 @@ Namespace SWAT_InputFileEdit
         Try
             Dim ExitCode As Integer
             Dim Process As System.Diagnostics.Process
-            Dim ProcessInfo As New System.Diagnostics.ProcessStartInfo(Command1, Command2)
+            Dim ProcessInfo As New System.Diagnostics.ProcessStartInfo(Command1.Trim(""""c).Replace("\", "/"), Command2)
             ProcessInfo.CreateNoWindow = True
             ' CreateNoWindow only takes effect when UseShellExecute is False.
             ProcessInfo.UseShellExecute = False

@@ -59,7 +59,7 @@ Public Class frmEditDatabases
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
 
-        Form.ActiveForm.Close()
+        Me.Close()
 
     End Sub
 

@@ -214,7 +214,7 @@ Namespace SWAT_InputFileEdit
             ' cnSwatParam when it is still open.
             cnSwatInput.Close()
             cnSwatParam.Close()
-            Form.ActiveForm.Close()
+            Me.Close()
         End Sub
 
         Private Sub cboFile_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboFile.SelectedValueChanged

@@ -137,9 +137,7 @@ Public Class frmLookUpSCS
         dgSCS.SetDataBinding(dsSCSInput, "mgtscs")
     End Sub
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
-        ' This closes the form that has focus, which is this window when its own button is
-        ' clicked.
-        System.Windows.Forms.Form.ActiveForm.Close()
+        Me.Close()
     End Sub
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         Dim colCNA As Integer

@@ -87,7 +87,7 @@ Public Class frmSelPtSrc
         cnSwatInput.Close() 'Closes the database connection.
         ' Closes whichever form is active, which is this dialog while its own Cancel button is
         ' being clicked.
-        System.Windows.Forms.Form.ActiveForm.Close() 'Close the form.
+        Me.Close() 'Close the form.
     End Sub
 
     Private Sub cboSubbasin_SelectedValueChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cboSubbasin.SelectedValueChanged
@@ -110,7 +110,7 @@ Public Class frmSelPtSrc
             'Close the connection
             cnSwatInput.Close()
             'Close the form
-            System.Windows.Forms.Form.ActiveForm.Close()
+            Me.Close()
         End If
     End Sub
 End Class

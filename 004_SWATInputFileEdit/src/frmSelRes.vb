@@ -61,7 +61,7 @@ Public Class frmSelRes
         'Close connection to SwatInput database
         cnSwatInput.Close()
 
-        Windows.Forms.Form.ActiveForm.Close()
+        Me.Close()
 
     End Sub
 
@@ -87,7 +87,7 @@ Public Class frmSelRes
             'Close connection to SwatInput database
             cnSwatInput.Close()
 
-            Windows.Forms.Form.ActiveForm.Close()
+            Me.Close()
         End If
 
     End Sub

@@ -473,7 +473,7 @@ Public Class frmWriteInputFiles
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
-        Form.ActiveForm.Close()
+        Me.Close()
     End Sub
 
 #Region "ContextMenus"

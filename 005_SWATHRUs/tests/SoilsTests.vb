@@ -62,12 +62,18 @@ Partial Public Class HruAnalysisMenuTests
     <Fact>
     Public Sub SsurgoMapUnitKeysAreTheGridValues()
         Dim sWork As String = Delineated()
+        Dim rows As String()() = Nothing
         OpenSoils(Sub(f)
                       ListSoils(f)
                       CType(Ctl(f, "optSSURGO"), RadioButton).PerformClick()
+                      rows = SoilRows(f)
+                      CType(Ctl(f, "cmdReclassify2"), Button).PerformClick()
                   End Sub)
-        ' A grid with no Mukey attribute: SSURGO takes its values as the map unit keys.
+        ' A grid with no Mukey attribute: SSURGO takes its values as the map unit keys, which the
+        ' grid then lists and Reclassify takes.
         Assert.Equal({"100001", "100002", "100003"}, TableColumn(sWork & "\Watershed\Grid", "SoilsArea", "Mukey"))
+        Assert.Equal({"100001", "100002", "100003"}, rows.Select(Function(r) r(2)).ToArray())
+        Assert.Equal("Soil reclassify completed!", m_User.Messages.Last())
     End Sub
 
     <Fact>

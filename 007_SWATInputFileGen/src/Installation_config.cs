@@ -164,7 +164,7 @@ namespace SWAT_InputFileGen
 			int functionReturnValue = 0;
 			try
 			{
-				ProcessStartInfo procStartInfo = new ProcessStartInfo(Command1, Command2);
+				ProcessStartInfo procStartInfo = new ProcessStartInfo(Command1.Trim('"').Replace('\\', '/'), Command2);
 				procStartInfo.CreateNoWindow = true;
 				procStartInfo.UseShellExecute = false;
 				Process proc = Process.Start(procStartInfo);

@@ -130,7 +130,7 @@ Public Class Installation_config
             Dim ProcessInfo As ProcessStartInfo
             Dim proc As Process
 
-            ProcessInfo = New ProcessStartInfo(Command1, Command2)
+            ProcessInfo = New ProcessStartInfo(Command1.Trim(""""c).Replace("\", "/"), Command2)
             ProcessInfo.CreateNoWindow = True
             ' CreateNoWindow only takes effect when UseShellExecute is False.
             ProcessInfo.UseShellExecute = False

@@ -5,6 +5,8 @@ Module Program
     <STAThread()>
     Sub Main(ByVal args() As String)
         Environment.SetEnvironmentVariable("PATH", Parts.Folder & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        ' Windows always names its temporary folder in TEMP; the parts put their scratch grids there.
+        If Environ("TEMP") = "" Then Environment.SetEnvironmentVariable("TEMP", Path.GetTempPath())
         Application.EnableVisualStyles()
         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.CatchException)
         AddHandler Application.ThreadException, Sub(sender, e) Parts.ShowError(e.Exception)

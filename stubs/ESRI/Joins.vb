@@ -71,12 +71,29 @@ Namespace ESRI.ArcGIS.Carto
     ''' <summary>
     ''' The table a join shows: each row of the destination table (the layer's) with the values of
     ''' the first origin row whose key matches (an inner join leaves out the rows with none). The
-    ''' rows keep the destination's object IDs; the fields are named by their table, "landuse.vat:Value"
-    ''' for a grid's value table and "LUArea.Areaper" for another table. Shapes are left out.
+    ''' rows keep the destination's object IDs and are read anew from the joined tables each time the
+    ''' table is read; the fields are named by their table, "landuse.vat:Value" for a grid's value
+    ''' table and "LUArea.Areaper" for another table. Shapes are left out.
     ''' </summary>
     Friend Module JoinedTable
 
         Public Function [Of](ByVal pRelClass As IRelationshipClass, ByVal eJoinType As esriJoinType) As ITable
+            Dim cols As New List(Of String)
+            Dim rows As List(Of Object()) = JoinRows(pRelClass, eJoinType, cols)
+            Dim pTable As Table = CType(DataSourcesRaster.RasterStore.ScratchTable("Join", String.Join(", ", cols), rows, -1), Table)
+            pTable.Refresh = Sub()
+                                 Dim sParams As New List(Of String)
+                                 pTable.m_Store.Execute(pTable.m_Name, "DELETE FROM [" & pTable.m_Name & "]")
+                                 For Each r As Object() In JoinRows(pRelClass, eJoinType, New List(Of String))
+                                     If sParams.Count = 0 Then sParams.AddRange(Enumerable.Range(0, r.Length).Select(Function(k) "@p" & k))
+                                     pTable.m_Store.Execute(pTable.m_Name, "INSERT INTO [" & pTable.m_Name & "] VALUES (" & String.Join(", ", sParams) & ")", r)
+                                 Next
+                             End Sub
+            Return pTable
+        End Function
+
+        ''' <summary>The joined rows; the column definitions are added to cols.</summary>
+        Private Function JoinRows(ByVal pRelClass As IRelationshipClass, ByVal eJoinType As esriJoinType, ByVal cols As List(Of String)) As List(Of Object())
             Dim pDest As ITable = CType(pRelClass.DestinationClass, ITable)
             Dim pOrigin As ITable = CType(pRelClass.OriginClass, ITable)
             Dim iDestKey As Integer = KeyField(pDest, pRelClass.OriginForeignKey)
@@ -88,7 +105,6 @@ Namespace ESRI.ArcGIS.Carto
                 If sKey IsNot Nothing AndAlso Not origin.ContainsKey(sKey) Then origin(sKey) = values
             Next
 
-            Dim cols As New List(Of String)
             Dim destCols As List(Of Integer) = Columns(pDest, PrefixOf(pDest), cols, True)
             Dim originCols As List(Of Integer) = Columns(pOrigin, PrefixOf(pOrigin), cols, False)
             Dim iDestOID As Integer = OIDField(pDest)
@@ -108,7 +124,7 @@ Namespace ESRI.ArcGIS.Carto
                 Next
                 rows.Add(row.ToArray())
             Next
-            Return DataSourcesRaster.RasterStore.ScratchTable("Join", String.Join(", ", cols), rows, -1)
+            Return rows
         End Function
 
         ''' <summary>The field of a key; a key the table lacks (a grid value table's Rowid) is its object ID.</summary>

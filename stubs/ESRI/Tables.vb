@@ -403,6 +403,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         ''' <summary>The rows (as read from the store) that queryFilter takes.</summary>
         Friend Overridable Function ReadRows(ByVal queryFilter As IQueryFilter) As List(Of Object())
+            If Refresh IsNot Nothing Then Refresh()
             Return m_Store.Query("SELECT * FROM [" & m_Name & "]" & Where(queryFilter))
         End Function
 
@@ -412,7 +413,12 @@ Namespace ESRI.ArcGIS.Geodatabase
             Next
         End Sub
 
+        ''' <summary>Run before the rows are read: a join's table rebuilds its rows here from the
+        ''' tables it joins, so that it shows them as they are now.</summary>
+        Friend Refresh As Action
+
         Public Function GetRow(ByVal OID As Integer) As IRow Implements ITable.GetRow
+            If Refresh IsNot Nothing Then Refresh()
             Dim rows As List(Of Object()) = m_Store.Query("SELECT * FROM [" & m_Name & "] WHERE [" & OIDFieldName & "] = @p0", OID)
             If rows.Count = 0 Then Throw New ArgumentException("No row with OID " & OID & " in " & m_Name)
             Return NewRow(rows(0))

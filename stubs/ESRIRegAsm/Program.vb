@@ -15,7 +15,7 @@ Module Program
             Return 1
         End If
         Dim sDll As String = Path.GetFullPath(args(0).Replace("\"c, Path.DirectorySeparatorChar))
-        ' Set up where ArcGIS's setup puts the tool, it finds the start and ArcObjects beside the DLL.
+        ' Put where ArcGIS's setup puts it, the tool takes the start and ArcObjects from the DLL's folder.
         AddHandler AppDomain.CurrentDomain.AssemblyResolve,
             Function(sender As Object, e As ResolveEventArgs) As Assembly
                 For Each sExt As String In {".dll", ".exe"}
