@@ -12,6 +12,7 @@ Friend Class User
     Private ReadOnly m_Actions As New Dictionary(Of String, Action(Of Form))
     Private ReadOnly m_Answers As New Queue(Of String)
     Private ReadOnly m_Seen As New HashSet(Of Form)
+    Private ReadOnly m_Shown As New HashSet(Of Form)
     Private WithEvents m_Timer As New Timer With {.Interval = 50, .Enabled = True}
 
     ''' <summary>The buttons to press in the next message boxes, in order (else the first button).</summary>
@@ -27,6 +28,7 @@ Friend Class User
 
     Private Sub Look(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+            m_Shown.Add(f)
             If Not f.Visible OrElse m_Seen.Contains(f) Then Continue For
             Dim t As Type = f.GetType()
             If t.Name = "MessageBoxForm" Then
@@ -47,8 +49,14 @@ Friend Class User
         Next
     End Sub
 
+    ''' <summary>Also disposes the windows shown that are still undisposed (kept by the parts'
+    ''' globals): finalized at unload instead, with the drawing library gone, an owned one fails to
+    ''' lay out its owner and the run fails.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Timer.Dispose()
+        For Each f As Form In m_Shown
+            If Not f.IsDisposed Then f.Dispose()
+        Next
     End Sub
 
 End Class

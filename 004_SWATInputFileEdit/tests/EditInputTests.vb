@@ -31,6 +31,10 @@ Partial Public Class EditInputTests
         m_User.Dispose()
         m_App.ShutdownExtensions()
         m_Form.Dispose()
+        ' The Land Use Update editor stays in Module1 after it closes; disposed now, while the drawing
+        ' library is up, it lets go of the message boxes it owned (finalized at unload, their owner
+        ' would fail to lay out its date picker).
+        If SWAT_InputFileEdit.Module1.frmLupEditForm IsNot Nothing Then SWAT_InputFileEdit.Module1.frmLupEditForm.Dispose()
         SqliteConnection.ClearAllPools()
         Directory.Delete(m_Dir, True)
     End Sub

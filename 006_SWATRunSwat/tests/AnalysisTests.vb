@@ -22,13 +22,15 @@ Partial Public Class SimulationTests
         m_User.Messages.Clear()
     End Sub
 
-    ''' <summary>Customize > Commands > SWAT Tools > the command's item, polled as the start does.</summary>
+    ''' <summary>Customize > Commands > SWAT Tools > the command's item, polled as the start does
+    ''' when the menus open.</summary>
     Private Function Customize(ByVal sCaption As String) As ToolStripItem
+        Dim opening As Action(Of ToolStripMenuItem) = Sub(m) GetType(ToolStripDropDownItem).GetMethod("OnDropDownShow", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m, {EventArgs.Empty})
         Dim cust As ToolStripMenuItem = m_Form.Controls.OfType(Of MenuStrip)().Single().Items.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Text = "Customize")
-        cust.ShowDropDown()
+        opening(cust)
         Dim cat As ToolStripMenuItem = CType(CType(cust.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "Commands"), ToolStripMenuItem) _
             .DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "SWAT Tools"), ToolStripMenuItem)
-        cat.ShowDropDown()
+        opening(cat)
         Return cat.DropDownItems.Cast(Of ToolStripItem)().Single(Function(i) i.Text = sCaption)
     End Function
 
@@ -81,7 +83,7 @@ Partial Public Class SimulationTests
         ' the best set is the run with the least squared error
         Dim best As String = Lines("AutoCal\bestpar.out")(1)
         Assert.Equal(Lines("AutoCal\scepar.out")(1 + Array.IndexOf(ssq, ssq.Min())), best)
-        Dim cn2 As Double = Val(best)
+        Dim cn2 As Double = Double.Parse(best.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(0), Globalization.CultureInfo.InvariantCulture)
         Assert.InRange(cn2, 0.75, 1.15)
         Assert.Contains(best, Lines("AutoCal\goodpar.out"))
     End Sub
@@ -89,9 +91,14 @@ Partial Public Class SimulationTests
     <Fact>
     Public Sub AnalysisWithoutParameterOrObservedFileGivesTheFormsMessages()
         SaveSim1()
-        Analyse("Auto Calibration and Uncertainty Analysis", "", "12", "", "cmdWrite")
-        Command("SWAT_RunSWAT.cmdAutoCal").OnClick()
-        Analyse("Auto Calibration and Uncertainty Analysis", "CN2", "12", InWork("nofile.txt"), "cmdWrite", "cmdCancel")
+        m_User.On("Auto Calibration and Uncertainty Analysis", Sub(f)
+                                                                   CType(Ctl(f, "lstSims"), ListBox).SelectedItem = "Sim1"
+                                                                   Click(f, "cmdWrite")
+                                                                   CType(Ctl(f, "dgvPar"), DataGridView).Rows(3).Cells("colUse").Value = True
+                                                                   Ctl(f, "txtObs").Text = InWork("nofile.txt")
+                                                                   Click(f, "cmdWrite")
+                                                                   Click(f, "cmdCancel")
+                                                               End Sub)
         Command("SWAT_RunSWAT.cmdAutoCal").OnClick()
 
         Assert.Equal({"You must select at least 1 parameter.", "You must select an existing observed data file."}, m_User.Messages)
@@ -135,6 +142,8 @@ Partial Public Class SimulationTests
                                           Click(f, "cmdOk")
                                           Click(f, "cmdCancel")
                                       End Sub)
+        ' the viewer is found on the PATH, where the start puts its folder
+        Environment.SetEnvironmentVariable("PATH", AppDomain.CurrentDomain.BaseDirectory & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
         Dim before As Integer() = Process.GetProcesses().Select(Function(p) p.Id).ToArray()
         Customize("Sensitivity/Calibration Reports").PerformClick()
 

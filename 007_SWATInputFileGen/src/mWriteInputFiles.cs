@@ -339,6 +339,30 @@ namespace SWAT_InputFileGen
 			Module1.bWwq = Write("WWQ", () => mPrintInputFiles2005.PrintWwqFile(WriteTable("wwqrng", "wwq", new[] { Row(new object[0]) }, "")));
 		}
 
+		/// <summary>The gages' records (each gage's DataFile: its first day as yyyymmdd, then a line a
+		/// day with the day's values, comma-separated) as the model's weather file strFile in TxtInOut:
+		/// the gage names, their latitude, longitude and elevation, then a line a day, yyyyddd and each
+		/// gage's values in fields of 5. dtStart and dtEnd get the first and last day.</summary>
+		private static void WriteGageFile(DataTable tbGage, string strFile, ref DateTime dtStart, ref DateTime dtEnd)
+		{
+			if (tbGage == null || tbGage.Rows.Count == 0) return;
+			System.Globalization.CultureInfo ci = System.Globalization.CultureInfo.InvariantCulture;
+			List<DataRow> gages = tbGage.Rows.Cast<DataRow>().ToList();
+			List<string[]> data = gages.Select(r => System.IO.File.ReadAllLines(Convert.ToString(r["DataFile"]))).ToList();
+			DateTime dtFirst = DateTime.ParseExact(data[0][0].Trim(), "yyyyMMdd", ci);
+			int iDays = data.Min(d => d.Length - 1);
+			using (System.IO.StreamWriter sw = new System.IO.StreamWriter(Module1.m_wsnTextInOut + "\\" + strFile))
+			{
+				sw.WriteLine("Station  " + string.Join(",", gages.Select(r => r["NAME"])) + ",");
+				foreach (string[] sHead in new[] { new[] { "Lati   ", "LAT" }, new[] { "Long   ", "LONG" }, new[] { "Elev   ", "ELEVATION" } })
+					sw.WriteLine(sHead[0] + string.Concat(gages.Select(r => Convert.ToDouble(r[sHead[1]]).ToString("0.0", ci).PadLeft(5))));
+				for (int I = 1; I <= iDays; I++)
+					sw.WriteLine(dtFirst.AddDays(I - 1).ToString("yyyy", ci) + dtFirst.AddDays(I - 1).DayOfYear.ToString("000") + string.Concat(data.SelectMany(d => d[I].Split(',')).Select(v => double.Parse(v, ci).ToString("0.0", ci).PadLeft(5))));
+			}
+			dtStart = dtFirst;
+			dtEnd = dtFirst.AddDays(iDays - 1);
+		}
+
 		/// <summary>cio: the period and options, each weather variable from gages where Weather
 		/// Stations chose gages (their count), else simulated.</summary>
 		public static void cio()
@@ -350,6 +374,11 @@ namespace SWAT_InputFileGen
 				string[] sVars = { "PCPSIM", "pcp", "TMPSIM", "tmp", "SLRSIM", "slr", "RHSIM", "hmd", "WNDSIM", "wnd" };
 				for (int I = 0; I < sVars.Length; I += 2)
 					pairs.AddRange(new object[] { sVars[I], Input(sVars[I + 1]) == null ? null : (object)1 });
+				DateTime dtStart = DateTime.MinValue, dtEnd = DateTime.MinValue;
+				WriteGageFile(tbPcp, "pcp1.pcp", ref dtStart, ref dtEnd);
+				WriteGageFile(tbTmp, "tmp1.tmp", ref dtStart, ref dtEnd);
+				if (dtStart != DateTime.MinValue)
+					pairs.AddRange(new object[] { "IYR", dtStart.Year, "IDAF", dtStart.DayOfYear, "NBYR", dtEnd.Year - dtStart.Year + 1, "IDAL", dtEnd.DayOfYear });
 				mPrintInputFiles2005.PrintCioFile(WriteTable("ciorng", "cio", new[] { Row(pairs.ToArray()) }, ""));
 			});
 		}

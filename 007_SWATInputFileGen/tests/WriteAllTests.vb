@@ -60,6 +60,10 @@ Partial Public Class WriteInputTablesMenuTests
         Dim fig As String() = File.ReadAllLines(TxtInOut(sWork, "fig.fig"))
         Assert.Equal({3, 3, 2}, {"subbasin", "route", "add"}.Select(Function(s) fig.Count(Function(l) l.StartsWith(s & " "))).ToArray())
         Assert.StartsWith("finish", fig.Last())
+        ' The rain gages' records (P1, P2 from 2000-01-01) as the model's rain file, and their period in cio.
+        Dim pcp As String() = File.ReadAllLines(TxtInOut(sWork, "pcp1.pcp"))
+        Assert.Equal({"Station  P1,P2,", "2000001  0.0  1.5", "2000002 12.5  8.0"}, {pcp(0), pcp(4), pcp(5)})
+        Assert.Equal("2000|1|1", String.Join("|", {"IYR", "NBYR", "IDAF"}.Select(Function(c) CStr(Scalar(sDb, "SELECT " & c & " FROM cio")))))
     End Sub
 
     ''' <summary>After Weather Stations only Write All and the first writer are enabled; each single

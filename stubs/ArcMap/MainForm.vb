@@ -177,6 +177,7 @@ Public Class MainForm
                 Parts.ShowError(ex)
             End Try
             If String.IsNullOrEmpty(category) Then category = "[ No Category ]"
+            category = category.Replace("&", "") ' "&SWAT Tools" (005) is the same category as "SWAT Tools"
             If Not categories.ContainsKey(category) Then
                 categories(category) = New ToolStripMenuItem(category)
                 AddHandler categories(category).DropDownOpening, AddressOf Menu_Opening

@@ -116,6 +116,8 @@ Public Module Parts
     Public Function CommandOf(ByVal t As Type, ByVal app As ArcMapApplication) As ICommand
         Dim cmd As ICommand = Nothing
         If m_Commands.TryGetValue(Tuple.Create(t, app), cmd) Then Return cmd
+        ' A class registered among the commands that is no command (008's SWEditor) is left out, as ArcMap does.
+        If Not GetType(ICommand).IsAssignableFrom(t) Then Return Nothing
         Try
             cmd = CType(Activator.CreateInstance(t), ICommand)
         Catch ex As Exception
