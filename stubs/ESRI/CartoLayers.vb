@@ -12,7 +12,7 @@ Namespace ESRI.ArcGIS.Carto
     ''' <summary>What feature and raster layers share: their display table (the layer's own table,
     ''' which the layer implements as ITable, with the fields of the table joined to it) and the join kept on it.</summary>
     Public MustInherit Class JoinableLayer
-        Implements IDisplayTable, IDisplayRelationshipClass
+        Implements IDisplayTable, IDisplayRelationshipClass, ITable
 
         Private m_RelClass As IRelationshipClass
         Private m_JoinType As esriJoinType
@@ -42,13 +42,61 @@ Namespace ESRI.ArcGIS.Carto
                 Return m_JoinType
             End Get
         End Property
+
+        ''' <summary>The layer's own table (a feature class, a raster's attribute table), which the
+        ''' layer's ITable stands for.</summary>
+        Protected MustOverride ReadOnly Property LayerTable() As ITable
+
+        Private Sub ITable_AddField(ByVal field As IField) Implements ITable.AddField
+            LayerTable.AddField(field)
+        End Sub
+        Private ReadOnly Property ITable_CreateRow() As IRow Implements ITable.CreateRow
+            Get
+                Return LayerTable.CreateRow
+            End Get
+        End Property
+        Private Function ITable_CreateRowBuffer() As IRow Implements ITable.CreateRowBuffer
+            Return LayerTable.CreateRowBuffer()
+        End Function
+        Private Sub ITable_DeleteField(ByVal field As IField) Implements ITable.DeleteField
+            LayerTable.DeleteField(field)
+        End Sub
+        Private Function ITable_Update(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor Implements ITable.Update
+            Return LayerTable.Update(queryFilter, recycling)
+        End Function
+        Private Sub ITable_DeleteSearchedRows(ByVal queryFilter As IQueryFilter) Implements ITable.DeleteSearchedRows
+            LayerTable.DeleteSearchedRows(queryFilter)
+        End Sub
+        Private ReadOnly Property ITable_Fields() As IFields Implements ITable.Fields
+            Get
+                Return LayerTable.Fields
+            End Get
+        End Property
+        Private Function ITable_FindField(ByVal name As String) As Integer Implements ITable.FindField
+            Return LayerTable.FindField(name)
+        End Function
+        Private Function ITable_GetRow(ByVal OID As Integer) As IRow Implements ITable.GetRow
+            Return LayerTable.GetRow(OID)
+        End Function
+        Private Function ITable_Insert(ByVal useBuffering As Boolean) As ICursor Implements ITable.Insert
+            Return LayerTable.Insert(useBuffering)
+        End Function
+        Private Function ITable_RowCount(ByVal queryFilter As IQueryFilter) As Integer Implements ITable.RowCount
+            Return LayerTable.RowCount(queryFilter)
+        End Function
+        Private Function ITable_Search(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor Implements ITable.Search
+            Return LayerTable.Search(queryFilter, recycling)
+        End Function
+        Private Function ITable_Select(ByVal queryFilter As IQueryFilter, ByVal selType As esriSelectionType, ByVal selOption As esriSelectionOption, ByVal selectionContainer As IWorkspace) As ISelectionSet Implements ITable.Select
+            Return LayerTable.Select(queryFilter, selType, selOption, selectionContainer)
+        End Function
     End Class
 
     ''' <summary>A layer of a feature class: its selection is a selection set of the class.</summary>
     Public Class FeatureLayer
         Inherits JoinableLayer
         Implements ILayer, IFeatureLayer, IGeoFeatureLayer, IFeatureSelection, IDataLayer, IDataLayer2,
-            IFeatureLayerDefinition, IIdentify, IGeoDataset, IDataset, ITable
+            IFeatureLayerDefinition, IIdentify, IGeoDataset, IDataset
 
 
         Private m_FeatureClass As Object
@@ -295,54 +343,11 @@ Namespace ESRI.ArcGIS.Carto
 
         ' ITable: the layer's class
 
-        Private ReadOnly Property ClassTable() As ITable
+        Protected Overrides ReadOnly Property LayerTable() As ITable
             Get
                 Return CType(m_FeatureClass, ITable)
             End Get
         End Property
-        Private Sub ITable_AddField(ByVal field As IField) Implements ITable.AddField
-            ClassTable.AddField(field)
-        End Sub
-        Private ReadOnly Property ITable_CreateRow() As IRow Implements ITable.CreateRow
-            Get
-                Return ClassTable.CreateRow
-            End Get
-        End Property
-        Private Function ITable_CreateRowBuffer() As IRow Implements ITable.CreateRowBuffer
-            Return ClassTable.CreateRowBuffer()
-        End Function
-        Private Sub ITable_DeleteField(ByVal field As IField) Implements ITable.DeleteField
-            ClassTable.DeleteField(field)
-        End Sub
-        Private Function ITable_Update(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor Implements ITable.Update
-            Return ClassTable.Update(queryFilter, recycling)
-        End Function
-        Private Sub ITable_DeleteSearchedRows(ByVal queryFilter As IQueryFilter) Implements ITable.DeleteSearchedRows
-            ClassTable.DeleteSearchedRows(queryFilter)
-        End Sub
-        Private ReadOnly Property ITable_Fields() As IFields Implements ITable.Fields
-            Get
-                Return ClassTable.Fields
-            End Get
-        End Property
-        Private Function ITable_FindField(ByVal name As String) As Integer Implements ITable.FindField
-            Return ClassTable.FindField(name)
-        End Function
-        Private Function ITable_GetRow(ByVal OID As Integer) As IRow Implements ITable.GetRow
-            Return ClassTable.GetRow(OID)
-        End Function
-        Private Function ITable_Insert(ByVal useBuffering As Boolean) As ICursor Implements ITable.Insert
-            Return ClassTable.Insert(useBuffering)
-        End Function
-        Private Function ITable_RowCount(ByVal queryFilter As IQueryFilter) As Integer Implements ITable.RowCount
-            Return ClassTable.RowCount(queryFilter)
-        End Function
-        Private Function ITable_Search(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor Implements ITable.Search
-            Return ClassTable.Search(queryFilter, recycling)
-        End Function
-        Private Function ITable_Select(ByVal queryFilter As IQueryFilter, ByVal selType As esriSelectionType, ByVal selOption As esriSelectionOption, ByVal selectionContainer As IWorkspace) As ISelectionSet Implements ITable.Select
-            Return ClassTable.Select(queryFilter, selType, selOption, selectionContainer)
-        End Function
     End Class
 
     Public Class FeatureLayerClass
@@ -388,7 +393,7 @@ Namespace ESRI.ArcGIS.Carto
     ''' <summary>A layer of a raster (and of the dataset it was made from, when there is one).</summary>
     Public Class RasterLayer
         Inherits JoinableLayer
-        Implements ILayer, IRasterLayer, IDataLayer, IDataLayer2, IIdentify, IGeoDataset, IDataset, ITable
+        Implements ILayer, IRasterLayer, IDataLayer, IDataLayer2, IIdentify, IGeoDataset, IDataset
 
 
         Private m_Raster As Object
@@ -559,55 +564,12 @@ Namespace ESRI.ArcGIS.Carto
         ' ITable: the raster's attribute table (Value, Count), made when first asked for
 
         Private m_Table As ITable
-        Private ReadOnly Property AttributeTable() As ITable
+        Protected Overrides ReadOnly Property LayerTable() As ITable
             Get
                 If m_Table Is Nothing Then m_Table = RasterStore.AttributeTableOf(RasterStore.GridOf(m_Raster))
                 Return m_Table
             End Get
         End Property
-        Private Sub ITable_AddField(ByVal field As IField) Implements ITable.AddField
-            AttributeTable.AddField(field)
-        End Sub
-        Private ReadOnly Property ITable_CreateRow() As IRow Implements ITable.CreateRow
-            Get
-                Return AttributeTable.CreateRow
-            End Get
-        End Property
-        Private Function ITable_CreateRowBuffer() As IRow Implements ITable.CreateRowBuffer
-            Return AttributeTable.CreateRowBuffer()
-        End Function
-        Private Sub ITable_DeleteField(ByVal field As IField) Implements ITable.DeleteField
-            AttributeTable.DeleteField(field)
-        End Sub
-        Private Sub ITable_DeleteSearchedRows(ByVal queryFilter As IQueryFilter) Implements ITable.DeleteSearchedRows
-            AttributeTable.DeleteSearchedRows(queryFilter)
-        End Sub
-        Private ReadOnly Property ITable_Fields() As IFields Implements ITable.Fields
-            Get
-                Return AttributeTable.Fields
-            End Get
-        End Property
-        Private Function ITable_FindField(ByVal name As String) As Integer Implements ITable.FindField
-            Return AttributeTable.FindField(name)
-        End Function
-        Private Function ITable_GetRow(ByVal OID As Integer) As IRow Implements ITable.GetRow
-            Return AttributeTable.GetRow(OID)
-        End Function
-        Private Function ITable_Insert(ByVal useBuffering As Boolean) As ICursor Implements ITable.Insert
-            Return AttributeTable.Insert(useBuffering)
-        End Function
-        Private Function ITable_RowCount(ByVal queryFilter As IQueryFilter) As Integer Implements ITable.RowCount
-            Return AttributeTable.RowCount(queryFilter)
-        End Function
-        Private Function ITable_Search(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor Implements ITable.Search
-            Return AttributeTable.Search(queryFilter, recycling)
-        End Function
-        Private Function ITable_Select(ByVal queryFilter As IQueryFilter, ByVal selType As esriSelectionType, ByVal selOption As esriSelectionOption, ByVal selectionContainer As IWorkspace) As ISelectionSet Implements ITable.Select
-            Return AttributeTable.Select(queryFilter, selType, selOption, selectionContainer)
-        End Function
-        Private Function ITable_Update(ByVal queryFilter As IQueryFilter, ByVal recycling As Boolean) As ICursor Implements ITable.Update
-            Return AttributeTable.Update(queryFilter, recycling)
-        End Function
     End Class
 
     Public Class RasterLayerClass
