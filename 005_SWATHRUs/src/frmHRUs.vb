@@ -518,6 +518,7 @@ L0:
 
         'add new landuse to SplitHrus_edit by setting sublu equal to lu and percent = 100
         cboEditLu.Text = ""
+        cboNewLu_SelectionChangeCommitted(sender, e)
         ' A new split starts as a single sub-land-use equal to the land use itself at 100 percent,
         ' so the group already sums to 100. Clearing cboEditLu just above makes the button
         ' handlers treat cboNewLu as the current land use.
@@ -732,6 +733,7 @@ L0:
     Private Sub cboEditLu_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboEditLu.SelectedValueChanged
 
         ' clear new landuse combo
+        cboEditLu_SelectionChangeCommitted(sender, e)
         cboNewLu.Text = ""
 
         'get sublus percents for selected landuse to show in datagrid
@@ -809,7 +811,7 @@ L0:
         Next i
     End Sub
 
-    Private Sub cboNewLu_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboNewLu.SelectionChangeCommitted
+    Private Sub cboNewLu_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim strSQL As String
         Dim pSQLcommand As OleDbCommand
 
@@ -826,7 +828,7 @@ L0:
 
     End Sub
 
-    Private Sub cboEditLu_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboEditLu.SelectionChangeCommitted
+    Private Sub cboEditLu_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim strSQL As String
         Dim pSQLcommand As OleDbCommand
 

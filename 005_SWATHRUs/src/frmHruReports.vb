@@ -23,10 +23,7 @@ L0:
     End Sub
 
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
-        Dim myForm As System.Windows.Forms.Form
-        ' This closes the active form, which is this one when its own button is clicked.
-        myForm = System.Windows.Forms.Form.ActiveForm
-        myForm.Close()
+        Me.Close()
     End Sub
 
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click

@@ -93,6 +93,8 @@ Partial Public Class HruAnalysisMenuTests
         DefineHrus(Sub(f)
                        CType(Ctl(f, "TabControl1"), TabControl).SelectedIndex = 1
                        CType(Ctl(f, "cboNewLu"), ComboBox).SelectedItem = "AGRL"
+                       ' as Mono raises it, after the value change
+                       GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ctl(f, "cboNewLu"), {EventArgs.Empty})
                        CType(Ctl(f, "cmdAddSubLu"), Button).PerformClick()
                        Dim dg As DataGrid = CType(Ctl(f, "dgLuSplit"), DataGrid)
                        WaitFor(Function() dg.VisibleRowCount = 3)
@@ -129,7 +131,7 @@ Partial Public Class HruAnalysisMenuTests
                                               reports = lst.Items.Cast(Of Object)().Select(Function(o) CStr(o)).ToArray()
                                               lst.SelectedIndex = 1
                                               CType(Ctl(f, "cmdOK"), Button).PerformClick()
-                                              f.Close()
+                                              CType(Ctl(f, "cmdCancel"), Button).PerformClick()
                                           End Sub)
         Environment.SetEnvironmentVariable("PATH", sViewer & Path.PathSeparator & sPath)
         Try

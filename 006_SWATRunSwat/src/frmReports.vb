@@ -189,7 +189,7 @@ Public Class frmReports
             folderPath = m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\Sensitivity\"
         End If
 
-        System.Diagnostics.Process.Start("notepad.exe", """" & folderPath + fileName & """")
+        System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("notepad.exe", """" & folderPath + fileName & """") With {.UseShellExecute = False})
 
     End Sub
 

@@ -83,7 +83,7 @@ Public Class frmSwatOutput
     End Sub
 
     Private Sub cmdOpenStd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOpenStd.Click
-        Process.Start("notepad.exe", """" & m_wsnTextInOut & "\output.std""")
+        Process.Start(New ProcessStartInfo("notepad.exe", """" & m_wsnTextInOut & "\output.std""") With {.UseShellExecute = False})
     End Sub
 
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
