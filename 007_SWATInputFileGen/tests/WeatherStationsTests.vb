@@ -43,8 +43,8 @@ Partial Public Class WriteInputTablesMenuTests
         cmd.OnClick()
         Assert.Equal("Weather data definition completed successfully.", m_User.Messages.Last())
         Assert.Equal(1L, CLng(Scalar(sDb, "SELECT DoneWeather FROM MasterProgress")))
-        ' Subbasins 1, 2, 3 (008's test DEM): the nearest station of each kind.
-        Assert.Equal("WGN_NORTH,WGN_EAST,WGN_EAST", Scalar(sDb, "SELECT group_concat(Station) FROM (SELECT Station FROM SubWgn ORDER BY Subbasin)"))
+        ' Subbasins 1, 2, 3 (008's test DEM): the nearest station of each kind, by latitude and longitude.
+        Assert.Equal("WGN_NORTH,WGN_EAST,WGN_NORTH", Scalar(sDb, "SELECT group_concat(Station) FROM (SELECT Station FROM SubWgn ORDER BY Subbasin)"))
         Assert.Equal("1,2,2", Scalar(sDb, "SELECT group_concat(OrderID) FROM (SELECT OrderID FROM SubPcp ORDER BY Subbasin)"))
         Assert.Equal("T1,T2,T1", Scalar(sDb, "SELECT group_concat(Station) FROM (SELECT Station FROM SubTmp ORDER BY Subbasin)"))
         Assert.Equal(2L, CLng(Scalar(sDb, "SELECT COUNT(*) FROM pcp")))
@@ -52,6 +52,24 @@ Partial Public Class WriteInputTablesMenuTests
         ' Solar radiation, humidity and wind are simulated: no gage tables.
         Assert.Equal(0L, CLng(Scalar(sDb, "SELECT COUNT(*) FROM sqlite_master WHERE name IN ('slr', 'hmd', 'wnd', 'SubSlr', 'SubHmd', 'SubWnd')")))
         Assert.Equal("RNG,RNG,TMPG,TMPG", Scalar(sDb, "SELECT group_concat(Type) FROM (SELECT Type FROM MonitoringPoint WHERE Type IN ('RNG', 'TMPG') ORDER BY Type, Name)"))
+    End Sub
+
+    ''' <summary>On the project saved and opened again from its .mxd (its layers read back from
+    ''' the document), Weather Stations finds the Watershed layer and opens its form.</summary>
+    <Fact>
+    Public Sub WeatherStationsOpensOnAProjectReopenedFromItsMapDocument()
+        Dim sWork As String = Delineated()
+        Command("SWAT_PM2.comSaveProj").OnClick()
+        m_App.OpenDocument(sWork.Replace("\"c, "/"c) & "/Basin.mxd")
+        Dim bOpened As Boolean = False
+        m_User.On("Weather Data Definition", Sub(f)
+                                                 bOpened = True
+                                                 f.Close()
+                                             End Sub)
+        m_User.Messages.Clear()
+        Command("SWAT_InputFileGen.cmdWeather").OnClick()
+        Assert.Empty(m_User.Messages)
+        Assert.True(bOpened)
     End Sub
 
     <Fact>

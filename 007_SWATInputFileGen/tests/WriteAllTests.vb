@@ -52,6 +52,10 @@ Partial Public Class WriteInputTablesMenuTests
         Assert.Equal(6L, CLng(Scalar(sDb, "SELECT COUNT(*) FROM mgt2")))
         ' The range tables' defaults elsewhere.
         Assert.Equal(31.0, CDbl(Scalar(sDb, "SELECT DISTINCT GW_DELAY FROM gw")))
+        ' Each .wgn holds its station's latitude in degrees and monthly statistics (subbasin 1: WGN_NORTH).
+        Dim wgn As String = File.ReadAllText(TxtInOut(sWork, "000010000.wgn"))
+        Assert.Matches("36\.151931 +\| WLATITUDE", wgn)
+        Assert.Matches(" TMPMX +: +9\.5 +11\.6 ", wgn)
         Assert.Equal("1,1,2,2", Scalar(sDb, "SELECT PCPSIM || ',' || TMPSIM || ',' || SLRSIM || ',' || NRGAGE FROM cio"))
         For Each sFile As String In {"file.cio", "fig.fig", "basins.bsn", "basins.wwq", "000030000.sub", "000030000.wgn", "000030000.rte", "000030000.wus", "000030000.pnd", "000030000.swq",
                                      "000030002.hru", "000030002.sol", "000030002.mgt", "000030002.chm", "000030002.gw", "000030002.sep"}
@@ -62,7 +66,7 @@ Partial Public Class WriteInputTablesMenuTests
         Assert.StartsWith("finish", fig.Last())
         ' The rain gages' records (P1, P2 from 2000-01-01) as the model's rain file, and their period in cio.
         Dim pcp As String() = File.ReadAllLines(TxtInOut(sWork, "pcp1.pcp"))
-        Assert.Equal({"Station  P1,P2,", "2000001  0.0  1.5", "2000002 12.5  8.0"}, {pcp(0), pcp(4), pcp(5)})
+        Assert.Equal({"Station  P1,P2,", "Lati    36.2 36.1", "Long   -81.0-81.0", "2000001  0.0  1.5", "2000002 12.5  8.0"}, {pcp(0), pcp(1), pcp(2), pcp(4), pcp(5)})
         Assert.Equal("2000|1|1", String.Join("|", {"IYR", "NBYR", "IDAF"}.Select(Function(c) CStr(Scalar(sDb, "SELECT " & c & " FROM cio")))))
     End Sub
 

@@ -74,6 +74,8 @@ Partial Public Class WatershedDelineationTests
             Assert.Equal(3L, Scalar(sDb, "SELECT COUNT(*) FROM GDB_FeatureClasses JOIN [" & s & "] WHERE GDB_FeatureClasses.Name = '" & s & "' AND FeatureDataset = 'ArcHydro'"))
         Next
         Assert.Equal(3L, Scalar(sDb, "SELECT COUNT(*) FROM Watershed WHERE Area > 0 AND Slo1 > 0 AND Len1 > 0 AND Wid1 > 0 AND ElevMax > ElevMin AND HydroID > 300000"))
+        ' Latitude and longitude in degrees: the DEM lies in UTM zone 17N near 36.15 N, 81.0 W.
+        Assert.Equal(3L, Scalar(sDb, "SELECT COUNT(*) FROM Watershed WHERE Lat BETWEEN 36.14 AND 36.16 AND Long_ BETWEEN -81.0 AND -80.98"))
         ' The reach at the outlet drains the whole watershed.
         Assert.Equal(CDbl(Scalar(sDb, "SELECT SUM(Area) FROM Watershed")), CDbl(Scalar(sDb, "SELECT AreaC FROM Reach WHERE SubbasinR = 0")), 6)
         Assert.Equal(3L, Scalar(sDb, "SELECT COUNT(*) FROM Reach WHERE Len2 > 0 AND Slo2 > 0 AND MaxEl > MinEl"))

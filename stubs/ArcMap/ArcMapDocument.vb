@@ -55,7 +55,7 @@ Public Class ArcMapDocument
         End Get
     End Property
 
-    Public ReadOnly Property FocusMap() As Object Implements IMxDocument.FocusMap
+    Public ReadOnly Property FocusMap() As IMap Implements IMxDocument.FocusMap
         Get
             Return Map
         End Get
@@ -130,7 +130,7 @@ End Class
 Public Class ArcMapNamedLayer
     Implements ILayer
 
-    Public Property Name() As Object Implements ILayer.Name
+    Public Property Name() As String Implements ILayer.Name
     Public Property Visible() As Object = True Implements ILayer.Visible
 
     Public Sub New(ByVal name As String)

@@ -6,7 +6,7 @@ Namespace ESRI.ArcGIS.ArcMapUI
     Public Interface IMxDocument
         ReadOnly Property ActivatedView() As Object
         ReadOnly Property ActiveView() As Object
-        ReadOnly Property FocusMap() As Object
+        ReadOnly Property FocusMap() As Carto.IMap
         Property RelativePaths() As Object
         Sub UpdateContents()
         Function PageLayout() As Object

@@ -47,8 +47,8 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
 
     Public Interface IBasicMap
-        Function Layer(Optional ByVal p1 As Object = Nothing) As Object
-        ReadOnly Property LayerCount() As Object
+        Function Layer(Optional ByVal p1 As Object = Nothing) As ILayer
+        ReadOnly Property LayerCount() As Integer
     End Interface
 
     Public Interface IMap
@@ -56,8 +56,8 @@ Namespace ESRI.ArcGIS.Carto
         Sub ClearSelection()
         Sub DeleteLayer(Optional ByVal p1 As Object = Nothing)
         ReadOnly Property FeatureSelection() As Object
-        Function Layer(Optional ByVal p1 As Object = Nothing) As Object
-        ReadOnly Property LayerCount() As Object
+        Function Layer(Optional ByVal p1 As Object = Nothing) As ILayer
+        ReadOnly Property LayerCount() As Integer
         Function Layers(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
         Property SpatialReference() As Object
         Sub GetPageSize(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
@@ -76,7 +76,7 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
 
     Public Interface ILayer
-        Property Name() As Object
+        Property Name() As String
         Property Visible() As Object
         Function AreaOfInterest() As Object
         ReadOnly Property Valid() As Object
@@ -101,8 +101,8 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
 
     Public Interface IFeatureLayer
-        Property FeatureClass() As Object
-        Property Name() As Object
+        Property FeatureClass() As Geodatabase.IFeatureClass
+        Property Name() As String
         Function Search(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
         Property Selectable() As Object
     End Interface
@@ -153,7 +153,7 @@ Namespace ESRI.ArcGIS.Carto
         Sub CreateFromDataset(Optional ByVal p1 As Object = Nothing)
         Sub CreateFromRaster(Optional ByVal p1 As Object = Nothing)
         Sub CreateFromFilePath(Optional ByVal p1 As Object = Nothing)
-        Property Name() As Object
+        Property Name() As String
         ReadOnly Property Raster() As Object
         Function AreaOfInterest() As Object
         Property Renderer() As Object

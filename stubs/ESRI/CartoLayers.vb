@@ -111,20 +111,20 @@ Namespace ESRI.ArcGIS.Carto
         Public Property DefinitionExpression() As Object = "" Implements IFeatureLayerDefinition.DefinitionExpression
 
         ''' <summary>The layer's name; a layer given a class and no name takes the class's name.</summary>
-        Public Property Name() As Object Implements ILayer.Name, IFeatureLayer.Name
+        Public Property Name() As String Implements ILayer.Name, IFeatureLayer.Name
             Get
                 Return m_Name
             End Get
-            Set(ByVal value As Object)
-                m_Name = CStr(value)
+            Set(ByVal value As String)
+                m_Name = value
             End Set
         End Property
 
-        Public Property FeatureClass() As Object Implements IFeatureLayer.FeatureClass
+        Public Property FeatureClass() As IFeatureClass Implements IFeatureLayer.FeatureClass
             Get
                 Return m_FeatureClass
             End Get
-            Set(ByVal value As Object)
+            Set(ByVal value As IFeatureClass)
                 m_FeatureClass = value
                 m_SelectionSet = Nothing
                 If m_Name = "" AndAlso TypeOf value Is IDataset Then m_Name = CType(value, IDataset).Name
@@ -291,7 +291,7 @@ Namespace ESRI.ArcGIS.Carto
             End Get
         End Property
 
-        Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
+        Public ReadOnly Property SpatialReference() As ISpatialReference Implements IGeoDataset.SpatialReference
             Get
                 Return CType(m_FeatureClass, IGeoDataset).SpatialReference
             End Get
@@ -403,12 +403,12 @@ Namespace ESRI.ArcGIS.Carto
         Public Property Visible() As Object = True Implements ILayer.Visible
         Public Property Renderer() As Object Implements IRasterLayer.Renderer
 
-        Public Property Name() As Object Implements ILayer.Name, IRasterLayer.Name
+        Public Property Name() As String Implements ILayer.Name, IRasterLayer.Name
             Get
                 Return m_Name
             End Get
-            Set(ByVal value As Object)
-                m_Name = CStr(value)
+            Set(ByVal value As String)
+                m_Name = value
             End Set
         End Property
 
@@ -511,7 +511,7 @@ Namespace ESRI.ArcGIS.Carto
             End Get
         End Property
 
-        Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
+        Public ReadOnly Property SpatialReference() As ISpatialReference Implements IGeoDataset.SpatialReference
             Get
                 Return CType(m_Raster, IRasterProps).SpatialReference
             End Get

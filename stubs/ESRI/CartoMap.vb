@@ -52,11 +52,11 @@ Namespace ESRI.ArcGIS.Carto
             LayerList.Insert(Math.Max(0, Math.Min(CInt(p2), LayerList.Count)), p1)
         End Sub
 
-        Public Function Layer(Optional ByVal p1 As Object = Nothing) As Object Implements IMap.Layer, IBasicMap.Layer
+        Public Function Layer(Optional ByVal p1 As Object = Nothing) As ILayer Implements IMap.Layer, IBasicMap.Layer
             Return LayerList(CInt(p1))
         End Function
 
-        Public ReadOnly Property LayerCount() As Object Implements IMap.LayerCount, IBasicMap.LayerCount
+        Public ReadOnly Property LayerCount() As Integer Implements IMap.LayerCount, IBasicMap.LayerCount
             Get
                 Return LayerList.Count
             End Get

@@ -203,7 +203,7 @@ Namespace ESRI.ArcGIS.DataSourcesRaster
             End Get
         End Property
 
-        Private ReadOnly Property IGeoDataset_SpatialReference() As Object Implements IGeoDataset.SpatialReference
+        Private ReadOnly Property IGeoDataset_SpatialReference() As ISpatialReference Implements IGeoDataset.SpatialReference
             Get
                 Return SpatialReference
             End Get

@@ -217,7 +217,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
-        Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
+        Public ReadOnly Property SpatialReference() As ISpatialReference Implements IGeoDataset.SpatialReference
             Get
                 Return SpatialRef
             End Get
@@ -513,7 +513,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
 
-        Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
+        Public ReadOnly Property SpatialReference() As ISpatialReference Implements IGeoDataset.SpatialReference
             Get
                 Return GeometryConvert.SpatialReferenceFromPrj(m_Prj)
             End Get

@@ -388,7 +388,7 @@ Namespace ESRI.ArcGIS.GeoAnalyst
                 Return CType(m_FeatureClass, IGeoDataset).Extent
             End Get
         End Property
-        Public ReadOnly Property SpatialReference() As Object Implements IGeoDataset.SpatialReference
+        Public ReadOnly Property SpatialReference() As ISpatialReference Implements IGeoDataset.SpatialReference
             Get
                 Return CType(m_FeatureClass, IGeoDataset).SpatialReference
             End Get

@@ -227,7 +227,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
 
     Public Interface IGeoDataset
-        ReadOnly Property SpatialReference() As Object
+        ReadOnly Property SpatialReference() As ISpatialReference
         ReadOnly Property Extent() As IEnvelope
     End Interface
 

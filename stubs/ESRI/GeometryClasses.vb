@@ -1,8 +1,8 @@
 ' Stand-in for ArcObjects (ESRI.ArcGIS.Geometry): the geometry classes (Point, Multipoint, Line, Path,
 ' Ring, Polyline, Polygon, Envelope, GeometryBag). Each keeps its vertices; lengths along curves are
 ' computed here, areas, centroids, relations, buffers and unions by NetTopologySuite on the converted
-' geometry (GeometryConvert.vb). Coordinates are 2D: Z values are not kept. Projection keeps the
-' coordinates and only sets the new spatial reference.
+' geometry (GeometryConvert.vb). Coordinates are 2D: Z values are not kept. Projection between two
+' defined coordinate systems is ProjNET's, from their WKT.
 
 Imports NG = NetTopologySuite.Geometries
 
@@ -28,6 +28,34 @@ Namespace ESRI.ArcGIS.Geometry
         End Function
     End Class
 
+    ''' <summary>Hands each coordinate of a geometry to a ProjNET transform.</summary>
+    Friend Class ProjectFilter
+        Implements NG.ICoordinateSequenceFilter
+        Private ReadOnly m_Transform As ProjNet.CoordinateSystems.Transformations.MathTransform
+
+        Public Sub New(ByVal pTransform As ProjNet.CoordinateSystems.Transformations.MathTransform)
+            m_Transform = pTransform
+        End Sub
+
+        Public Sub Filter(ByVal seq As NG.CoordinateSequence, ByVal i As Integer) Implements NG.ICoordinateSequenceFilter.Filter
+            Dim xy As Double() = m_Transform.Transform(New Double() {seq.GetX(i), seq.GetY(i)})
+            seq.SetX(i, xy(0))
+            seq.SetY(i, xy(1))
+        End Sub
+
+        Public ReadOnly Property Done() As Boolean Implements NG.ICoordinateSequenceFilter.Done
+            Get
+                Return False
+            End Get
+        End Property
+
+        Public ReadOnly Property GeometryChanged() As Boolean Implements NG.ICoordinateSequenceFilter.GeometryChanged
+            Get
+                Return True
+            End Get
+        End Property
+    End Class
+
     ''' <summary>What every geometry of the stand-in shares: spatial reference, extent, awareness flags, the NetTopologySuite operations.</summary>
     Public MustInherit Class GeometryBase
         Implements IGeometry, IZAware, IPointIDAware, ITopologicalOperator, IRelationalOperator, ITransform2D
@@ -48,8 +76,17 @@ Namespace ESRI.ArcGIS.Geometry
             End Get
         End Property
 
-        ''' <summary>Plain projection: the coordinates stay as they are, the geometry takes the new spatial reference.</summary>
+        ''' <summary>Projects the coordinates into the new spatial reference (ProjNET, from both systems' WKT); a geometry of no defined system, or into none, only takes the new reference.</summary>
         Public Sub Project(ByVal newReferenceSystem As ISpatialReference) Implements IGeometry.Project
+            Dim pFrom As SpatialReferenceBase = TryCast(SpatialReference, SpatialReferenceBase)
+            Dim pTo As SpatialReferenceBase = TryCast(newReferenceSystem, SpatialReferenceBase)
+            If pFrom IsNot Nothing AndAlso pTo IsNot Nothing AndAlso pFrom.Node IsNot Nothing AndAlso pTo.Node IsNot Nothing AndAlso pFrom.Wkt <> pTo.Wkt Then
+                Dim pFactory As New ProjNet.CoordinateSystems.CoordinateSystemFactory()
+                Dim g As NG.Geometry = ToNtsGeometry().Copy()
+                g.Apply(New ProjectFilter(New ProjNet.CoordinateSystems.Transformations.CoordinateTransformationFactory().CreateFromCoordinateSystems(
+                    pFactory.CreateFromWkt(WktOf(pFrom.Node)), pFactory.CreateFromWkt(WktOf(pTo.Node))).MathTransform))
+                Assign(g)
+            End If
             SpatialReference = newReferenceSystem
         End Sub
 
