@@ -5,7 +5,8 @@ Imports Mono.Data.Sqlite
 
 ''' <summary>
 ''' The "Edit SWAT Input" menu as the start joins it, on a project made with New SWAT Project whose
-''' input tables (as Write All leaves them) the test writes itself.
+''' input tables (as Write All leaves them) the test writes itself, but for the reservoir, point
+''' source and inlet tables, which HRU Definition makes from the delineation's points.
 ''' </summary>
 Partial Public Class EditInputTests
     Implements IDisposable
@@ -77,16 +78,13 @@ Partial Public Class EditInputTests
         Sql(m_Db, "UPDATE MasterProgress SET DoneModelSetup = 1;" &
             "CREATE TABLE hru (SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT, HRU_FR DOUBLE);" &
             "INSERT INTO hru VALUES (1, 1, 'AGRL', 'LOAMA', '0-9999', 0.6), (1, 2, 'PAST', 'LOAMA', '0-9999', 0.4), (2, 1, 'AGRL', 'SILTB', '0-9999', 1);" &
-            "CREATE TABLE res (SUBBASIN INTEGER, RES_ESA DOUBLE, RES_EVOL DOUBLE);" &
-            "INSERT INTO res VALUES (2, 10, 500);" &
-            "CREATE TABLE pp (SUBBASIN INTEGER, TYPE INTEGER, FLOCNST DOUBLE, SEDCNST DOUBLE);" &
-            "INSERT INTO pp VALUES (1, 11, 10, 1);" &
-            "CREATE TABLE ppi (SUBBASIN INTEGER, TYPE INTEGER, FLOCNST DOUBLE, SEDCNST DOUBLE);" &
-            "INSERT INTO ppi VALUES (2, 11, 20, 2);" &
             "CREATE TABLE bsn (SFTMP DOUBLE, SURLAG DOUBLE, IEVENT INTEGER);" &
             "INSERT INTO bsn VALUES (1, 4, 0);" &
             "CREATE TABLE wwq (LAO INTEGER, AI0 DOUBLE);" &
             "INSERT INTO wwq VALUES (2, 50);")
+        ' A point source in subbasin 1, a reservoir and an inlet in 2: HRU Definition makes pp, res, ppi.
+        AddPoints(m_Db, "(1, 1, 'L'), (2, 2, 'L'), (3, 1, 'P'), (4, 2, 'R'), (5, 2, 'I')")
+        DefineHrus(m_App, m_User, m_Db)
         Assert.True(Command("SWAT_InputFileEdit.cmdPointSource").Enabled)
     End Sub
 

@@ -13,11 +13,12 @@ Imports ESRI.ArcGIS.Framework
 Partial Module LUGridShp
     
     ''' <summary>
-    ''' Builds the "pp" table in the output geodatabase with one zero-load row for each distinct
-    ''' SUBBASIN holding a TYPE P or D monitoring point. It then writes a default point-source file
-    ''' for each of those subbasins. Any failure jumps to ErrorHandler.
+    ''' Builds the "pp" table (sTable "ppi": the inlets) in the output geodatabase with one zero-load
+    ''' row for each distinct SUBBASIN holding a TYPE P or D (ppi: I or W) monitoring point. It then
+    ''' writes a default point-source (inlet) file for each of those subbasins. Any failure jumps to
+    ''' ErrorHandler.
     ''' </summary>
-    Sub setPPdata()
+    Sub setPPdata(Optional ByVal sTable As String = "pp")
 
         On Error GoTo ErrorHandler
         Dim pDictPP As Scripting.Dictionary
@@ -389,7 +390,7 @@ Partial Module LUGridShp
         
         '----------------------------------------------------------------------
 
-        pPPnt2Tbl = CreatePGDBTable(pFeatureWorkspace, "pp", pFields)
+        pPPnt2Tbl = CreatePGDBTable(pFeatureWorkspace, sTable, pFields)
         
         ' MonitoringPoint must exist in the same geodatabase. If it is missing, the open fails and
         ' control goes to ErrorHandler.
@@ -398,9 +399,9 @@ Partial Module LUGridShp
         pPPntTbl = CType(pPPntFClass, ITable)
 
         pQF = New QueryFilter
-        ' Only points whose TYPE is 'P' or 'D' take part. Other monitoring points never give a pp
-        ' row.
-        pQF.WhereClause = "TYPE= 'P' or TYPE= 'D'"
+        ' Only points whose TYPE is 'P' or 'D' (ppi: 'I' or 'W') take part. Other monitoring points
+        ' never give a row.
+        pQF.WhereClause = If(sTable = "pp", "TYPE= 'P' or TYPE= 'D'", "TYPE= 'I' or TYPE= 'W'")
         Dim cnt As Integer
         cnt = pPPntTbl.RowCount(pQF)
        
@@ -534,7 +535,7 @@ Partial Module LUGridShp
             ' This module-level value is set again on every pass, just before each file is
             ' written.
             sPointType = "OUTLET"
-            Call PrintPpDatFileDefault(ptNumInt)
+            Call PrintPpDatFileDefault(ptNumInt, sTable)
         Next
 
         '++ end pp2
@@ -544,7 +545,7 @@ Partial Module LUGridShp
 ' Handles errors from any step. The error is reported first, and then the edit session is closed
 ' with its edits saved, the progress bar is hidden and the cursor is reset.
 ErrorHandler:
-        HandleError(True, "setPPdataLUGridShp.vb " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, MsgErrorType.Error, m_ParentHWND, 0, 0, 0)
+        HandleError(True, "setPPdataLUGridShp.vb " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, LOG_LEVELS.ERROR, m_ParentHWND, 0, 0, 0)
 
         If Not pRow Is Nothing Then pRow.Store()
         ' The check keeps StopEditOperation from running when no session is open, as happens when

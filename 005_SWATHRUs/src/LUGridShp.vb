@@ -21,7 +21,7 @@ Imports ESRI.ArcGIS.Display
 Imports System.Math
 Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.ADF
-Imports System.Data.OleDb
+Imports OleDb
 
 Partial Module LUGridShp
 

@@ -1215,7 +1215,8 @@ L0:
     ''' <summary>
     ''' "Create HRUs": the overlay's combinations (uncomb) chosen per subbasin by the HRU definition
     ''' give the table hrus (one row per HRU), the HRU report when chkWriteReport is checked, and
-    ''' MasterProgress NumHRUs and DoneSoilLand = 1. Thresholds, exemptions and then the land use
+    ''' the delineation's reservoirs, point sources and inlets as the tables res, pp and ppi with their
+    ''' files, and MasterProgress NumHRUs and DoneSoilLand = 1. Thresholds, exemptions and then the land use
     ''' splits apply to Multiple HRUs and to a target number of HRUs.
     ''' </summary>
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -1300,6 +1301,12 @@ L0:
             If chkWriteReport.Checked Then
                 WriteHruReport(m_wsnProject & "\Watershed\text\HRULandUseSoilsReport.txt", tbHru, dicSub, sDefinition)
             End If
+
+            'the reservoirs, point sources and inlets of MonitoringPoint: res, pp, ppi and their files
+            SWAT_InputFileGen.mWriteInputFiles.init(m_pApp)
+            SetupResData()
+            setPPdata()
+            setPPdata("ppi")
 
             'MasterProgress: the number of HRUs (a field older projects lack) and the step done
             adpHru.SelectCommand = New OleDbCommand("SELECT * FROM MasterProgress;", cnSwatInput)

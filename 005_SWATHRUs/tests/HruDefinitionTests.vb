@@ -144,6 +144,18 @@ Partial Public Class HruAnalysisMenuTests
     End Sub
 
     <Fact>
+    Public Sub CreateHrusMakesTheReservoirPointSourceAndInletTablesAndFiles()
+        Dim sWork As String = WithUncomb()
+        DefineHrus(Sub(f) CType(Ctl(f, "optDominant"), RadioButton).PerformClick())
+        Assert.Equal("2|1 11|2 11", Scalar(sWork & "\Basin.mdb", "SELECT (SELECT group_concat(CAST(SUBBASIN AS INTEGER)) FROM res) || '|' || (SELECT CAST(SUBBASIN AS INTEGER) || ' ' || TYPE FROM pp) || '|' || (SELECT CAST(SUBBASIN AS INTEGER) || ' ' || TYPE FROM ppi)"))
+        Dim sTxt As String = sWork.Replace("\"c, "/"c) & "/Scenarios/Default/TxtInOut/"
+        Assert.Contains("1.0    | RES_ESA", File.ReadAllText(sTxt & "000020000.res"))
+        Assert.Contains("0.0    | RES_ORGP", File.ReadAllText(sTxt & "000020000.lwq"))
+        Assert.Contains("11    | TYPE", File.ReadAllText(sTxt & "1p.dat"))
+        Assert.Contains("11    | TYPE", File.ReadAllText(sTxt & "2i.dat"))
+    End Sub
+
+    <Fact>
     Public Sub HrusFromTheOverlayOfADelineatedProject()
         Dim sWork As String = Overlaid(True, False)
         Dim sDb As String = sWork & "\Basin.mdb"
@@ -179,7 +191,8 @@ Partial Public Class HruAnalysisMenuTests
     End Sub
 
     ''' <summary>A new project with the overlay's table uncomb: subbasin 1 (100 ha) with land uses
-    ''' AGRL 55, FRST 35, URHD 10 ha; subbasin 2 (50 ha) with FRST 30, AGRL 15, URHD 5 ha.</summary>
+    ''' AGRL 55, FRST 35, URHD 10 ha; subbasin 2 (50 ha) with FRST 30, AGRL 15, URHD 5 ha; and the
+    ''' delineation's MonitoringPoint: the outlets, a point source in 1, two reservoirs and an inlet in 2.</summary>
     Private Function WithUncomb() As String
         Dim sWork As String = NewProject("Basin")
         m_User.Messages.Clear()
@@ -205,6 +218,7 @@ Partial Public Class HruAnalysisMenuTests
                 End Using
             Next
         End Using
+        AddPoints(sWork & "\Basin.mdb", "(1, 1, 'L'), (2, 2, 'L'), (3, 1, 'P'), (4, 2, 'R'), (5, 2, 'R'), (6, 2, 'I')")
         Return sWork
     End Function
 

@@ -5,7 +5,8 @@ Imports Mono.Data.Sqlite
 
 ''' <summary>
 ''' The "SWAT Simulation" menu as the start joins it, on a project made with New SWAT Project whose
-''' input tables and TxtInOut files (data\TxtInOut) stand for what Write All gives.
+''' input tables and TxtInOut files (data\TxtInOut) stand for what Write All gives (res: what HRU
+''' Definition gives).
 ''' </summary>
 Public Class SimulationTests
     Implements IDisposable
@@ -80,9 +81,12 @@ Public Class SimulationTests
                 "INSERT INTO gw (SUBBASIN, HRU, GWQMN, ALPHA_BF) SELECT SUBBASIN, HRU, 1000, 0.048 FROM hru;" &
                 "CREATE TABLE bsn (OID INTEGER PRIMARY KEY, SURLAG DOUBLE);" &
                 "INSERT INTO bsn (SURLAG) VALUES (4);")
-        For Each sTable As String In {"sol", "wus", "rte", "wgn", "pnd", "swq", "wwq", "chm", "res", "ops", "sep"}
+        For Each sTable As String In {"sol", "wus", "rte", "wgn", "pnd", "swq", "wwq", "chm", "ops", "sep"}
             Execute("CREATE TABLE " & sTable & " (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER);")
         Next
+        ' The delineation's outlets, no reservoir: HRU Definition makes res (empty).
+        AddPoints(m_Db, "(1, 1, 'L'), (2, 2, 'L')")
+        DefineHrus(m_App, m_User, m_Db)
         Execute("UPDATE MasterProgress SET DoneModelSetup = " & If(bSetup, 1, 0) & ";")
         Dim sTxt As String = InWork("Scenarios\Default\TxtInOut")
         For Each sFile As String In Directory.GetFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "TxtInOut"))

@@ -258,6 +258,8 @@ Public Class cmdWriteAll
         _pStepProg.Step()
         _pStepProg.Show()
         pnd()
+        'low impact development.lid
+        lid()
         'stream-land.swq
         _pProgDlg.Description = "SWQ file. #12 of 16 Files"
         _pStepProg.Step()

@@ -63,10 +63,11 @@ namespace SWAT_InputFileGen
             return strLine + " " + DateTime.Now.ToString("d", CultureInfo.InvariantCulture) + " " + Module1.strArcSWAT_V;
         }
 
-        /// <summary>The 9-digit name of the row's file: its subbasin, and its HRU when bHru.</summary>
+        /// <summary>The 9-digit name of the row's file: its subbasin, and its HRU when bHru (whole
+        /// numbers also where the table keeps them as Double, as res does).</summary>
         private static string Fname(DataRow dr, bool bHru)
         {
-            return mSwatFunctions.sStringFname(Text(dr["SUBBASIN"]), bHru ? Text(dr["HRU"]) : "0");
+            return mSwatFunctions.sStringFname(Convert.ToInt64(dr["SUBBASIN"]).ToString(), bHru ? Convert.ToInt64(dr["HRU"]).ToString() : "0");
         }
 
         /// <summary>One line per column of the row (keys and OID aside) that fTake accepts: the value
@@ -349,13 +350,19 @@ namespace SWAT_InputFileGen
         /// table its Dailyrec/Monthlyrec/Annualrec names.</summary>
         private static void PrintPp(DataRow dr, string strType, OleDbConnection cn, DateTime dtStart, DateTime dtEnd)
         {
-            string sFile = Text(dr["SUBBASIN"]) + strType.Substring(strType.Length - 1) + ".dat";
+            string sFile = PpFile(dr, strType);
             List<string> lines = new List<string> { Title(sFile, dr) };
             Vars(lines, dr, false, null);
             int iType = Convert.ToInt32(Col(dr, "TYPE") ?? 11);
             string sRec = iType == 10 ? "Dailyrec" : iType == 7 ? "Monthlyrec" : iType == 8 ? "Annualrec" : "";
             if (sRec != "") Records(lines, cn, Text(Col(dr, sRec)), dtStart, dtEnd);
             WriteFile(null, sFile, lines);
+        }
+
+        /// <summary>The name of the file of a pp, ppi or ppr row: its subbasin, then p, i or r.</summary>
+        public static string PpFile(DataRow dr, string strType)
+        {
+            return Convert.ToInt32(dr["SUBBASIN"]) + strType.Substring(strType.Length - 1) + ".dat";
         }
 
         /// <summary>Writes the point source (strType "pp"), inlet ("ppi") or reservoir ("ppr") files
@@ -377,19 +384,19 @@ namespace SWAT_InputFileGen
         }
 
         /// <summary>Writes the point source file of subbasin ptNum from its row of the project's pp
-        /// table (the constant loads it was given).</summary>
-        public static void PrintPpDatFileDefault(int ptNum)
+        /// table (strType "ppi": the inlet's) (the constant loads it was given).</summary>
+        public static void PrintPpDatFileDefault(int ptNum, string strType = "pp")
         {
             OleDbConnection cn = new OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + Module1.m_wsnOutGDB);
             try
             {
                 cn.Open();
-                OleDbCommand cmd = new OleDbCommand("SELECT * FROM pp WHERE SUBBASIN = ?;", cn);
+                OleDbCommand cmd = new OleDbCommand("SELECT * FROM " + strType + " WHERE SUBBASIN = ?;", cn);
                 cmd.Parameters.AddWithValue("SUBBASIN", ptNum);
                 DataTable tb = new DataTable();
                 new OleDbDataAdapter(cmd).Fill(tb);
                 foreach (DataRow dr in tb.Rows)
-                    PrintPp(dr, "pp", cn, DateTime.MinValue, DateTime.MaxValue);
+                    PrintPp(dr, strType, cn, DateTime.MinValue, DateTime.MaxValue);
             }
             catch (Exception ex)
             {

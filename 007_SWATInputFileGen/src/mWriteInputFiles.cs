@@ -153,13 +153,19 @@ namespace SWAT_InputFileGen
 		}
 
 		/// <summary>fig.fig from the reaches: each subbasin, then upstream first each reach's inflow
-		/// (its subbasin added to the routed reaches that flow into it) routed through the reach.</summary>
+		/// (its subbasin added to the routed reaches that flow into it and to the records of its point
+		/// sources and inlets, pp and ppi, by their TYPE) routed through the reach, then through the
+		/// subbasin's reservoir where res has one.</summary>
 		public static void fig()
 		{
 			Module1.bFig = Write("FIG", () =>
 			{
-				DataTable tbFig = new DataTable();
+				DataTable tbFig = new DataTable(), tbRes = Input("res");
 				foreach (string sCol in new[] { "ICODE", "IHOUT", "INUM1", "INUM2" }) tbFig.Columns.Add(sCol, typeof(int));
+				tbFig.Columns.Add("FILES");
+				List<Tuple<DataRow, string>> recs = new List<Tuple<DataRow, string>>();
+				foreach (string sPP in new[] { "pp", "ppi" })
+					if (Input(sPP) != null) recs.AddRange(Input(sPP).Rows.Cast<DataRow>().Select(r => Tuple.Create(r, sPP)));
 				List<int[]> reaches = Select(Module1.cnSwatInput, "SELECT Subbasin, SubbasinR FROM Reach ORDER BY Subbasin;").Rows.Cast<DataRow>().Select(r => new[] { Convert.ToInt32(r[0]), Convert.ToInt32(r[1]) }).ToList();
 				Dictionary<int, int> dicHyd = new Dictionary<int, int>();
 				foreach (int[] r in reaches)
@@ -177,7 +183,15 @@ namespace SWAT_InputFileGen
 						tbFig.Rows.Add(5, tbFig.Rows.Count + 1, iIn, dicHyd[u[0]]);
 						iIn = tbFig.Rows.Count;
 					}
+					foreach (Tuple<DataRow, string> rec in recs.Where(r => Convert.ToInt32(r.Item1["SUBBASIN"]) == reach[0]))
+					{
+						tbFig.Rows.Add(rec.Item1["TYPE"], tbFig.Rows.Count + 1, reach[0], null, mPrintInputFiles2005.PpFile(rec.Item1, rec.Item2));
+						tbFig.Rows.Add(5, tbFig.Rows.Count + 1, iIn, tbFig.Rows.Count);
+						iIn = tbFig.Rows.Count;
+					}
 					tbFig.Rows.Add(2, tbFig.Rows.Count + 1, reach[0], iIn);
+					if (tbRes != null && tbRes.Rows.Cast<DataRow>().Any(r => Convert.ToInt32(r["SUBBASIN"]) == reach[0]))
+						tbFig.Rows.Add(3, tbFig.Rows.Count + 1, reach[0], tbFig.Rows.Count);
 					dicHyd[reach[0]] = tbFig.Rows.Count;
 					todo.Remove(reach);
 				}
@@ -303,6 +317,12 @@ namespace SWAT_InputFileGen
 		public static void pnd()
 		{
 			Module1.bPnd = Write("PND", () => mPrintInputFiles2005.PrintPndFile(WriteTable("pndrng", "pnd", PerSubbasin(), "SUBBASIN")));
+		}
+
+		/// <summary>lid: per subbasin, the low impact development variables (lidrng's defaults).</summary>
+		public static void lid()
+		{
+			Write("LID", () => mPrintInputFiles2005.PrintLidFile(WriteTable("lidrng", "lid", PerSubbasin(), "SUBBASIN")));
 		}
 
 		public static void swq()

@@ -66,6 +66,28 @@ Partial Public Class WriteInputTablesMenuTests
         Assert.Equal("2000|1|1", String.Join("|", {"IYR", "NBYR", "IDAF"}.Select(Function(c) CStr(Scalar(sDb, "SELECT " & c & " FROM cio")))))
     End Sub
 
+    ''' <summary>A point source in subbasin 1, a daily inlet in 2 and a reservoir in 3 (res, pp, ppi of
+    ''' HRU Definition): fig.fig adds their records to the subbasin's inflow and routes the reservoir's
+    ''' subbasin through it; Write All also gives lid.</summary>
+    <Fact>
+    Public Sub WriteAllPutsTheReservoirPointSourceAndInletIntoFig()
+        Dim sWork As String = WeatherAndHrus("URBN")
+        Dim sDb As String = sWork & "\Basin.mdb"
+        AddPoints(sDb, "(101, 1, 'P'), (102, 2, 'I'), (103, 3, 'R')")
+        DefineHrus(m_App, m_User, sDb)
+        Execute(sDb, "UPDATE ppi SET TYPE = 10")
+        m_User.Answers("Yes")
+        Command("SWAT_InputFileGen.cmdWriteAll").OnClick()
+        Dim fig As String() = File.ReadAllLines(TxtInOut(sWork, "fig.fig"))
+        Assert.Equal({"reccnst       11     4     1", "          1p.dat", "add            5     5     1     4", "route          2     6     1     5"}, fig.Skip(6).Take(4).ToArray())
+        Assert.Equal({"recday        10     7     2", "          2i.dat", "add            5     8     2     7"}, fig.Skip(11).Take(3).ToArray())
+        Assert.Equal({"route          2    12     3    11", "          000030000.rte000030000.swq", "routres        3    13     3    12", "          000030000.res000030000.lwq"}, fig.Skip(18).Take(4).ToArray())
+        For Each sFile As String In {"1p.dat", "2i.dat", "000030000.res", "000030000.lwq", "000030000.lid"}
+            Assert.True(File.Exists(TxtInOut(sWork, sFile)), sFile)
+        Next
+        Assert.Equal(3L, CLng(Scalar(sDb, "SELECT COUNT(*) FROM lid")))
+    End Sub
+
     ''' <summary>After Weather Stations only Write All and the first writer are enabled; each single
     ''' writer, in the menu's order, enables the next.</summary>
     <Fact>

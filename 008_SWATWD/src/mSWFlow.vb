@@ -8,7 +8,9 @@ Imports ESRI.ArcGIS.Carto
 Imports ESRI.ArcGIS.Geometry
 
 Partial Module mSWFlow
-    Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Long)
+    Sub Sleep(ByVal dwMilliseconds As Long)
+        System.Threading.Thread.Sleep(CInt(dwMilliseconds))
+    End Sub
 
 
     ''' <summary>

@@ -410,6 +410,9 @@ Namespace ESRI.ArcGIS.Editor
             For Each pAgent As Object In m_SnapAgents
                 Dim pSnap As FeatureSnap = TryCast(pAgent, FeatureSnap)
                 If pSnap Is Nothing OrElse pSnap.FeatureClass Is Nothing Then Continue For
+                ' ArcMap keeps an agent whose feature class was deleted since it was set: it finds nothing.
+                Dim pDs As IDataset = CType(pSnap.FeatureClass, IDataset)
+                If Not CType(pDs.Workspace, IWorkspace2).NameExists(esriDatasetType.esriDTFeatureClass, pDs.Name) Then Continue For
                 Dim d As Double
                 Dim c As NetTopologySuite.Geometries.Coordinate = pSnap.Nearest(pNts, d)
                 If c IsNot Nothing AndAlso d <= dTol AndAlso d < dBest Then
