@@ -121,6 +121,8 @@ Partial Public Class EditInputTests
     Public Sub RewriteSwatInputFilesWritesTheChosenFileTypes()
         SetUpSubbasins()
         Dim sTxt As String = TxtInOut()
+        ' HRU Definition wrote the reservoir, point source and inlet files.
+        Dim before As String() = Directory.GetFiles(sTxt)
         m_User.On("Rewrite SWAT Input Files", Sub(f)
                                                   Dim lst As ListBox = CType(Ctl(f, "lstFiles"), ListBox)
                                                   lst.SetSelected(lst.Items.IndexOf(".Sol"), True)
@@ -131,20 +133,21 @@ Partial Public Class EditInputTests
         Command("SWAT_InputFileEdit.cmdWriteInputFiles").OnClick()
         Assert.Contains("Done!", m_User.Messages)
         Assert.Equal({"000010001.sol", "000010002.sol", "000020001.sol", "basins.bsn"},
-                     Directory.GetFiles(sTxt).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s).ToArray())
+                     Directory.GetFiles(sTxt).Except(before).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s).ToArray())
     End Sub
 
     <Fact>
     Public Sub RewriteSwatInputFilesWithNothingChosenWritesNothing()
         SetUpSubbasins()
         Dim sTxt As String = TxtInOut()
+        Dim before As String() = Directory.GetFiles(sTxt)
         m_User.On("Rewrite SWAT Input Files", Sub(f)
                                                   Click(f, "cmdOK")
                                                   f.Close()
                                               End Sub)
         Command("SWAT_InputFileEdit.cmdWriteInputFiles").OnClick()
         Assert.Contains("Done!", m_User.Messages)
-        Assert.Empty(Directory.GetFiles(sTxt))
+        Assert.Equal(before, Directory.GetFiles(sTxt))
     End Sub
 
     ''' <summary>fig.fig of two subbasins added and routed (name 1-10, code 15-16, then 6 columns each).</summary>
