@@ -82,6 +82,21 @@ Partial Public Class WatershedDelineationTests
     End Sub
 
     <Fact>
+    Public Sub DelineateRunsAfterTablePointsWereAdded()
+        Dim sWork As String = Nothing
+        Dim frm As Form = StreamsDefined(sWork)
+        CType(Ctl(frm, "optPntSource"), RadioButton).Checked = True
+        Browse(Data("outlets.dbf"))
+        Press(frm, "cmdOpenTable")
+        Press(frm, "cmdSelect")
+        ClickMap(500465, 4000015)
+        Press(frm, "cmdDelineateWatershed")
+        Assert.Equal("Watershed delineation is done.", m_User.Messages.Last())
+        ' The table's outlet O splits the main valley: four subbasins.
+        Assert.Equal(4L, Scalar(sWork & "\Basin.mdb", "SELECT COUNT(*) FROM WDWATERSHED"))
+    End Sub
+
+    <Fact>
     Public Sub AnOutletTableWithAnotherTypeAddsNoPoint()
         Dim sWork As String = Nothing
         Dim frm As Form = StreamsDefined(sWork)
