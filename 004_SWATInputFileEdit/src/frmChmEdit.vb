@@ -8,7 +8,7 @@ Public Class frmChmEdit
         Me.Text = "Edit Soil Chemical (.chm)"
         FilterSubInput(True)
         AddHelper("Add Pesticide", Function()
-                                 frmAddPstForm = New frmAddPst
+                                 frmAddPstForm = New frmAddPst(dictFields)
                                  Return frmAddPstForm
                              End Function)
     End Sub

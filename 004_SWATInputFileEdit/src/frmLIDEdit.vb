@@ -7,7 +7,12 @@ Public Class frmLIDEdit
     Inherits frmRecordEdit
 
     Public Sub New()
-        MyBase.New("lid", "lidrng", "", frmEditSubInputForm Is Nothing OrElse Not frmEditSubInputForm.Visible)
+        Me.New(frmEditSubInputForm Is Nothing OrElse Not frmEditSubInputForm.Visible)
+    End Sub
+
+    ' The parameter database's records are named by LID_NAME (Add New names its copy there).
+    Private Sub New(ByVal bParamDB As Boolean)
+        MyBase.New("lid", "lidrng", If(bParamDB, "LID_NAME", ""), bParamDB)
         Me.Text = "Edit Low Impact Development (LID)"
         If Not m_bParamDB Then
             FilterSubInput(False)

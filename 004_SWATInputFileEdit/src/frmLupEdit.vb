@@ -12,7 +12,7 @@ Public Class frmLupEdit
     Public tbLupEdit As New DataTable("tblLupEdit")
     Public dgLuUp As New DataGridView With {.Name = "dgLuUp", .Location = New Point(166, 8), .Size = New Size(360, 200)}
     Public strLuToChange As String
-    Public dtpDate As New DateTimePicker With {.Name = "dtpDate", .Location = New Point(8, 216), .Format = DateTimePickerFormat.Short}
+    Public dtpDate As New DateTimePicker With {.Name = "dtpDate", .Location = New Point(8, 216), .Width = 150, .Format = DateTimePickerFormat.Short}
     Public WithEvents cmdAddLu As New Button With {.Name = "cmdAddLu", .Text = "Add Update", .Location = New Point(166, 216), .Enabled = False}
     Public WithEvents cmdSave As New Button With {.Name = "cmdSave", .Text = "Save", .Location = New Point(260, 216)}
     Public WithEvents cmdExit As New Button With {.Name = "cmdExit", .Text = "Exit", .Location = New Point(354, 216)}
@@ -42,6 +42,9 @@ Public Class frmLupEdit
     Private Sub cmdAddLu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdAddLu.Click
         frmSelLuForm = New frmSelLu
         frmSelLuForm.ShowDialog()
+        ' Bound anew, the grid shows the row frmSelLu added (here it does not see it otherwise).
+        dgLuUp.DataSource = Nothing
+        dgLuUp.DataSource = tbLupEdit
     End Sub
 
     ''' <summary>

@@ -9,6 +9,8 @@ Public Class frmOpsEdit
         FilterSubInput(True)
         AddHelper("Add Operation", Function()
                                  frmAddOpsForm = New frmAddOps
+                                 ' The operation added is shown here, to be edited.
+                                 AddHandler frmAddOpsForm.FormClosed, Sub() ReloadRecords()
                                  Return frmAddOpsForm
                              End Function)
     End Sub

@@ -55,20 +55,17 @@ Partial Class frmRecordEdit
         '
         'pnlFields
         '
-        Me.pnlFields.Anchor = CType(System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
         Me.pnlFields.AutoScroll = True
         Me.pnlFields.ColumnCount = 2
-        Me.pnlFields.Location = New System.Drawing.Point(8, 56)
+        Me.pnlFields.Dock = System.Windows.Forms.DockStyle.Fill
         Me.pnlFields.Name = "pnlFields"
-        Me.pnlFields.Size = New System.Drawing.Size(460, 380)
         '
         'pnlButtons
         '
-        Me.pnlButtons.Anchor = CType(System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right, System.Windows.Forms.AnchorStyles)
+        Me.pnlButtons.AutoSize = True
         Me.pnlButtons.Controls.AddRange(New System.Windows.Forms.Control() {Me.cmdEdit, Me.cmdSave, Me.cmdCancel, Me.cmdAdd, Me.cmdDelete, Me.cmdExit})
-        Me.pnlButtons.Location = New System.Drawing.Point(8, 444)
+        Me.pnlButtons.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.pnlButtons.Name = "pnlButtons"
-        Me.pnlButtons.Size = New System.Drawing.Size(460, 36)
         '
         'cmdEdit
         '
@@ -107,6 +104,7 @@ Partial Class frmRecordEdit
         'frmRecordEdit
         '
         Me.ClientSize = New System.Drawing.Size(476, 488)
+        Me.Padding = New System.Windows.Forms.Padding(8, 56, 8, 8)
         Me.Controls.Add(Me.lblRecord)
         Me.Controls.Add(Me.cboRecord)
         Me.Controls.Add(Me.pnlFields)

@@ -89,6 +89,11 @@ Public Class frmRecordEdit
         BuildFields()
         FillRecordList()
         LockFields(True)
+        ' Where OV_N is edited, Manning's n Lookup fills it, as SCS CN Lookup fills the curve numbers.
+        If dictFields.ContainsKey("OV_N") Then AddHelper("Manning's n Lookup", Function()
+                                                                     frmLookUpOVNForm = New frmLookUpOVN(dictFields("OV_N"))
+                                                                     Return frmLookUpOVNForm
+                                                                 End Function)
     End Sub
 
     Private Sub BuildFields()
@@ -124,7 +129,7 @@ Public Class frmRecordEdit
         Return Nothing
     End Function
 
-    Private Sub FillRecordList()
+    Protected Sub FillRecordList()
         cboRecord.Items.Clear()
         For Each dr As DataRow In tbRecords.Rows
             cboRecord.Items.Add(If(m_strNameField = "", CStr(cboRecord.Items.Count + 1), dr(m_strNameField).ToString))
@@ -146,7 +151,7 @@ Public Class frmRecordEdit
         Next
     End Sub
 
-    Private Sub LockFields(ByVal bLock As Boolean)
+    Protected Sub LockFields(ByVal bLock As Boolean)
         For Each txt As TextBox In dictFields.Values
             txt.ReadOnly = bLock
         Next
@@ -173,7 +178,8 @@ Public Class frmRecordEdit
 
     ''' <summary>
     ''' The value of each field as its column's type; False (with a message) where a value is not of
-    ''' that type or lies outside the range table's MIN_..MAX_.
+    ''' that type or, set by the user (not as the record holds it, e.g. 0 in a soil layer the soil
+    ''' doesn't have), lies outside the range table's MIN_..MAX_.
     ''' </summary>
     Public Function CheckValues(ByRef dictValues As Dictionary(Of String, Object)) As Boolean
         dictValues = New Dictionary(Of String, Object)
@@ -194,7 +200,8 @@ Public Class frmRecordEdit
                 Return False
             End If
             Dim drRng As DataRow = RangeRow(kv.Key)
-            If Not drRng Is Nothing AndAlso IsNumeric(drRng("MIN_")) AndAlso IsNumeric(drRng("MAX_")) Then
+            Dim bStored As Boolean = Not CurrentRow Is Nothing AndAlso strValue = CurrentRow(kv.Key).ToString
+            If Not bStored AndAlso Not drRng Is Nothing AndAlso IsNumeric(drRng("MIN_")) AndAlso IsNumeric(drRng("MAX_")) Then
                 If CDbl(strValue) < CDbl(drRng("MIN_")) Or CDbl(strValue) > CDbl(drRng("MAX_")) Then
                     MsgBox(kv.Key & " must be between " & drRng("MIN_") & " and " & drRng("MAX_") & ".", MsgBoxStyle.Exclamation, "ArcSWAT")
                     kv.Value.Focus()
@@ -235,7 +242,8 @@ Public Class frmRecordEdit
             Next
             strSQL = "UPDATE " & m_strTable & " SET " & strSQL
             cmd.CommandText = strSQL & RecordWhere(cmd) & ";"
-            cmd.ExecuteNonQuery()
+            ' A record not yet in the table (Add Operation) is added.
+            If CurrentRow.RowState = DataRowState.Added Then InsertRecord(dictValues) Else cmd.ExecuteNonQuery()
             For Each kv As KeyValuePair(Of String, Object) In dictValues
                 CurrentRow(kv.Key) = kv.Value
             Next
@@ -267,7 +275,11 @@ Public Class frmRecordEdit
             Case "pnd" : PrintPndFile(tbRecords)
             Case "swq" : PrintSwqFile(tbRecords)
             Case "sep" : PrintSepFile(tbRecords)
-            Case "ops" : PrintOpsFile(FilteredTable("hru"), tbRecords)
+            Case "ops"
+                PrintOpsFile(FilteredTable("hru"), FilteredTable("ops"))
+                ' The subbasin's .sub names the .ops file of each HRU that has operations.
+                Dim vSub As Object = m_Filter("SUBBASIN")
+                PrintSubFile(FillTable("SELECT * FROM sub WHERE SUBBASIN = ?;", vSub), FillTable("SELECT * FROM ops WHERE SUBBASIN = ?;", vSub), FillTable("SELECT * FROM sep WHERE SUBBASIN = ?;", vSub))
             Case "lid" : PrintLidFile(tbRecords)
             Case "bsn" : PrintBsnFile(tbRecords)
             Case "wwq" : PrintWwqFile(tbRecords)
@@ -278,6 +290,28 @@ Public Class frmRecordEdit
         End Select
     End Sub
 
+    ''' <summary>Makes this editor a lookup: its records are shown, not edited; OK hands the shown
+    ''' record to fnChoose and closes.</summary>
+    Protected Sub AsLookup(ByVal fnChoose As Action(Of DataRow))
+        For Each cmd As Button In New Button() {cmdEdit, cmdSave, cmdCancel, cmdAdd, cmdDelete}
+            cmd.Visible = False
+        Next
+        Dim cmdOK As New Button With {.Name = "cmdOK", .Text = "OK"}
+        AddHandler cmdOK.Click, Sub()
+                                    If Not CurrentRow Is Nothing Then fnChoose(CurrentRow)
+                                    Me.Close()
+                                End Sub
+        pnlButtons.Controls.Add(cmdOK)
+    End Sub
+
+    ''' <summary>Reads the records again and shows the last.</summary>
+    Protected Sub ReloadRecords()
+        tbRecords = FilteredTable(m_strTable)
+        FillRecordList()
+        If cboRecord.Items.Count > 0 Then cboRecord.SelectedIndex = cboRecord.Items.Count - 1
+        LockFields(True)
+    End Sub
+
     ''' <summary>Adds a button that opens a helper dialog of this editor.</summary>
     Protected Sub AddHelper(ByVal strText As String, ByVal fnForm As Func(Of Form))
         Dim cmdHelper As New Button With {.Name = "cmd" & strText.Replace(" ", ""), .Text = strText, .AutoSize = True}
@@ -286,7 +320,7 @@ Public Class frmRecordEdit
     End Sub
 
     Private Sub cmdAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
-        Dim strName As String = InputBox("Name of the new record (a copy of the record shown):", "Add New Record")
+        Dim strName As String = InputBox("Name of the copy of the shown record:", "Add New Record")
         If strName.Trim = "" Then Exit Sub
         dictFields(m_strNameField).Text = strName.Trim
         Dim dictValues As Dictionary(Of String, Object) = Nothing
@@ -294,6 +328,11 @@ Public Class frmRecordEdit
             ShowRecord()
             Exit Sub
         End If
+        InsertRecord(dictValues)
+        ReloadRecords()
+    End Sub
+
+    Private Sub InsertRecord(ByVal dictValues As Dictionary(Of String, Object))
         Dim cmd As New OleDb.OleDbCommand("", cnEdit)
         Dim strColumns As String = "", strValues As String = ""
         For Each kv As KeyValuePair(Of String, Object) In dictValues
@@ -303,9 +342,6 @@ Public Class frmRecordEdit
         Next
         cmd.CommandText = "INSERT INTO " & m_strTable & " (" & strColumns & ") VALUES (" & strValues & ");"
         cmd.ExecuteNonQuery()
-        tbRecords = FillTable("SELECT * FROM " & m_strTable & ";")
-        FillRecordList()
-        cboRecord.SelectedIndex = cboRecord.Items.Count - 1
     End Sub
 
     Private Sub cmdDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDelete.Click

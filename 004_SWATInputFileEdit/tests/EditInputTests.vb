@@ -190,10 +190,13 @@ Partial Public Class EditInputTests
     Public Sub LandUseUpdateMovesAShareOfOneLandUseToAnotherInTheLupTable()
         SetUpProject()
         Dim sTxt As String = TxtInOut()
+        Dim oShown As Object = Nothing, bCovered As Boolean
         m_User.On("Land Use Update (.lup)", Sub(f)
                                                 CType(Ctl(f, "lstLandUse"), ListBox).SelectedItem = "AGRL"
                                                 CType(Ctl(f, "dtpDate"), DateTimePicker).Value = New Date(2005, 6, 1)
                                                 Click(f, "cmdAddLu")
+                                                oShown = CType(Ctl(f, "dgLuUp"), DataGridView).Rows(0).Cells("NEWLANDUSE").Value
+                                                bCovered = Ctl(f, "dtpDate").Bounds.IntersectsWith(Ctl(f, "cmdAddLu").Bounds)
                                                 Click(f, "cmdSave")
                                                 f.Close()
                                             End Sub)
@@ -202,6 +205,9 @@ Partial Public Class EditInputTests
                                          Click(f, "cmdOkOp")
                                      End Sub)
         Command("SWAT_InputFileEdit.cmdLupData").OnClick()
+        ' The added row shows before Save, and the date picker leaves Add Update whole.
+        Assert.Equal("PAST", oShown)
+        Assert.False(bCovered)
         ' Subbasin 1: all of AGRL (0.6) goes to PAST; subbasin 2 has no PAST HRU and stays out.
         Assert.Equal(0.0, CDbl(Sql(m_Db, "SELECT HRU_FR FROM lup WHERE SUBBASIN = 1 AND HRU = 1")), 6)
         Assert.Equal(1.0, CDbl(Sql(m_Db, "SELECT HRU_FR FROM lup WHERE SUBBASIN = 1 AND HRU = 2")), 6)

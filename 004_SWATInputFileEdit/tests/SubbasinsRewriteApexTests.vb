@@ -11,13 +11,14 @@ Partial Public Class EditInputTests
         Return sTxt
     End Function
 
-    ''' <summary>The sub and sol tables as Write All leaves them (OID, keys, variables).</summary>
+    ''' <summary>The sub and sol tables as Write All leaves them (OID, keys, variables; a soil's unused
+    ''' layer holds 0).</summary>
     Private Sub SetUpSubbasins()
         SetUpProject()
         Sql(m_Db, "CREATE TABLE sub (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, SUB_KM DOUBLE);" &
             "INSERT INTO sub (SUBBASIN, SUB_KM) VALUES (1, 2.5), (2, 4);" &
-            "CREATE TABLE sol (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT, SOL_ZMX DOUBLE);" &
-            "INSERT INTO sol (SUBBASIN, HRU, LANDUSE, SOIL, SLOPE_CD, SOL_ZMX) VALUES (1, 1, 'AGRL', 'LOAMA', '0-9999', 1000), (1, 2, 'PAST', 'LOAMA', '0-9999', 1000), (2, 1, 'AGRL', 'SILTB', '0-9999', 1000);")
+            "CREATE TABLE sol (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT, SOL_ZMX DOUBLE, SOL_BD1 DOUBLE, SOL_BD2 DOUBLE);" &
+            "INSERT INTO sol (SUBBASIN, HRU, LANDUSE, SOIL, SLOPE_CD, SOL_ZMX, SOL_BD1, SOL_BD2) VALUES (1, 1, 'AGRL', 'LOAMA', '0-9999', 1000, 1.4, 0), (1, 2, 'PAST', 'LOAMA', '0-9999', 1000, 1.4, 0), (2, 1, 'AGRL', 'SILTB', '0-9999', 1000, 1.4, 0);")
     End Sub
 
     Private Shared Function Combo(ByVal f As Form, ByVal name As String) As ComboBox
@@ -121,17 +122,22 @@ Partial Public Class EditInputTests
     Public Sub RewriteSwatInputFilesWritesTheChosenFileTypes()
         SetUpSubbasins()
         Dim sTxt As String = TxtInOut()
+        Sql(m_ParamDb, "UPDATE crop SET BIO_E = 35.5 WHERE CPNM = 'AGRL'")
         m_User.On("Rewrite SWAT Input Files", Sub(f)
                                                   Dim lst As ListBox = CType(Ctl(f, "lstFiles"), ListBox)
                                                   lst.SetSelected(lst.Items.IndexOf(".Sol"), True)
                                                   lst.SetSelected(lst.Items.IndexOf(".Bsn"), True)
+                                                  For Each s As String In {"plant.dat", "urban.dat", "pest.dat", "fert.dat", "till.dat", "septwq.dat"}
+                                                      lst.SetSelected(lst.Items.IndexOf(s), True)
+                                                  Next
                                                   Click(f, "cmdOK")
                                                   f.Close()
                                               End Sub)
         Command("SWAT_InputFileEdit.cmdWriteInputFiles").OnClick()
         Assert.Contains("Done!", m_User.Messages)
-        Assert.Equal({"000010001.sol", "000010002.sol", "000020001.sol", "basins.bsn"},
+        Assert.Equal({"000010001.sol", "000010002.sol", "000020001.sol", "basins.bsn", "crop.dat", "fert.dat", "pest.dat", "septwq.dat", "till.dat", "urban.dat"},
                      Directory.GetFiles(sTxt).Select(Function(s) Path.GetFileName(s)).OrderBy(Function(s) s).ToArray())
+        Assert.StartsWith("  35.50", File.ReadAllLines(Path.Combine(sTxt, "crop.dat"))(1))
     End Sub
 
     <Fact>
@@ -233,24 +239,25 @@ Partial Public Class EditInputTests
     <Fact>
     Public Sub DatabasesAddsACopyOfARecordUnderANewNameAndDeletesIt()
         SetUpProject()
-        Dim lCount As Long = CLng(Sql(m_ParamDb, "SELECT COUNT(*) FROM fert"))
-        Dim lAdded As Long
-        OpenDatabase("Fertilizers")
-        m_User.On("Edit Fertilizer Database", Sub(f)
-                                                  Click(f, "cmdAdd")
-                                                  lAdded = CLng(Sql(m_ParamDb, "SELECT COUNT(*) FROM fert WHERE FERTNM = 'NEWFERT'"))
-                                                  Click(f, "cmdDelete")
-                                                  f.Close()
-                                              End Sub)
+        Dim lCount As Long = CLng(Sql(m_ParamDb, "SELECT COUNT(*) FROM lid"))
+        Dim dAdded As Double
+        OpenDatabase("Low Impact Development (LID)")
+        m_User.On("Edit Low Impact Development (LID)", Sub(f)
+                                                           Click(f, "cmdAdd")
+                                                           dAdded = CDbl(Sql(m_ParamDb, "SELECT LID_FARAC FROM lid WHERE LID_NAME = 'NEWLID'"))
+                                                           Click(f, "cmdDelete")
+                                                           f.Close()
+                                                       End Sub)
         m_User.On("Add New Record", Sub(f)
-                                        f.Controls.OfType(Of TextBox)().First().Text = "NEWFERT"
+                                        f.Controls.OfType(Of TextBox)().First().Text = "NEWLID"
                                         f.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick()
                                     End Sub)
         m_User.Answers("Yes")
         Command("SWAT_InputFileEdit.cmdDatabases").OnClick()
-        Assert.Equal(1L, lAdded)
-        Assert.Contains("Delete NEWFERT from the fert table?", m_User.Messages)
-        Assert.Equal(lCount, CLng(Sql(m_ParamDb, "SELECT COUNT(*) FROM fert")))
+        ' A copy of the record shown (Green roof, 0.1).
+        Assert.Equal(0.1, dAdded)
+        Assert.Contains("Delete NEWLID from the lid table?", m_User.Messages)
+        Assert.Equal(lCount, CLng(Sql(m_ParamDb, "SELECT COUNT(*) FROM lid")))
     End Sub
 
     <Fact>
@@ -304,6 +311,89 @@ Partial Public Class EditInputTests
         Assert.Contains("77.0    | CN2", lines(1))
         Assert.Equal("  4 15    0.150  1   12", lines(3).Substring(0, 23))
         Assert.False(File.Exists(Path.Combine(sTxt, "000010002.mgt")))
+    End Sub
+
+    <Fact>
+    Public Sub TheCropEditorShowsItsButtonsWholeAndManningsNLookupFillsOvN()
+        SetUpProject()
+        OpenDatabase("Land Cover/Plant Growth")
+        Dim cut As New List(Of String)
+        m_User.On("Edit Land Cover/Plant Growth Database", Sub(f)
+                                                               Dim pnl As Control = Ctl(f, "pnlButtons")
+                                                               For Each b As Button In pnl.Controls.OfType(Of Button)().Where(Function(x) x.Visible)
+                                                                   If b.Bottom > pnl.ClientSize.Height OrElse pnl.Bottom > f.ClientSize.Height Then cut.Add(b.Text)
+                                                               Next
+                                                               Combo(f, "cboRecord").SelectedItem = "PAST"
+                                                               Click(f, "cmdEdit")
+                                                               Click(f, "cmdManning'snLookup")
+                                                               Click(f, "cmdSave")
+                                                               f.Close()
+                                                           End Sub)
+        m_User.On("Manning's n Lookup", Sub(f)
+                                            Combo(f, "cboRecord").SelectedItem = "Dense grass"
+                                            Click(f, "cmdOK")
+                                        End Sub)
+        Command("SWAT_InputFileEdit.cmdDatabases").OnClick()
+        Assert.Empty(cut)
+        Assert.Equal(0.24, CDbl(Sql(m_ParamDb, "SELECT OV_N FROM crop WHERE CPNM = 'PAST'")))
+    End Sub
+
+    ''' <summary>Subbasins Data on the first HRU of subbasin 1 (AGRL) with the editor of strFile.</summary>
+    Private Sub OpenFirstHru(ByVal strFile As String)
+        m_User.On("Edit Subbasin Inputs", Sub(f)
+                                              Combo(f, "cboFile").SelectedItem = strFile
+                                              Combo(f, "cboSub").SelectedIndex = 0
+                                              Combo(f, "cboLu").SelectedItem = "AGRL"
+                                              Combo(f, "cboSoil").SelectedIndex = 0
+                                              Combo(f, "cboSlope").SelectedIndex = 0
+                                              Click(f, "cmdOk")
+                                              f.Close()
+                                          End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AddOperationAddsAnOperationOfTheHruThatOperationsEditsIntoItsOpsFile()
+        SetUpSubbasins()
+        Dim sTxt As String = TxtInOut()
+        Sql(m_Db, "CREATE TABLE ops (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT, IYEAR INTEGER, MONTH INTEGER, DAY INTEGER, MGT_OP INTEGER);" &
+            "CREATE TABLE sep (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT);")
+        OpenFirstHru("Operations (.Ops)")
+        m_User.On("Edit Operations (.ops)", Sub(f)
+                                                Click(f, "cmdAddOperation")
+                                                EditAndSave(f, "DAY", "20")
+                                                f.Close()
+                                            End Sub)
+        m_User.On("Add Operation", Sub(f)
+                                       Ctl(f, "txtMONTH").Text = "6"
+                                       Ctl(f, "txtMGT_OP").Text = "4"
+                                       Click(f, "cmdSave")
+                                   End Sub)
+        Command("SWAT_InputFileEdit.cmdSubbasinsData").OnClick()
+        Assert.Equal("1|1|6|20|4", CStr(Sql(m_Db, "SELECT HRU || '|' || IYEAR || '|' || MONTH || '|' || DAY || '|' || MGT_OP FROM ops WHERE SUBBASIN = 1")))
+        Assert.Equal("  6 20    1  4", File.ReadAllLines(Path.Combine(sTxt, "000010001.ops"))(1))
+        Assert.Contains("000010001.ops", File.ReadAllText(Path.Combine(sTxt, "000010000.sub")))
+    End Sub
+
+    <Fact>
+    Public Sub AddPesticidePutsAPesticideOfTheParameterDatabaseIntoTheHrusSoilChemicalRecord()
+        SetUpSubbasins()
+        Dim sTxt As String = TxtInOut()
+        Sql(m_Db, "CREATE TABLE chm (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT, PESTNUM1 INTEGER, PESTNUM2 INTEGER);" &
+            "INSERT INTO chm (SUBBASIN, HRU, LANDUSE, SOIL, SLOPE_CD, PESTNUM1, PESTNUM2) VALUES (1, 1, 'AGRL', 'LOAMA', '0-9999', 0, 0);")
+        OpenFirstHru("Soil Chemical (.Chm)")
+        m_User.On("Edit Soil Chemical (.chm)", Sub(f)
+                                                   Click(f, "cmdEdit")
+                                                   Click(f, "cmdAddPesticide")
+                                                   Click(f, "cmdSave")
+                                                   f.Close()
+                                               End Sub)
+        m_User.On("Add Pesticide", Sub(f)
+                                       Combo(f, "cboRecord").SelectedItem = "Glyphosate"
+                                       Click(f, "cmdOK")
+                                   End Sub)
+        Command("SWAT_InputFileEdit.cmdSubbasinsData").OnClick()
+        Assert.Equal(2L, CLng(Sql(m_Db, "SELECT PESTNUM1 FROM chm")))
+        Assert.Contains(" PESTNUM                  :           2           0", File.ReadAllText(Path.Combine(sTxt, "000010001.chm")))
     End Sub
 
 End Class

@@ -80,25 +80,33 @@ CREATE TABLE crop (
     ICNUM INTEGER,
     CPNM TEXT(4) COLLATE NOCASE,
     IDC INTEGER,
-    CROPNAME TEXT(30) COLLATE NOCASE
+    CROPNAME TEXT(30) COLLATE NOCASE,
+    BIO_E DOUBLE, HVSTI DOUBLE, BLAI DOUBLE, FRGRW1 DOUBLE, LAIMX1 DOUBLE, FRGRW2 DOUBLE, LAIMX2 DOUBLE, DLAI DOUBLE, CHTMX DOUBLE, RDMX DOUBLE,
+    T_OPT DOUBLE, T_BASE DOUBLE, CNYLD DOUBLE, CPYLD DOUBLE, BN1 DOUBLE, BN2 DOUBLE, BN3 DOUBLE, BP1 DOUBLE, BP2 DOUBLE, BP3 DOUBLE,
+    WSYF DOUBLE, USLE_C DOUBLE, GSI DOUBLE, VPDFR DOUBLE, FRGMAX DOUBLE, WAVP DOUBLE, CO2HI DOUBLE, BIOEHI DOUBLE, RSDCO_PL DOUBLE
 );
-INSERT INTO crop (OBJECTID, ICNUM, CPNM, IDC, CROPNAME) VALUES
-    (1, 1, 'AGRL', 4, 'Agricultural Land-Generic'),
-    (2, 2, 'PAST', 6, 'Pasture'),
-    (3, 3, 'FRST', 7, 'Forest-Mixed'),
-    (4, 4, 'WATR', 6, 'Water'),
-    (5, 5, 'CORN', 4, 'Corn'),
-    (6, 6, 'SOYB', 1, 'Soybean');
+-- crop.dat (PrintCrop) takes crop's columns by place: 1-3, 5-33 and 40-45 (the plant growth
+-- parameters); 34-39 are the curve numbers, Manning's n and a note, added below.
+INSERT INTO crop VALUES
+    (1, 1, 'AGRL', 4, 'Agricultural Land-Generic', 33.5, 0.45, 3, 0.15, 0.05, 0.5, 0.95, 0.64, 1, 2, 25, 8, 0.0199, 0.0032, 0.044, 0.0164, 0.0128, 0.006, 0.0022, 0.0018, 0.25, 0.2, 0.005, 4, 0.75, 7.2, 660, 39, 0.05),
+    (2, 2, 'PAST', 6, 'Pasture', 35, 0.9, 4, 0.05, 0.05, 0.49, 0.95, 0.99, 0.5, 2, 25, 12, 0.0234, 0.0033, 0.06, 0.0231, 0.0134, 0.0084, 0.0032, 0.0019, 0.9, 0.003, 0.005, 4, 0.75, 10, 660, 36, 0.05),
+    (3, 3, 'FRST', 7, 'Forest-Mixed', 15, 0.76, 5, 0.05, 0.05, 0.4, 0.95, 0.99, 6, 3.5, 30, 10, 0.0015, 0.0003, 0.006, 0.002, 0.0015, 0.0007, 0.0004, 0.0003, 0.01, 0.001, 0.002, 4, 0.75, 8, 660, 16, 0.05),
+    (4, 4, 'WATR', 6, 'Water', 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0),
+    (5, 5, 'CORN', 4, 'Corn', 39, 0.5, 6, 0.15, 0.05, 0.5, 0.95, 0.7, 2.5, 2, 25, 8, 0.014, 0.0016, 0.047, 0.0177, 0.0138, 0.0048, 0.0018, 0.0014, 0.3, 0.2, 0.007, 4, 0.75, 7.2, 660, 45, 0.05),
+    (6, 6, 'SOYB', 1, 'Soybean', 25, 0.31, 3, 0.15, 0.05, 0.5, 0.95, 0.6, 0.8, 1.7, 25, 10, 0.065, 0.0091, 0.0524, 0.0265, 0.0258, 0.0074, 0.0037, 0.0035, 0.01, 0.2, 0.007, 4, 0.75, 8, 660, 34, 0.05);
 CREATE TABLE urban (
     OBJECTID INTEGER PRIMARY KEY,
     IUNUM INTEGER,
     URBNAME TEXT(4) COLLATE NOCASE,
-    URBFLNM TEXT(55) COLLATE NOCASE
+    URBFLNM TEXT(55) COLLATE NOCASE,
+    FIMP DOUBLE, FCIMP DOUBLE, CURBDEN DOUBLE, URBCOEF DOUBLE, DIRTMX DOUBLE, THALF DOUBLE, TNCONC DOUBLE, TPCONC DOUBLE, TNO3CONC DOUBLE
 );
-INSERT INTO urban (OBJECTID, IUNUM, URBNAME, URBFLNM) VALUES
-    (1, 1, 'URBN', 'Residential'),
-    (2, 2, 'URHD', 'Residential-High Density'),
-    (3, 3, 'UCOM', 'Commercial');
+-- urban.dat (PrintUrban) takes urban's columns by place: 1-12 and 18 (URBCN2, added below after the
+-- curve numbers and Manning's n, 13-17).
+INSERT INTO urban VALUES
+    (1, 1, 'URBN', 'Residential', 0.38, 0.3, 0.24, 0.18, 225, 0.75, 550, 223, 7.2),
+    (2, 2, 'URHD', 'Residential-High Density', 0.6, 0.44, 0.24, 0.18, 225, 0.75, 550, 223, 7.2),
+    (3, 3, 'UCOM', 'Commercial', 0.67, 0.62, 0.24, 0.18, 225, 0.75, 550, 223, 7.2);
 
 -- User soils: the soils a project defines by name (005's UserSoil choice checks its soil names
 -- against SNAM, and lists them to pick one for a row of the soil grid).
@@ -126,10 +134,11 @@ ALTER TABLE urban ADD COLUMN CN2A DOUBLE;
 ALTER TABLE urban ADD COLUMN CN2B DOUBLE;
 ALTER TABLE urban ADD COLUMN CN2C DOUBLE;
 ALTER TABLE urban ADD COLUMN CN2D DOUBLE;
-CREATE TABLE fert (OBJECTID INTEGER PRIMARY KEY, IFNUM INTEGER, FERTNM TEXT(8) COLLATE NOCASE, FMINN DOUBLE, FMINP DOUBLE);
-INSERT INTO fert (OBJECTID, IFNUM, FERTNM, FMINN, FMINP) VALUES (1, 1, 'Elem-N', 1, 0), (2, 2, 'Elem-P', 0, 1);
-CREATE TABLE pest (OBJECTID INTEGER PRIMARY KEY, IPNUM INTEGER, PESTNAME TEXT(17) COLLATE NOCASE, SKOC DOUBLE, WOF DOUBLE);
-INSERT INTO pest (OBJECTID, IPNUM, PESTNAME, SKOC, WOF) VALUES (1, 1, 'Atrazine', 100, 0.45);
+-- fert.dat, pest.dat and till.dat take their tables' columns by place (1-10, 1-8, 1-4).
+CREATE TABLE fert (OBJECTID INTEGER PRIMARY KEY, IFNUM INTEGER, FERTNM TEXT(8) COLLATE NOCASE, FMINN DOUBLE, FMINP DOUBLE, FORGN DOUBLE, FORGP DOUBLE, FNH3N DOUBLE, BACTPDB DOUBLE, BACTLPDB DOUBLE, BACTKDDB DOUBLE);
+INSERT INTO fert VALUES (1, 1, 'Elem-N', 1, 0, 0, 0, 0, 0, 0, 0), (2, 2, 'Elem-P', 0, 1, 0, 0, 0, 0, 0, 0);
+CREATE TABLE pest (OBJECTID INTEGER PRIMARY KEY, IPNUM INTEGER, PESTNAME TEXT(17) COLLATE NOCASE, SKOC DOUBLE, WOF DOUBLE, HLIFE_F DOUBLE, HLIFE_S DOUBLE, AP_EF DOUBLE, WSOL DOUBLE);
+INSERT INTO pest VALUES (1, 1, 'Atrazine', 100, 0.45, 5, 60, 0.75, 33), (2, 2, 'Glyphosate', 24000, 0.6, 3, 47, 0.75, 12000);
 CREATE TABLE till (OBJECTID INTEGER PRIMARY KEY, ITNUM INTEGER, TILLNM TEXT(8) COLLATE NOCASE, EFFMIX DOUBLE, DEPTIL DOUBLE);
 INSERT INTO till (OBJECTID, ITNUM, TILLNM, EFFMIX, DEPTIL) VALUES (1, 1, 'ZERO', 0.05, 10);
 CREATE TABLE septwq (OBJECTID INTEGER PRIMARY KEY, IST INTEGER, SPTNAME TEXT(20) COLLATE NOCASE, SPTFULLNAME TEXT(70), IDSPTTYPE INTEGER, SPTQ DOUBLE, BOD DOUBLE, TSS DOUBLE, TN DOUBLE, NH4 DOUBLE, NO3 DOUBLE, NO2 DOUBLE, ORGN DOUBLE, TP DOUBLE, PO4 DOUBLE, ORGP DOUBLE, FCOLI DOUBLE);
@@ -158,6 +167,11 @@ INSERT INTO mgtscs (CONDITION, CONSUB, CROP, COVER, A, B, C, D) VALUES ('Fallow:
     ('Small Grain:', NULL, 'Straight row', 'Good', 63, 75, 83, 87), ('CLose-seeded:', 1, 'Straight row', 'Good', 58, 72, 81, 85), ('Pasture or Range:', NULL, 'Pasture', 'Good', 39, 61, 74, 80),
     ('Meadow:', NULL, NULL, 'Good', 30, 58, 71, 78), ('Woods:', NULL, NULL, 'Good', 30, 55, 70, 77), ('Farmsteads:', NULL, NULL, NULL, 59, 74, 82, 86),
     ('Roads(dirt)', NULL, NULL, NULL, 72, 82, 87, 89), ('Roads(hard surface)', NULL, NULL, NULL, 74, 84, 90, 92);
+-- Manning's n Lookup (004): Manning's n of overland flow by surface condition, with its range.
+CREATE TABLE ovnrng (OBJECTID INTEGER PRIMARY KEY, SURFACE TEXT(60) COLLATE NOCASE, N DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE);
+INSERT INTO ovnrng (SURFACE, N, MIN_, MAX_) VALUES ('Fallow, no residue', 0.01, 0.008, 0.012), ('Conventional tillage, no residue', 0.09, 0.06, 0.12),
+    ('Conventional tillage, residue', 0.19, 0.16, 0.22), ('No till, no residue', 0.07, 0.04, 0.1), ('Short grass prairie', 0.15, 0.1, 0.2),
+    ('Dense grass', 0.24, 0.17, 0.3), ('Bermudagrass', 0.41, 0.3, 0.48), ('Forest', 0.6, 0.4, 0.8);
 CREATE TABLE septwqrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
 INSERT INTO septwqrng (CRNAME, MIN_, MAX_, DEF) VALUES ('SPTQ', 0, 1, 'Septic effluent flow (m3/capita/day)');
 CREATE TABLE lidrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
@@ -201,6 +215,18 @@ UPDATE usersoil SET NLAYERS = 2, HYDGRP = 'C', SOL_ZMX = 1200, SOL_Z1 = 250, SOL
 UPDATE usersoil SET NLAYERS = 2, HYDGRP = 'D', SOL_ZMX = 900, SOL_Z1 = 200, SOL_Z2 = 900, SOL_BD1 = 1.3, SOL_BD2 = 1.4, SOL_AWC1 = 0.14, SOL_AWC2 = 0.13, SOL_K1 = 2, SOL_K2 = 1 WHERE SNAM = 'CLAYC';
 ALTER TABLE crop ADD COLUMN OV_N DOUBLE;
 UPDATE crop SET OV_N = CASE CPNM WHEN 'PAST' THEN 0.15 WHEN 'FRST' THEN 0.1 WHEN 'WATR' THEN 0.01 ELSE 0.14 END;
+ALTER TABLE crop ADD COLUMN NOTE TEXT(60);
+ALTER TABLE crop ADD COLUMN ALAI_MIN DOUBLE;
+ALTER TABLE crop ADD COLUMN BIO_LEAF DOUBLE;
+ALTER TABLE crop ADD COLUMN MAT_YRS INTEGER;
+ALTER TABLE crop ADD COLUMN BMX_TREES DOUBLE;
+ALTER TABLE crop ADD COLUMN EXT_COEF DOUBLE;
+ALTER TABLE crop ADD COLUMN BM_DIEOFF DOUBLE;
+UPDATE crop SET ALAI_MIN = 0, BIO_LEAF = 0, MAT_YRS = 0, BMX_TREES = 0, EXT_COEF = 0.65, BM_DIEOFF = 0.1;
+UPDATE crop SET ALAI_MIN = 0.75, BIO_LEAF = 0.3, MAT_YRS = 30, BMX_TREES = 1000 WHERE CPNM = 'FRST';
+ALTER TABLE urban ADD COLUMN OV_N DOUBLE;
+ALTER TABLE urban ADD COLUMN URBCN2 DOUBLE;
+UPDATE urban SET OV_N = 0.1, URBCN2 = 98;
 UPDATE crop SET CN2A = 67, CN2B = 77, CN2C = 83, CN2D = 87 WHERE CPNM IN ('AGRL', 'CORN', 'SOYB');
 UPDATE crop SET CN2A = 49, CN2B = 69, CN2C = 79, CN2D = 84 WHERE CPNM = 'PAST';
 UPDATE crop SET CN2A = 36, CN2B = 60, CN2C = 73, CN2D = 79 WHERE CPNM = 'FRST';
@@ -256,7 +282,9 @@ CREATE TABLE chmrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCAS
 INSERT INTO chmrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('HRU', 'INTEGER', 1, NULL, NULL, NULL, 'HRU'),
     ('LANDUSE', 'TEXT(4)', 1, NULL, NULL, NULL, 'Land use'), ('SOIL', 'TEXT(60)', 1, NULL, NULL, NULL, 'Soil'), ('SLOPE_CD', 'TEXT(30)', 1, NULL, NULL, NULL, 'Slope class'),
     ('SOL_NO3', 'DOUBLE', 10, 0, 0, 100, 'Initial nitrate by layer (mg/kg)'), ('SOL_ORGN', 'DOUBLE', 10, 0, 0, 10000, 'Initial organic N by layer (mg/kg)'),
-    ('SOL_LABP', 'DOUBLE', 10, 5, 0, 100, 'Initial labile P by layer (mg/kg)'), ('SOL_ORGP', 'DOUBLE', 10, 0, 0, 4000, 'Initial organic P by layer (mg/kg)');
+    ('SOL_LABP', 'DOUBLE', 10, 5, 0, 100, 'Initial labile P by layer (mg/kg)'), ('SOL_ORGP', 'DOUBLE', 10, 0, 0, 4000, 'Initial organic P by layer (mg/kg)'),
+    ('PESTNUM', 'INTEGER', 3, 0, 0, 500, 'Pesticide (pest IPNUM; Add Pesticide)'), ('PLTPST', 'DOUBLE', 3, 0, 0, 10000, 'Pesticide on foliage (kg/ha)'),
+    ('SOLPST', 'DOUBLE', 3, 0, 0, 10000, 'Pesticide in the soil (mg/kg)'), ('PSTENR', 'DOUBLE', 3, 0, 0, 5, 'Pesticide enrichment ratio');
 CREATE TABLE pndrng (OBJECTID INTEGER PRIMARY KEY, CRNAME TEXT(20) COLLATE NOCASE, FORMAT TEXT(20), REPEAT_VAR INTEGER, "Default" DOUBLE, MIN_ DOUBLE, MAX_ DOUBLE, DEF TEXT(255));
 INSERT INTO pndrng (CRNAME, FORMAT, REPEAT_VAR, "Default", MIN_, MAX_, DEF) VALUES ('SUBBASIN', 'INTEGER', 1, NULL, NULL, NULL, 'Subbasin'), ('PND_FR', 'DOUBLE', 1, 0, 0, 1, 'Fraction of subbasin draining into ponds'),
     ('PND_PSA', 'DOUBLE', 1, 0, 0, 5000, 'Pond principal spillway surface area (ha)'), ('PND_PVOL', 'DOUBLE', 1, 0, 0, 10000, 'Pond principal spillway volume (10^4 m3)'), ('WET_FR', 'DOUBLE', 1, 0, 0, 1, 'Fraction of subbasin draining into wetlands');
