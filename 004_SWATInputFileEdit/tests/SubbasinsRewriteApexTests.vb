@@ -34,15 +34,7 @@ Partial Public Class EditInputTests
         SetUpSubbasins()
         Dim sTxt As String = TxtInOut()
         Dim iRecords As Integer
-        m_User.On("Edit Subbasin Inputs", Sub(f)
-                                              Combo(f, "cboFile").SelectedItem = "Soils (.Sol)"
-                                              Combo(f, "cboSub").SelectedIndex = 0
-                                              Combo(f, "cboLu").SelectedItem = "PAST"
-                                              Combo(f, "cboSoil").SelectedIndex = 0
-                                              Combo(f, "cboSlope").SelectedIndex = 0
-                                              Click(f, "cmdOk")
-                                              f.Close()
-                                          End Sub)
+        OpenHru("Soils (.Sol)", "PAST")
         m_User.On("Edit Soils (.sol)", Sub(f)
                                            iRecords = Combo(f, "cboRecord").Items.Count
                                            EditAndSave(f, "SOL_ZMX", "4000")
@@ -290,15 +282,7 @@ Partial Public Class EditInputTests
             "INSERT INTO mgt1 (SUBBASIN, HRU, LANDUSE, SOIL, SLOPE_CD, CN2) VALUES (1, 1, 'AGRL', 'LOAMA', '0-9999', 77), (1, 2, 'PAST', 'LOAMA', '0-9999', 69);" &
             "CREATE TABLE mgt2 (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT, YEAR INTEGER, MONTH INTEGER, DAY INTEGER, HUSC DOUBLE, MGT_OP INTEGER, OP_NUM INTEGER, PLANT_ID INTEGER, HEAT_UNITS DOUBLE);" &
             "INSERT INTO mgt2 (SUBBASIN, HRU, LANDUSE, SOIL, SLOPE_CD, YEAR, MONTH, DAY, HUSC, MGT_OP, OP_NUM, PLANT_ID, HEAT_UNITS) VALUES (1, 1, 'AGRL', 'LOAMA', '0-9999', 1, 4, 15, 0.1, 1, 1, 12, 1800), (1, 2, 'PAST', 'LOAMA', '0-9999', 1, 4, 15, 0.1, 1, 1, 12, 1800);")
-        m_User.On("Edit Subbasin Inputs", Sub(f)
-                                              Combo(f, "cboFile").SelectedItem = "Management (.Mgt)"
-                                              Combo(f, "cboSub").SelectedIndex = 0
-                                              Combo(f, "cboLu").SelectedItem = "AGRL"
-                                              Combo(f, "cboSoil").SelectedIndex = 0
-                                              Combo(f, "cboSlope").SelectedIndex = 0
-                                              Click(f, "cmdOk")
-                                              f.Close()
-                                          End Sub)
+        OpenHru("Management (.Mgt)", "AGRL")
         m_User.On("Edit Management (.mgt)", Sub(f)
                                                 Click(f, "cmdOperationSchedule")
                                                 f.Close()
@@ -341,12 +325,12 @@ Partial Public Class EditInputTests
         Assert.Equal(0.24, CDbl(Sql(m_ParamDb, "SELECT OV_N FROM crop WHERE CPNM = 'PAST'")))
     End Sub
 
-    ''' <summary>Subbasins Data on the first HRU of subbasin 1 (AGRL) with the editor of strFile.</summary>
-    Private Sub OpenFirstHru(ByVal strFile As String)
+    ''' <summary>Subbasins Data on subbasin 1's HRU of land use strLu (its first soil and slope) with the editor of strFile.</summary>
+    Private Sub OpenHru(ByVal strFile As String, ByVal strLu As String)
         m_User.On("Edit Subbasin Inputs", Sub(f)
                                               Combo(f, "cboFile").SelectedItem = strFile
                                               Combo(f, "cboSub").SelectedIndex = 0
-                                              Combo(f, "cboLu").SelectedItem = "AGRL"
+                                              Combo(f, "cboLu").SelectedItem = strLu
                                               Combo(f, "cboSoil").SelectedIndex = 0
                                               Combo(f, "cboSlope").SelectedIndex = 0
                                               Click(f, "cmdOk")
@@ -360,7 +344,7 @@ Partial Public Class EditInputTests
         Dim sTxt As String = TxtInOut()
         Sql(m_Db, "CREATE TABLE ops (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT, IYEAR INTEGER, MONTH INTEGER, DAY INTEGER, MGT_OP INTEGER);" &
             "CREATE TABLE sep (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT);")
-        OpenFirstHru("Operations (.Ops)")
+        OpenHru("Operations (.Ops)", "AGRL")
         m_User.On("Edit Operations (.ops)", Sub(f)
                                                 Click(f, "cmdAddOperation")
                                                 EditAndSave(f, "DAY", "20")
@@ -383,7 +367,7 @@ Partial Public Class EditInputTests
         Dim sTxt As String = TxtInOut()
         Sql(m_Db, "CREATE TABLE chm (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER, LANDUSE TEXT, SOIL TEXT, SLOPE_CD TEXT, PESTNUM1 INTEGER, PESTNUM2 INTEGER);" &
             "INSERT INTO chm (SUBBASIN, HRU, LANDUSE, SOIL, SLOPE_CD, PESTNUM1, PESTNUM2) VALUES (1, 1, 'AGRL', 'LOAMA', '0-9999', 0, 0);")
-        OpenFirstHru("Soil Chemical (.Chm)")
+        OpenHru("Soil Chemical (.Chm)", "AGRL")
         m_User.On("Edit Soil Chemical (.chm)", Sub(f)
                                                    Click(f, "cmdEdit")
                                                    Click(f, "cmdAddPesticide")

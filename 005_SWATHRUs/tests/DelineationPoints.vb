@@ -10,7 +10,8 @@ Imports Mono.Data.Sqlite
 ''' </summary>
 Friend Module DelineationPoints
 
-    Private Sub Execute(ByVal sDb As String, ByVal sql As String)
+    ''' <summary>Runs sql on the database file sDb.</summary>
+    Public Sub Execute(ByVal sDb As String, ByVal sql As String)
         Using cn As New SqliteConnection("Data Source=" & sDb.Replace("\"c, "/"c))
             cn.Open()
             Using cmd As New SqliteCommand(sql, cn)

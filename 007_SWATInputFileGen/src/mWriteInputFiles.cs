@@ -165,7 +165,10 @@ namespace SWAT_InputFileGen
 				tbFig.Columns.Add("FILES");
 				List<Tuple<DataRow, string>> recs = new List<Tuple<DataRow, string>>();
 				foreach (string sPP in new[] { "pp", "ppi" })
-					if (Input(sPP) != null) recs.AddRange(Input(sPP).Rows.Cast<DataRow>().Select(r => Tuple.Create(r, sPP)));
+				{
+					DataTable tbPP = Input(sPP);
+					if (tbPP != null) recs.AddRange(tbPP.Rows.Cast<DataRow>().Select(r => Tuple.Create(r, sPP)));
+				}
 				List<int[]> reaches = Select(Module1.cnSwatInput, "SELECT Subbasin, SubbasinR FROM Reach ORDER BY Subbasin;").Rows.Cast<DataRow>().Select(r => new[] { Convert.ToInt32(r[0]), Convert.ToInt32(r[1]) }).ToList();
 				Dictionary<int, int> dicHyd = new Dictionary<int, int>();
 				foreach (int[] r in reaches)

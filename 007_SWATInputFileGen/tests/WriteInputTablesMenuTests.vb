@@ -98,15 +98,6 @@ Partial Public Class WriteInputTablesMenuTests
         End Using
     End Function
 
-    Private Shared Sub Execute(ByVal sDb As String, ByVal sql As String)
-        Using cn As New SqliteConnection("Data Source=" & sDb.Replace("\"c, "/"c))
-            cn.Open()
-            Using cmd As New SqliteCommand(sql, cn)
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
-
     <Fact>
     Public Sub TheMenuShowsItsCommandsAndWeatherStationsWaitsForTheHruDefinition()
         m_Form.ShowToolBars()

@@ -68,7 +68,7 @@ Partial Public Class WatershedDelineationTests
     End Sub
 
     <Fact>
-    Public Sub AddByTableSnapsTheTablePointsOntoTheReaches()
+    Public Sub AddByTableSnapsTheTablePointsOntoTheReachesAndDelineateRunsAfterThem()
         Dim sWork As String = Nothing
         Dim frm As Form = StreamsDefined(sWork)
         CType(Ctl(frm, "optPntSource"), RadioButton).Checked = True
@@ -79,15 +79,7 @@ Partial Public Class WatershedDelineationTests
                      m_User.Messages.Skip(4))
         Assert.Equal({"L 500465 4000015", "O 500465 4000315", "L 500465 4000615", "L 500495 4000615", "P 500615 4000615"}, Outlets(sWork))
         Assert.Equal("Number of Outlets: 5", Ctl(frm, "lblOutlets").Text)
-    End Sub
-
-    <Fact>
-    Public Sub DelineateRunsAfterTablePointsWereAdded()
-        Dim sWork As String = Nothing
-        Dim frm As Form = StreamsDefined(sWork)
-        CType(Ctl(frm, "optPntSource"), RadioButton).Checked = True
-        Browse(Data("outlets.dbf"))
-        Press(frm, "cmdOpenTable")
+        ' Delineate runs after the table's points were added.
         Press(frm, "cmdSelect")
         ClickMap(500465, 4000015)
         Press(frm, "cmdDelineateWatershed")
