@@ -16,22 +16,6 @@ Public Class frmLIDEdit
         Me.Text = "Edit Low Impact Development (LID)"
         If Not m_bParamDB Then
             FilterSubInput(False)
-            AddHelper("Detention Pond", Function()
-                                     frmDPDForm = New frmDPDEdit
-                                     Return frmDPDForm
-                                 End Function)
-            AddHelper("Wet Pond", Function()
-                                     frmWPDForm = New frmWPDEdit
-                                     Return frmWPDForm
-                                 End Function)
-            AddHelper("Retention Irrigation Basin", Function()
-                                     frmRIBForm = New frmRIBEdit
-                                     Return frmRIBForm
-                                 End Function)
-            AddHelper("Sand Filter Bed", Function()
-                                     frmSFBForm = New frmSFBEdit
-                                     Return frmSFBForm
-                                 End Function)
         End If
     End Sub
 End Class

@@ -9,6 +9,8 @@ Public Class frmSubEdit
         FilterSubInput(False)
         AddHelper("Snow", Function()
                                  frmSnowEditForm = New frmSnowEdit
+                                 ' Snow saves into the shown record, which is read again.
+                                 AddHandler frmSnowEditForm.FormClosed, Sub() ReloadRecords()
                                  Return frmSnowEditForm
                              End Function)
     End Sub

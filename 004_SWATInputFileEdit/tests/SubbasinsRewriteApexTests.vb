@@ -53,6 +53,35 @@ Partial Public Class EditInputTests
         Assert.True(CLng(Sql(m_Db, "SELECT COUNT(*) FROM urban")) > 0)
     End Sub
 
+    ''' <summary>Snow, opened from the Subbasin editor, saves into the same sub record; the Subbasin
+    ''' editor's own save afterwards keeps it.</summary>
+    <Fact>
+    Public Sub SnowSavedBeneathTheSubbasinEditorStaysThroughItsLaterSave()
+        SetUpSubbasins()
+        Dim sTxt As String = TxtInOut()
+        Sql(m_Db, "ALTER TABLE sub ADD COLUMN TLAPS DOUBLE;" &
+            "CREATE TABLE ops (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER);" &
+            "CREATE TABLE sep (OID INTEGER PRIMARY KEY, SUBBASIN INTEGER, HRU INTEGER);")
+        m_User.On("Edit Subbasin Inputs", Sub(f)
+                                              Combo(f, "cboFile").SelectedItem = "Subbasin (.Sub)"
+                                              Combo(f, "cboSub").SelectedIndex = 1
+                                              Click(f, "cmdOk")
+                                              f.Close()
+                                          End Sub)
+        m_User.On("Edit Subbasin (.sub)", Sub(f)
+                                              Click(f, "cmdSnow")
+                                              EditAndSave(f, "SUB_KM", "5")
+                                              f.Close()
+                                          End Sub)
+        m_User.On("Edit Snow", Sub(f)
+                                   EditAndSave(f, "TLAPS", "-6")
+                                   f.Close()
+                               End Sub)
+        Command("SWAT_InputFileEdit.cmdSubbasinsData").OnClick()
+        Assert.Equal("5.0|-6.0", CStr(Sql(m_Db, "SELECT SUB_KM || '|' || TLAPS FROM sub WHERE SUBBASIN = 2")))
+        Assert.Contains("-6.0    | TLAPS", File.ReadAllText(Path.Combine(sTxt, "000020000.sub")))
+    End Sub
+
     <Fact>
     Public Sub SubbasinsDataListsOnlyTheLandUsesSoilsAndSlopesOfTheChosenSubbasin()
         SetUpSubbasins()

@@ -365,10 +365,15 @@ namespace SWAT_InputFileGen
 		/// <summary>The gages' records (each gage's DataFile: its first day as yyyymmdd, then a line a
 		/// day with the day's values, comma-separated) as the model's weather file strFile in TxtInOut:
 		/// the gage names, their latitude, longitude and elevation, then a line a day, yyyyddd and each
-		/// gage's values in fields of 5. dtStart and dtEnd get the first and last day.</summary>
+		/// gage's values in fields of 5. dtStart and dtEnd get the first and last day. Without gages
+		/// an earlier gages' strFile is removed, as PrintCioFile names every weather file there.</summary>
 		private static void WriteGageFile(DataTable tbGage, string strFile, ref DateTime dtStart, ref DateTime dtEnd)
 		{
-			if (tbGage == null || tbGage.Rows.Count == 0) return;
+			if (tbGage == null || tbGage.Rows.Count == 0)
+			{
+				System.IO.File.Delete(Module1.m_wsnTextInOut + "\\" + strFile);
+				return;
+			}
 			System.Globalization.CultureInfo ci = System.Globalization.CultureInfo.InvariantCulture;
 			List<DataRow> gages = tbGage.Rows.Cast<DataRow>().ToList();
 			List<string[]> data = gages.Select(r => System.IO.File.ReadAllLines(Convert.ToString(r["DataFile"]))).ToList();

@@ -68,6 +68,17 @@ Partial Public Class WriteInputTablesMenuTests
         Dim pcp As String() = File.ReadAllLines(TxtInOut(sWork, "pcp1.pcp"))
         Assert.Equal({"Station  P1,P2,", "Lati    36.2 36.1", "Long   -81.0-81.0", "2000001  0.0  1.5", "2000002 12.5  8.0"}, {pcp(0), pcp(1), pcp(2), pcp(4), pcp(5)})
         Assert.Equal("2000|1|1", String.Join("|", {"IYR", "NBYR", "IDAF"}.Select(Function(c) CStr(Scalar(sDb, "SELECT " & c & " FROM cio")))))
+        ' Weather Stations again, all simulated: Write All leaves no gage file that file.cio names.
+        m_User.On("Weather Data Definition", Sub(f)
+                                                 CType(Ctl(f, "cmdOK"), Button).PerformClick()
+                                                 If f.Visible Then f.Close()
+                                             End Sub)
+        Command("SWAT_InputFileGen.cmdWeather").OnClick()
+        m_User.Answers("Yes")
+        cmd.OnClick()
+        Assert.Equal("2,0", Scalar(sDb, "SELECT PCPSIM || ',' || NRGAGE FROM cio"))
+        Assert.False(File.Exists(TxtInOut(sWork, "pcp1.pcp")) OrElse File.Exists(TxtInOut(sWork, "tmp1.tmp")))
+        Assert.DoesNotMatch("\.(pcp|tmp) ", File.ReadAllText(TxtInOut(sWork, "file.cio")))
     End Sub
 
     ''' <summary>A point source in subbasin 1, a daily inlet in 2 and a reservoir in 3 (res, pp, ppi of
