@@ -369,9 +369,10 @@ namespace SWAT_InputFileGen
 		/// an earlier gages' strFile is removed, as PrintCioFile names every weather file there.</summary>
 		private static void WriteGageFile(DataTable tbGage, string strFile, ref DateTime dtStart, ref DateTime dtEnd)
 		{
+			string strPath = Module1.m_wsnTextInOut + "\\" + strFile;
 			if (tbGage == null || tbGage.Rows.Count == 0)
 			{
-				System.IO.File.Delete(Module1.m_wsnTextInOut + "\\" + strFile);
+				System.IO.File.Delete(strPath);
 				return;
 			}
 			System.Globalization.CultureInfo ci = System.Globalization.CultureInfo.InvariantCulture;
@@ -379,7 +380,7 @@ namespace SWAT_InputFileGen
 			List<string[]> data = gages.Select(r => System.IO.File.ReadAllLines(Convert.ToString(r["DataFile"]))).ToList();
 			DateTime dtFirst = DateTime.ParseExact(data[0][0].Trim(), "yyyyMMdd", ci);
 			int iDays = data.Min(d => d.Length - 1);
-			using (System.IO.StreamWriter sw = new System.IO.StreamWriter(Module1.m_wsnTextInOut + "\\" + strFile))
+			using (System.IO.StreamWriter sw = new System.IO.StreamWriter(strPath))
 			{
 				sw.WriteLine("Station  " + string.Join(",", gages.Select(r => r["NAME"])) + ",");
 				foreach (string[] sHead in new[] { new[] { "Lati   ", "LAT" }, new[] { "Long   ", "LONG" }, new[] { "Elev   ", "ELEVATION" } })
