@@ -153,16 +153,17 @@ namespace DataHelper
                                 {
                                     // The list must be non-null and hold at least as many elements
                                     // as the configured count, or the indexing throws. Blank
-                                    // entries are overwritten with 0m inside the item's own list.
+                                    // entries are sent as 0m; the item's own list is not changed.
                                     var subItems = (System.Collections.IList)prop.GetValue(activity, null);
                                     for (index = 0; index < listTypeColumns[prop.Name]; index++)
                                     {
-                                        if (subItems[index] == null || string.IsNullOrWhiteSpace(subItems[index].ToString()))
+                                        object subValue = subItems[index];
+                                        if (subValue == null || string.IsNullOrWhiteSpace(subValue.ToString()))
                                         {
-                                            subItems[index] = 0m;
+                                            subValue = 0m;
                                         }
 
-                                        cmd.Parameters.AddWithValue("@" + prop.Name + (index + 1), subItems[index]);
+                                        cmd.Parameters.AddWithValue("@" + prop.Name + (index + 1), subValue);
                                     }
                                 }
                                 else

@@ -21,6 +21,11 @@ namespace DataHelper.Tests
             public List<decimal?> Score { get; set; }
         }
 
+        public class Labelled : Item
+        {
+            public List<string> Score { get; set; }
+        }
+
         private readonly string m_Db = Path.Combine(Path.GetTempPath(), "datahelper_" + Guid.NewGuid().ToString("N") + ".mdb");
         private readonly MSAccessHelper m_Access;
 
@@ -101,6 +106,11 @@ namespace DataHelper.Tests
                 new List<string>(), new Dictionary<string, string>(), new Dictionary<string, int> { { "Score", 2 } }, new Dictionary<string, object>());
 
             Assert.Equal(new[] { new object[] { 1, "", 0.0, 0.0, 5.0 } }, Rows("SELECT Id, Name, Size, Score1, Score2 FROM Item"));
+
+            // A list of text takes its blank entry as 0 as well.
+            m_Access.Insert(new List<Labelled> { new Labelled { Id = 2, Score = new List<string> { " ", "7" } } }, "Item",
+                new List<string> { "Name", "Size" }, new Dictionary<string, string>(), new Dictionary<string, int> { { "Score", 2 } }, new Dictionary<string, object>());
+            Assert.Equal(new[] { new object[] { 2, 0.0, 7.0 } }, Rows("SELECT Id, Score1, Score2 FROM Item WHERE Id = 2"));
         }
     }
 }
