@@ -91,8 +91,11 @@ Namespace SWAT_RunSwat
 
                 ' The Jet 4.0 OLE DB provider is 32-bit only, so this works only inside a 32-bit
                 ' host process.
-                cnSwatInput = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_wsnOutGDB)
-                cnSwatInput.Open()
+                If cnSwatInput Is Nothing OrElse cnSwatInput.State <> ConnectionState.Open OrElse cnSwatInput.DataSource <> m_wsnOutGDB Then
+                    If cnSwatInput IsNot Nothing Then cnSwatInput.Dispose()
+                    cnSwatInput = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_wsnOutGDB)
+                    cnSwatInput.Open()
+                End If
                 cmData = New OleDbCommand("SELECT * FROM MasterProgress;", cnSwatInput)
                 cmData.CommandTimeout = 30
 

@@ -77,9 +77,12 @@ Public Class cmdRunSwat
 
             Dim strInputWorkspaceName As String = FileName(m_wsnOutGDB, False)
             ' The Jet 4.0 provider means the database is an Access .mdb file. The connection is
-            ' kept in cnSwatInput and left open.
-            cnSwatInput = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_wsnOutGDB)
-            cnSwatInput.Open()
+            ' kept in cnSwatInput and left open; a later poll reuses it while it is open on this database.
+            If cnSwatInput Is Nothing OrElse cnSwatInput.State <> ConnectionState.Open OrElse cnSwatInput.DataSource <> m_wsnOutGDB Then
+                If cnSwatInput IsNot Nothing Then cnSwatInput.Dispose()
+                cnSwatInput = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_wsnOutGDB)
+                cnSwatInput.Open()
+            End If
             Dim cmd As OleDb.OleDbCommand = New OleDb.OleDbCommand("SELECT * FROM MasterProgress;", cnSwatInput)
             cmd.CommandTimeout = 30
             Dim da As OleDb.OleDbDataAdapter = New OleDb.OleDbDataAdapter()

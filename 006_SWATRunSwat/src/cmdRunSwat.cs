@@ -100,10 +100,15 @@ namespace SWAT_RunSwat
                     mRunSwat_Variables.m_wsnProject = mInputFileEdit_Functions.FileDir(ref mRunSwat_Variables.m_wsnOutGDB);
                     bool fileChecked = false;
                     string name = mRunSWAT_Functions.FileName(mRunSwat_Variables.m_wsnOutGDB, ref fileChecked);
-                    // A new Jet connection is created and opened on every Enabled poll, and it
-                    // replaces the shared connection without closing the old one.
-                    mRunSwat_Variables.cnSwatInput = new OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + mRunSwat_Variables.m_wsnOutGDB);
-                    mRunSwat_Variables.cnSwatInput.Open();
+                    // The shared Jet connection is reused while it is open on the same database;
+                    // otherwise the old one is closed and a new one is opened.
+                    if (mRunSwat_Variables.cnSwatInput == null || mRunSwat_Variables.cnSwatInput.State != System.Data.ConnectionState.Open || mRunSwat_Variables.cnSwatInput.DataSource != mRunSwat_Variables.m_wsnOutGDB)
+                    {
+                        if (mRunSwat_Variables.cnSwatInput != null)
+                            mRunSwat_Variables.cnSwatInput.Dispose();
+                        mRunSwat_Variables.cnSwatInput = new OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + mRunSwat_Variables.m_wsnOutGDB);
+                        mRunSwat_Variables.cnSwatInput.Open();
+                    }
                     OleDbDataAdapter adapter;
                     OleDbCommand cmd = new OleDbCommand("SELECT * FROM MasterProgress;", mRunSwat_Variables.cnSwatInput);
                     cmd.CommandTimeout = 30;

@@ -111,10 +111,13 @@ Public Class cmdRunSwat
                 'Get Msdb name
                 TempFile = FileName(m_wsnOutGDB, False)
 
-                'create connection object for geodatabases
-                cnSwatInput = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_wsnOutGDB)
+                'create connection object for geodatabases; the open one is kept while it is on this database
+                If cnSwatInput Is Nothing OrElse cnSwatInput.State <> ConnectionState.Open OrElse cnSwatInput.DataSource <> m_wsnOutGDB Then
+                    If cnSwatInput IsNot Nothing Then cnSwatInput.Dispose()
+                    cnSwatInput = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_wsnOutGDB)
 
-                cnSwatInput.Open()
+                    cnSwatInput.Open()
+                End If
 
                 ' MasterProgress is read as a single row of progress flags; with no rows, Rows(0)
                 ' throws.

@@ -145,8 +145,11 @@ Public Class SimulationTests
 
         NewProject(False)
         Assert.False(Command("SWAT_RunSWAT.cmdRunSwat").Enabled)
+        Dim cn As Object = SWAT_InputFileGen.Module1.cnSwatInput
         Execute("UPDATE MasterProgress SET DoneModelSetup = 1;")
         Assert.True(Command("SWAT_RunSWAT.cmdRunSwat").Enabled)
+        ' The later poll keeps the open connection to the project, rather than leaving it open beside a new one.
+        Assert.Same(cn, SWAT_InputFileGen.Module1.cnSwatInput)
         Assert.False(Command("SWAT_RunSWAT.cmdManualCal").Enabled)
     End Sub
 
