@@ -134,6 +134,7 @@ namespace SWAT_InputFileGen
             ad.Fill(rstVal);
 
             System.Collections.Hashtable ht = new System.Collections.Hashtable();
+            System.Collections.Hashtable htRow = new System.Collections.Hashtable();
 
             int i = 0;
             if (string.Compare(strValTable, "wgn", false) == 0)
@@ -196,6 +197,7 @@ namespace SWAT_InputFileGen
                             // TABLE below receives the bracketed name while the existence check
                             // used the stripped one.
                             ht.Add(rstRange.Rows[i]["CRNAME"], rstRange.Rows[i]["FORMAT"]);
+                            htRow.Add(rstRange.Rows[i]["CRNAME"], rstRange.Rows[i]);
                         }
                     }
                     else
@@ -210,6 +212,7 @@ namespace SWAT_InputFileGen
                                 // REPEAT_VAR 3 the missing columns among X1, X2, X3 are queued,
                                 // each with the same FORMAT type.
                                 ht.Add(System.Convert.ToString(rstRange.Rows[i]["CRNAME"]) + System.Convert.ToString(j), rstRange.Rows[i]["FORMAT"]);
+                                htRow.Add(System.Convert.ToString(rstRange.Rows[i]["CRNAME"]) + System.Convert.ToString(j), rstRange.Rows[i]);
                             }
                         }
                     }
@@ -232,11 +235,9 @@ namespace SWAT_InputFileGen
                         cmd.CommandTimeout = 30;
                         cmd.ExecuteNonQuery();
 
-                        // Looks up the range row by the un-indexed CRNAME, so for a repeated
-                        // variable (key "X3") this lookup only finds a row if the range table
-                        // itself has a row named exactly "X3"; with no match foundRows is empty
-                        // and indexing [0] throws, aborting the remaining selected tables.
-                        System.Data.DataRow[] foundRows = rstRange.Select("CRNAME = '" + strVar + "'");
+                        // Takes the range row recorded for this column key, so a repeated
+                        // variable (key "X3") uses the row of its base CRNAME "X".
+                        System.Data.DataRow[] foundRows = new System.Data.DataRow[] { (System.Data.DataRow)htRow[strVar] };
                         double Default = Convert.ToDouble(foundRows[0]["Default"]);
 
                         if (string.Compare(strType, "INTEGER", false) == 0)
@@ -262,10 +263,9 @@ namespace SWAT_InputFileGen
                         }
                         else
                         {
-                            // Convert.ToString uses the current culture, so under a comma-decimal
-                            // locale a default like 0.5 becomes "0,5" and the UPDATE statement
-                            // breaks.
-                            strSQL = "UPDATE " + strValTable + " SET " + strVar + " = " + Convert.ToString(Default) + ";";
+                            // The default is written with the invariant culture so the SQL
+                            // always uses a dot as decimal separator.
+                            strSQL = "UPDATE " + strValTable + " SET " + strVar + " = " + Convert.ToString(Default, System.Globalization.CultureInfo.InvariantCulture) + ";";
                             cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
                             cmd.CommandTimeout = 30;
                             cmd.ExecuteNonQuery();
