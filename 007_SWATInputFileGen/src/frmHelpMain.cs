@@ -1,76 +1,46 @@
-using System.ComponentModel;
+using Microsoft.VisualBasic;
+using System;
 using System.Drawing;
 using System.Windows.Forms;
 
 namespace SWAT_InputFileGen
 {
-	partial class frmHelpMain : System.Windows.Forms.Form
+	partial class frmHelpMain : Form
 	{
-		//Form overrides dispose to clean up the component list.
-		[System.Diagnostics.DebuggerNonUserCode()]
-		protected override void Dispose(bool disposing)
-		{
-			// Only managed components are released here; the ActiveX viewer is held by the
-			// designer field below.
-			if (disposing && components != null) {
-					components.Dispose();
-			}
-			base.Dispose(disposing);
-		}
-
-		//Required by the Windows Form Designer
-		private System.ComponentModel.IContainer components;
-
-		// NOTE: The following procedure is required by the Windows Form Designer
-		// It can be modified using the Windows Form Designer.  
-		// Do not modify it using the code editor.
-		[System.Diagnostics.DebuggerStepThrough()]
-		private void InitializeComponent()
-		{
-			System.Resources.ResourceManager resources = new System.Resources.ResourceManager(typeof(frmHelpMain));
-			this.ASPDF_WD = new AxAcroPDFLib.AxAcroPDF();
-			((System.ComponentModel.ISupportInitialize)this.ASPDF_WD).BeginInit();
-			this.SuspendLayout();
-			// 
-			// ASPDF_WD
-			// 
-			this.ASPDF_WD.Enabled = true;
-			this.ASPDF_WD.Location = new System.Drawing.Point(8, 8);
-			this.ASPDF_WD.Name = "ASPDF_WD";
-			this.ASPDF_WD.OcxState = ((System.Windows.Forms.AxHost.State)(resources.GetObject("ASPDF_WD.OcxState")));
-			this.ASPDF_WD.Size = new System.Drawing.Size(688, 544);
-			this.ASPDF_WD.TabIndex = 0;
-			// 
-			// frmHelpMain
-			// 
-			this.AutoScaleBaseSize = new System.Drawing.Size(5, 13);
-			this.ClientSize = new System.Drawing.Size(704, 557);
-			this.Controls.Add(this.ASPDF_WD);
-			this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
-			this.MinimumSize = new System.Drawing.Size(300, 300);
-			this.Name = "frmHelpMain";
-			this.Text = "ArcSWAT Help";
-			((System.ComponentModel.ISupportInitialize)this.ASPDF_WD).EndInit();
-			this.ResumeLayout(false);
-
-		}
 		/// <summary>
-		/// Backing field for the PDF viewer control created in InitializeComponent.
+		/// Handlers are attached before InitializeComponent, so any Resize raised during layout
+		/// already reaches frmHelpMain_Resize.
 		/// </summary>
-		private AxAcroPDFLib.AxAcroPDF _ASPDF_WD;
+		public frmHelpMain()
+		{
+			this.Resize += frmHelpMain_Resize;
+			this.Load += frmHelpMain_Load;
+			this.Closing += frmHelpMain_Closing;
+			noclose = true;
+			//This call is required by the Windows Form Designer.
+			InitializeComponent();
 
-		internal virtual AxAcroPDFLib.AxAcroPDF ASPDF_WD {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _ASPDF_WD; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set { _ASPDF_WD = value; }
 		}
-		/// <summary>
-		/// True while the form is open and set false once closing starts, so other code can tell
-		/// whether the window is still showing.
-		/// </summary>
-		public bool noclose;
 
+		/// <summary>
+		/// Keeps the viewer filling the window; for example, a 704 by 600 form gives a 680 by 560
+		/// viewer.
+		/// </summary>
+		private void frmHelpMain_Resize(object sender, System.EventArgs e)
+		{
+			this.ASPDF_WD.Height = this.Size.Height - 40;
+			this.ASPDF_WD.Width = this.Size.Width - 24;
+		}
+
+		private void frmHelpMain_Load(object sender, System.EventArgs e)
+		{
+			// strSWATAppPath is joined with no separator, so it must already end with a backslash.
+			ASPDF_WD.src = Module1.strSWATAppPath + "ArcSWATHelp\\ArcSWAT_Documentation_2012.pdf";
+		}
+
+		private void frmHelpMain_Closing(object sender, System.ComponentModel.CancelEventArgs e)
+		{
+			noclose = false;
+		}
 	}
-
 }

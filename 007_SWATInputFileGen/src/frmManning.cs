@@ -1,341 +1,121 @@
+using Microsoft.VisualBasic;
+using Microsoft.VisualBasic.CompilerServices;
 using System;
-using System.ComponentModel;
-using System.Drawing;
 using System.Windows.Forms;
-using ESRI.ArcGIS.DataSourcesFile;
-using ESRI.ArcGIS.Geodatabase;
-using ESRI.ArcGIS.esriSystem;
-using ESRI.ArcGIS.DataSourcesGDB;
 
 namespace SWAT_InputFileGen
 {
-	public partial class frmManning : System.Windows.Forms.Form
+	partial class frmManning : Form
 	{
-		//Form overrides dispose to clean up the component list.
-		[System.Diagnostics.DebuggerNonUserCode()]
-		protected override void Dispose(bool disposing)
+		/// <summary>
+		/// Table opened on load; it is kept open for the life of the form.
+		/// </summary>
+		private ESRI.ArcGIS.Geodatabase.ITable pOvnRng;
+
+		public frmManning()
 		{
-			// The ActiveX grid is released through base.Dispose as a child control, not through
-			// components.
-			if (disposing && components != null) {
-					components.Dispose();
-			}
-			base.Dispose(disposing);
+			this.Load += frmManning_Load;
+			this.InitializeComponent();
+
 		}
 
-		//Required by the Windows Form Designer
-		private System.ComponentModel.IContainer components;
-
-		//NOTE: The following procedure is required by the Windows Form Designer
-		//It can be modified using the Windows Form Designer.  
-		//Do not modify it using the code editor.
-		[System.Diagnostics.DebuggerStepThrough()]
-		private void InitializeComponent()
+		/// <summary>
+		/// Closes whichever form is active, which is this dialog while the user is clicking its
+		/// button.
+		/// </summary>
+		private void cmdOKn_Click(object sender, System.EventArgs e)
 		{
-			System.Resources.ResourceManager resources = new System.Resources.ResourceManager(typeof(frmManning));
-			this.FrameMan = new System.Windows.Forms.GroupBox();
-			this.txtMan = new System.Windows.Forms.TextBox();
-			this.FrameType = new System.Windows.Forms.GroupBox();
-			this.optOvFlow = new System.Windows.Forms.RadioButton();
-			this.optChFlow = new System.Windows.Forms.RadioButton();
-			this.FrameChFlow = new System.Windows.Forms.GroupBox();
-			this.optNat = new System.Windows.Forms.RadioButton();
-			this.optExc = new System.Windows.Forms.RadioButton();
-			this.MSFlexCt = new AxMSFlexGridLib.AxMSFlexGrid();
-			this.cmdOKn = new System.Windows.Forms.Button();
-			this.cmdCanceln = new System.Windows.Forms.Button();
-			this.FrameMan.SuspendLayout();
-			this.FrameType.SuspendLayout();
-			this.FrameChFlow.SuspendLayout();
-			((System.ComponentModel.ISupportInitialize)this.MSFlexCt).BeginInit();
-			this.SuspendLayout();
-			// 
-			// FrameMan
-			// 
-			this.FrameMan.Controls.Add(this.txtMan);
-			this.FrameMan.Location = new System.Drawing.Point(10, 9);
-			this.FrameMan.Name = "FrameMan";
-			this.FrameMan.Size = new System.Drawing.Size(144, 83);
-			this.FrameMan.TabIndex = 0;
-			this.FrameMan.TabStop = false;
-			this.FrameMan.Text = "Manning's n";
-			// 
-			// txtMan
-			// 
-			this.txtMan.Location = new System.Drawing.Point(19, 28);
-			this.txtMan.Name = "txtMan";
-			this.txtMan.Size = new System.Drawing.Size(96, 22);
-			this.txtMan.TabIndex = 0;
-			this.txtMan.Text = "0.014";
-			// 
-			// FrameType
-			// 
-			this.FrameType.Controls.Add(this.optOvFlow);
-			this.FrameType.Controls.Add(this.optChFlow);
-			this.FrameType.Location = new System.Drawing.Point(173, 9);
-			this.FrameType.Name = "FrameType";
-			this.FrameType.Size = new System.Drawing.Size(163, 83);
-			this.FrameType.TabIndex = 1;
-			this.FrameType.TabStop = false;
-			this.FrameType.Text = "Type";
-			// 
-			// optOvFlow
-			// 
-			this.optOvFlow.Location = new System.Drawing.Point(19, 46);
-			this.optOvFlow.Name = "optOvFlow";
-			this.optOvFlow.Size = new System.Drawing.Size(115, 19);
-			this.optOvFlow.TabIndex = 1;
-			this.optOvFlow.Text = "Overland Flow";
-			// 
-			// optChFlow
-			// 
-			this.optChFlow.Location = new System.Drawing.Point(19, 28);
-			this.optChFlow.Name = "optChFlow";
-			this.optChFlow.Size = new System.Drawing.Size(115, 18);
-			this.optChFlow.TabIndex = 0;
-			this.optChFlow.Text = "Channel Flow";
-			// 
-			// FrameChFlow
-			// 
-			this.FrameChFlow.Controls.Add(this.optNat);
-			this.FrameChFlow.Controls.Add(this.optExc);
-			this.FrameChFlow.Location = new System.Drawing.Point(346, 9);
-			this.FrameChFlow.Name = "FrameChFlow";
-			this.FrameChFlow.Size = new System.Drawing.Size(192, 83);
-			this.FrameChFlow.TabIndex = 2;
-			this.FrameChFlow.TabStop = false;
-			this.FrameChFlow.Text = "Channel Flow Conditions";
-			// 
-			// optNat
-			// 
-			this.optNat.Location = new System.Drawing.Point(19, 42);
-			this.optNat.Name = "optNat";
-			this.optNat.Size = new System.Drawing.Size(144, 18);
-			this.optNat.TabIndex = 3;
-			this.optNat.Text = "Natural Streams";
-			// 
-			// optExc
-			// 
-			this.optExc.Location = new System.Drawing.Point(19, 23);
-			this.optExc.Name = "optExc";
-			this.optExc.Size = new System.Drawing.Size(162, 19);
-			this.optExc.TabIndex = 2;
-			this.optExc.Text = "Excavated or dredged";
-			// 
-			// MSFlexCt
-			// 
-			this.MSFlexCt.Location = new System.Drawing.Point(10, 102);
-			this.MSFlexCt.Name = "MSFlexCt";
-			this.MSFlexCt.OcxState = ((System.Windows.Forms.AxHost.State)(resources.GetObject("MSFlexCt.OcxState")));
-			this.MSFlexCt.Size = new System.Drawing.Size(528, 166);
-			this.MSFlexCt.TabIndex = 33;
-			// 
-			// cmdOKn
-			// 
-			this.cmdOKn.Location = new System.Drawing.Point(320, 280);
-			this.cmdOKn.Name = "cmdOKn";
-			this.cmdOKn.Size = new System.Drawing.Size(105, 28);
-			this.cmdOKn.TabIndex = 34;
-			this.cmdOKn.Text = "OK";
-			// 
-			// cmdCanceln
-			// 
-			this.cmdCanceln.Location = new System.Drawing.Point(440, 280);
-			this.cmdCanceln.Name = "cmdCanceln";
-			this.cmdCanceln.Size = new System.Drawing.Size(96, 28);
-			this.cmdCanceln.TabIndex = 35;
-			this.cmdCanceln.Text = "Cancel";
-			// 
-			// frmManning
-			// 
-			this.AutoScaleBaseSize = new System.Drawing.Size(6, 15);
-			this.ClientSize = new System.Drawing.Size(556, 312);
-			this.Controls.Add(this.cmdCanceln);
-			this.Controls.Add(this.cmdOKn);
-			this.Controls.Add(this.MSFlexCt);
-			this.Controls.Add(this.FrameChFlow);
-			this.Controls.Add(this.FrameType);
-			this.Controls.Add(this.FrameMan);
-			this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
-			this.Name = "frmManning";
-			this.Text = "Manning's n";
-			this.FrameMan.ResumeLayout(false);
-			this.FrameType.ResumeLayout(false);
-			this.FrameChFlow.ResumeLayout(false);
-			((System.ComponentModel.ISupportInitialize)this.MSFlexCt).EndInit();
-			this.ResumeLayout(false);
-
+			Form.ActiveForm.Close();
 		}
-		private System.Windows.Forms.TextBox _txtMan;
 
-		internal virtual System.Windows.Forms.TextBox txtMan {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _txtMan; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set { _txtMan = value; }
+
+		private void cmdCanceln_Click(object sender, System.EventArgs e)
+		{
+			// Cancel puts back the designer default of 0.014 so callers reading txtMan after close
+			// get that value, not a grid pick.
+			this.txtMan.Text = Conversions.ToString(0.014);
+			Form.ActiveForm.Close();
 		}
+
+
+		private void frmManning_Load(object sender, System.EventArgs e)
+		{
+			//
+			// Now you open the table using the IFeatureWorkspace interface
+			//
+            ESRI.ArcGIS.Geodatabase.IFeatureWorkspace FeatureWpace;
+            // The Access workspace must contain a table named ovnrng, or OpenTable throws and the
+            // form fails to load.
+            FeatureWpace = (ESRI.ArcGIS.Geodatabase.IFeatureWorkspace)mSwatUtil_InputFileGen.openAccessWorkspace(Module1.m_wsnSwatGDB);
+            pOvnRng = FeatureWpace.OpenTable("ovnrng");
+
+			//
+			// Put column headers in grid
+			//
+            {
+                var grid = MSFlexCt;
+                grid.set_TextMatrix(0, 0, "Condition");
+                grid.set_TextMatrix(0, 1, "Default");
+                grid.set_TextMatrix(0, 2, "Minimum");
+                grid.set_TextMatrix(0, 3, "Maximum");
+                // Selecting row 0 across columns 0 to 3 lets CellFontBold bold every header cell
+                // at once; the selection is then reset to one cell.
+                grid.Row = 0;
+                grid.Col = 0;
+                grid.RowSel = 0;
+                grid.ColSel = 3;
+                grid.CellFontBold = true;
+                grid.RowSel = 0;
+                grid.ColSel = 0;
+
+                // Make column widths based on size of column titles
+                grid.set_ColWidth(0, 2800);
+                // Widths are in twips; 980 fits the short numeric headers.
+                grid.set_ColWidth(1, 980);
+                grid.set_ColWidth(2, 980);
+                grid.set_ColWidth(3, 980);
+            }
+		}
+
+
 		/// <summary>
-		/// Reassigning any of these option and button properties moves the Click handler from the
-		/// old control to the new one, so it is never attached twice.
+		/// Each flow option clears the grid to the header row, so values from a previous choice
+		/// never remain.
 		/// </summary>
-		private System.Windows.Forms.RadioButton _optChFlow;
-
-		internal virtual System.Windows.Forms.RadioButton optChFlow {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _optChFlow; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set {
-				// The same handler instance is taken for both the detach and the attach, which
-				// lets the removal match the earlier subscription.
-				System.EventHandler handler = this.optChFlow_Click;
-				if (_optChFlow != null) {
-					_optChFlow.Click -= handler;
-				}
-				_optChFlow = value;
-				if (_optChFlow != null) {
-					_optChFlow.Click += handler;
-				}
-			}
+		private void optChFlow_Click(object sender, System.EventArgs e)
+		{
+			Module1.frmManningForm.FrameChFlow.Visible = true;
+			Module1.frmManningForm.MSFlexCt.Rows = 1;
 		}
-		private System.Windows.Forms.RadioButton _optOvFlow;
 
-		internal virtual System.Windows.Forms.RadioButton optOvFlow {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _optOvFlow; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set {
-				System.EventHandler handler = this.optOvFlow_Click;
-				if (_optOvFlow != null) {
-					_optOvFlow.Click -= handler;
-				}
-				_optOvFlow = value;
-				if (_optOvFlow != null) {
-					_optOvFlow.Click += handler;
-				}
-			}
+
+		private void optExc_Click(object sender, System.EventArgs e)
+		{
+			Module1.frmManningForm.MSFlexCt.Rows = 1;
 		}
-		private System.Windows.Forms.RadioButton _optNat;
 
-		internal virtual System.Windows.Forms.RadioButton optNat {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _optNat; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set {
-				System.EventHandler handler = this.optNat_Click;
-				if (_optNat != null) {
-					_optNat.Click -= handler;
-				}
-				_optNat = value;
-				if (_optNat != null) {
-					_optNat.Click += handler;
-				}
-			}
+
+
+		private void optNat_Click(object sender, System.EventArgs e)
+		{
+			Module1.frmManningForm.MSFlexCt.Rows = 1;
 		}
-		private System.Windows.Forms.RadioButton _optExc;
 
-		internal virtual System.Windows.Forms.RadioButton optExc {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _optExc; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set {
-				System.EventHandler handler = this.optExc_Click;
-				if (_optExc != null) {
-					_optExc.Click -= handler;
-				}
-				_optExc = value;
-				if (_optExc != null) {
-					_optExc.Click += handler;
-				}
-			}
+
+
+		private void optOvFlow_Click(object sender, System.EventArgs e)
+		{
+			Module1.frmManningForm.FrameChFlow.Visible = false;
+			Module1.frmManningForm.MSFlexCt.Rows = 1;
 		}
-		/// <summary>
-		/// The grid exposes its click as ClickEvent rather than Click, which is why this setter
-		/// wires a different event from the radio buttons.
-		/// </summary>
-		private AxMSFlexGridLib.AxMSFlexGrid _MSFlexCt;
 
-		internal virtual AxMSFlexGridLib.AxMSFlexGrid MSFlexCt {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _MSFlexCt; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set {
-				// MSFlexCt_ClickEvent copies the clicked value into txtMan, so the handler must
-				// stay attached whenever the grid is replaced.
-				System.EventHandler handler = this.MSFlexCt_ClickEvent;
-				if ((_MSFlexCt != null)) {
-					_MSFlexCt.ClickEvent -= handler;
-				}
-				_MSFlexCt = value;
-				if ((_MSFlexCt != null)) {
-					_MSFlexCt.ClickEvent += handler;
-				}
-			}
-		}
-		private System.Windows.Forms.Button _cmdOKn;
 
-		internal virtual System.Windows.Forms.Button cmdOKn {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _cmdOKn; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set {
-				System.EventHandler handler = this.cmdOKn_Click;
-				if (_cmdOKn != null) {
-					_cmdOKn.Click -= handler;
-				}
-				_cmdOKn = value;
-				if (_cmdOKn != null) {
-					_cmdOKn.Click += handler;
-				}
-			}
-		}
-		private System.Windows.Forms.Button _cmdCanceln;
-
-		internal virtual System.Windows.Forms.Button cmdCanceln {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _cmdCanceln; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set {
-				System.EventHandler handler = this.cmdCanceln_Click;
-				if (_cmdCanceln != null) {
-					_cmdCanceln.Click -= handler;
-				}
-				_cmdCanceln = value;
-				if (_cmdCanceln != null) {
-					_cmdCanceln.Click += handler;
-				}
-			}
-		}
-		/// <summary>
-		/// The group boxes carry no handlers; their setters only store the control.
-		/// </summary>
-		private System.Windows.Forms.GroupBox _FrameMan;
-
-		internal virtual System.Windows.Forms.GroupBox FrameMan {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _FrameMan; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set { _FrameMan = value; }
-		}
-		private System.Windows.Forms.GroupBox _FrameType;
-
-		internal virtual System.Windows.Forms.GroupBox FrameType {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _FrameType; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set { _FrameType = value; }
-		}
-		/// <summary>
-		/// FrameChFlow is shown or hidden by the Type options, so its options only apply to channel
-		/// flow.
-		/// </summary>
-		private System.Windows.Forms.GroupBox _FrameChFlow;
-
-		internal virtual System.Windows.Forms.GroupBox FrameChFlow {
-			[System.Diagnostics.DebuggerNonUserCode()]
-			get { return _FrameChFlow; }
-			[System.Diagnostics.DebuggerNonUserCode(), System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-			set { _FrameChFlow = value; }
+		private void MSFlexCt_ClickEvent(object sender, System.EventArgs e)
+		{
+			// Column 0 holds the condition text, so only numeric columns are copied into txtMan.
+			if (Module1.frmManningForm.MSFlexCt.Col > 0) {
+			Module1.frmManningForm.txtMan.Text = Module1.frmManningForm.MSFlexCt.get_TextMatrix(Module1.frmManningForm.MSFlexCt.Row, Module1.frmManningForm.MSFlexCt.Col);
 		}
 	}
-
+}
 }
