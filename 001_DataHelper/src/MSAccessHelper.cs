@@ -335,9 +335,7 @@ namespace DataHelper
                                 }
                             }
 
-                            string sql = string.Format("INSERT INTO {0} ({1}) VALUES({2})", tableName, string.Join(", ", bindColumns), string.Join(", ", bindParameters));
-
-                            cmd.CommandText = sql;
+                            cmd.CommandText = string.Format("INSERT INTO {0} ({1}) VALUES({2})", tableName, string.Join(", ", bindColumns), string.Join(", ", bindParameters));
                             cmd.ExecuteNonQuery();
                             cmd.Parameters.Clear();
                         }

@@ -307,10 +307,10 @@ Public Class MainForm
                     Dim selected As New List(Of Integer)
                     If fl.HasSelection Then selected = FeatureLayer.IDsOf(CType(fl.SelectionSet, ISelectionSet))
                     Dim cursor As IFeatureCursor = CType(fl.Search(Nothing, False), IFeatureCursor)
-                    Dim feature As IFeature = CType(cursor.NextFeature, IFeature)
+                    Dim feature As IFeature = cursor.NextFeature
                     While feature IsNot Nothing
-                        If feature.Shape IsNot Nothing Then DrawNts(e.Graphics, If(selected.Contains(CInt(feature.OID)), Pens.Cyan, Pens.Black), GeometryConvert.ToNts(CType(feature.Shape, IGeometry)), t)
-                        feature = CType(cursor.NextFeature, IFeature)
+                        If feature.Shape IsNot Nothing Then DrawNts(e.Graphics, If(selected.Contains(CInt(feature.OID)), Pens.Cyan, Pens.Black), GeometryConvert.ToNts(feature.Shape), t)
+                        feature = cursor.NextFeature
                     End While
                 End If
             Next

@@ -261,17 +261,17 @@ Namespace ESRI.ArcGIS.Carto
             If pExtent IsNot Nothing Then dTol = Math.Max(CDbl(pExtent.XMax) - CDbl(pExtent.XMin), CDbl(pExtent.YMax) - CDbl(pExtent.YMin)) / 100
             Dim hits As New SortedList(Of Double, List(Of Object))
             Dim pCursor As IFeatureCursor = CType(Search(Nothing, False), IFeatureCursor)
-            Dim pFeature As IFeature = CType(pCursor.NextFeature, IFeature)
+            Dim pFeature As IFeature = pCursor.NextFeature
             While pFeature IsNot Nothing
                 If pFeature.Shape IsNot Nothing Then
-                    Dim g As NetTopologySuite.Geometries.Geometry = GeometryConvert.ToNts(CType(pFeature.Shape, IGeometry))
+                    Dim g As NetTopologySuite.Geometries.Geometry = GeometryConvert.ToNts(pFeature.Shape)
                     Dim d As Double = g.Distance(pPoint)
                     If d = 0 OrElse (g.Dimension <> NetTopologySuite.Geometries.Dimension.Surface AndAlso d <= dTol) Then
                         If Not hits.ContainsKey(d) Then hits(d) = New List(Of Object)
                         hits(d).Add(New FeatureIdentifyObj(pFeature))
                     End If
                 End If
-                pFeature = CType(pCursor.NextFeature, IFeature)
+                pFeature = pCursor.NextFeature
             End While
             If hits.Count = 0 Then Return Nothing
             Dim pArray As IArray = New ESRI.ArcGIS.esriSystem.Array
@@ -641,10 +641,10 @@ Namespace ESRI.ArcGIS.Carto
                 If pFL.FeatureClass Is Nothing Then Return Nothing
                 Dim e As New NetTopologySuite.Geometries.Envelope
                 Dim pCursor As IFeatureCursor = CType(pFL.Search(Nothing, False), IFeatureCursor)
-                Dim pFeature As IFeature = CType(pCursor.NextFeature, IFeature)
+                Dim pFeature As IFeature = pCursor.NextFeature
                 While pFeature IsNot Nothing
-                    If pFeature.Shape IsNot Nothing Then e.ExpandToInclude(GeometryConvert.ToNts(CType(pFeature.Shape, IGeometry)).EnvelopeInternal)
-                    pFeature = CType(pCursor.NextFeature, IFeature)
+                    If pFeature.Shape IsNot Nothing Then e.ExpandToInclude(GeometryConvert.ToNts(pFeature.Shape).EnvelopeInternal)
+                    pFeature = pCursor.NextFeature
                 End While
                 Return e
             End If

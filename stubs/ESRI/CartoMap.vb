@@ -149,7 +149,7 @@ Namespace ESRI.ArcGIS.Carto
                 If pFL.FeatureClass Is Nothing OrElse Not CBool(pFL.Selectable) Then Continue For
                 Dim pFilter As ISpatialFilter = New SpatialFilter
                 pFilter.Geometry = pShape
-                pFilter.GeometryField = CType(pFL.FeatureClass, IFeatureClass).ShapeFieldName
+                pFilter.GeometryField = pFL.FeatureClass.ShapeFieldName
                 pFilter.SpatialRel = esriSpatialRelEnum.esriSpatialRelIntersects
                 pFL.SelectFeatures(pFilter, eResult, p3)
             Next
@@ -263,7 +263,7 @@ Namespace ESRI.ArcGIS.Carto
 
         ''' <summary>A layer's name as the table of contents shows it.</summary>
         Public Shared Function LayerName(ByVal pLayer As Object) As String
-            If TypeOf pLayer Is ILayer Then Return CStr(CType(pLayer, ILayer).Name)
+            If TypeOf pLayer Is ILayer Then Return CType(pLayer, ILayer).Name
             Return pLayer.GetType().Name
         End Function
     End Class

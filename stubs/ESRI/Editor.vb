@@ -126,11 +126,11 @@ Namespace ESRI.ArcGIS.Editor
         Friend Function Nearest(ByVal pPoint As NetTopologySuite.Geometries.Point, ByRef dDistance As Double) As NetTopologySuite.Geometries.Coordinate
             Dim best As NetTopologySuite.Geometries.Coordinate = Nothing
             dDistance = Double.MaxValue
-            Dim pCursor As IFeatureCursor = CType(CType(FeatureClass, IFeatureClass).Search(Nothing, False), IFeatureCursor)
-            Dim pFeature As IFeature = CType(pCursor.NextFeature, IFeature)
+            Dim pCursor As IFeatureCursor = CType(FeatureClass, IFeatureClass).Search(Nothing, False)
+            Dim pFeature As IFeature = pCursor.NextFeature
             While pFeature IsNot Nothing
                 If pFeature.Shape IsNot Nothing Then
-                    Dim g As NetTopologySuite.Geometries.Geometry = GeometryConvert.ToNts(CType(pFeature.Shape, IGeometry))
+                    Dim g As NetTopologySuite.Geometries.Geometry = GeometryConvert.ToNts(pFeature.Shape)
                     Dim candidates As New List(Of NetTopologySuite.Geometries.Coordinate)
                     Select Case CType(HitType, esriGeometryHitPartType)
                         Case esriGeometryHitPartType.esriGeometryPartVertex
@@ -156,7 +156,7 @@ Namespace ESRI.ArcGIS.Editor
                         End If
                     Next
                 End If
-                pFeature = CType(pCursor.NextFeature, IFeature)
+                pFeature = pCursor.NextFeature
             End While
             Return best
         End Function
@@ -432,9 +432,9 @@ Namespace ESRI.ArcGIS.Editor
         Public Sub CreatePointFeature(ByVal pPoint As IPoint)
             If m_Workspace Is Nothing OrElse Not TypeOf m_CurrentLayer Is IFeatureLayer Then Return
             SnapPoint(pPoint)
-            Dim pFC As IFeatureClass = CType(CType(m_CurrentLayer, IFeatureLayer).FeatureClass, IFeatureClass)
+            Dim pFC As IFeatureClass = CType(m_CurrentLayer, IFeatureLayer).FeatureClass
             StartOperation()
-            Dim pFeature As IFeature = CType(pFC.CreateFeature, IFeature)
+            Dim pFeature As IFeature = pFC.CreateFeature
             pFeature.Shape = pPoint
             pFeature.Store()
             RaiseEvent OnCreateFeature(CType(pFeature, IObject))

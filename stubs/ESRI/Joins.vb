@@ -155,7 +155,7 @@ Namespace ESRI.ArcGIS.Carto
                 Try
                     sName = CType(pTable, IDataset).Name
                 Catch ex As Exception
-                    sName = CStr(CType(pTable, ILayer).Name)
+                    sName = CType(pTable, ILayer).Name
                 End Try
                 Return sName.ToLowerInvariant() & ".vat:"
             End If
