@@ -39,7 +39,7 @@ Imports OleDb
         m_state = esriExtensionState.esriESEnabled
         Exit Sub
 ErrorHandler:
-        Call HandleError(True, "Class_Initialize " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+        Call HandleError(True, "Class_Initialize " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
     End Sub
 
     ''' <summary>
@@ -63,7 +63,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
         Exit Sub
 ErrorHandler:
-        Call HandleError(True, "Class_Terminate " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+        Call HandleError(True, "Class_Terminate " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
     End Sub
 
     Public ReadOnly Property IExtension_Name() As String Implements ESRI.ArcGIS.esriSystem.IExtension.Name
@@ -72,7 +72,7 @@ ErrorHandler:
             IExtension_Name = "SWAT Project manager"
             Exit Property
 ErrorHandler:
-            Call HandleError(True, "IExtension_Name " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+            Call HandleError(True, "IExtension_Name " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
         End Get
     End Property
 
@@ -82,7 +82,7 @@ ErrorHandler:
             IExtensionConfig_Description = "This extension prepares GIS data for running the SWAT model" & vbCr & "or other environmental modelling software."
             Exit Property
 ErrorHandler:
-            Call HandleError(True, "IExtensionConfig_Description " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+            Call HandleError(True, "IExtensionConfig_Description " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
         End Get
     End Property
 
@@ -92,7 +92,7 @@ ErrorHandler:
             IExtensionConfig_ProductName = "SWAT Project Manager"
             Exit Property
 ErrorHandler:
-            Call HandleError(True, "IExtensionConfig_ProductName " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+            Call HandleError(True, "IExtensionConfig_ProductName " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
         End Get
     End Property
 
@@ -102,14 +102,14 @@ ErrorHandler:
             IExtensionConfig_State = m_state
             Exit Property
 ErrorHandler:
-            Call HandleError(True, "IExtensionConfig_State " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+            Call HandleError(True, "IExtensionConfig_State " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
         End Get
         Set(ByVal Value As esriExtensionState)
             On Error GoTo ErrorHandler
             m_state = Value
             Exit Property
 ErrorHandler:
-            Call HandleError(True, "IExtensionConfig_State " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+            Call HandleError(True, "IExtensionConfig_State " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
         End Set
     End Property
 
@@ -121,7 +121,7 @@ ErrorHandler:
             ID = pID
             Exit Property
 ErrorHandler:
-            Call HandleError(True, "IPersistVariant_ID " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+            Call HandleError(True, "IPersistVariant_ID " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
         End Get
     End Property
 
@@ -146,7 +146,7 @@ ErrorHandler:
 
         Exit Sub
 ErrorHandler:
-        Call HandleError(True, "IExtension_Startup " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+        Call HandleError(True, "IExtension_Startup " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
     End Sub
 
     Public Sub IExtension_Shutdown() Implements ESRI.ArcGIS.esriSystem.IExtension.Shutdown
@@ -159,7 +159,7 @@ ErrorHandler:
         GC.Collect()         'Empty the garbage collector
         Exit Sub
 ErrorHandler:
-        Call HandleError(True, "IExtension_Shutdown " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+        Call HandleError(True, "IExtension_Shutdown " & "ArcSWAT " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
     End Sub
 
     Public Sub IPersistVariant_Load(ByVal Stream As ESRI.ArcGIS.esriSystem.IVariantStream) Implements ESRI.ArcGIS.esriSystem.IPersistVariant.Load
@@ -210,7 +210,7 @@ ErrorHandler:
                 fs = CreateObject("Scripting.FileSystemObject")
                 m_wsnOutGDB = m_ipApp.Caption
                 Dim DoneModelSetup As Integer = 0
-                Dim printYes As Integer = 0
+                Dim intMgt1Check As Integer = 0
                 cnSwatInput = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_wsnOutGDB)
                 cnSwatInput.Open()
 
@@ -268,9 +268,9 @@ ErrorHandler:
 
                 DoneModelSetup = rs4.Rows(0).Item("DoneModelSetup")
                 If rs4.Columns.Contains("MGT1_Checked") = False Then
-                    printYes = 0
+                    intMgt1Check = 0
                 Else
-                    printYes = 1            ' This is only to test if the update to ArcSWAT 2012.10_6.27 is possible.
+                    intMgt1Check = 1            ' This is only to test if the update to ArcSWAT 2012.10_6.27 is possible.
                 End If
 
                 ' Only a version string starting with "2009" is refused. A database upgraded just

@@ -69,7 +69,7 @@ Public Class ToolBar
             On Error GoTo EH
             IToolBarDef_Caption = "ArcSWAT"
             Exit Property
-EH:         ErrorHandling.HandleError(True, "IToolBarDef_Caption C:\watershed\SWATToolBar.cls " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+EH:         ErrorHandling.HandleError(True, "IToolBarDef_Caption C:\watershed\SWATToolBar.cls " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
         End Get
     End Property
 
@@ -79,7 +79,7 @@ EH:         ErrorHandling.HandleError(True, "IToolBarDef_Caption C:\watershed\SW
             ' Must equal the positions handled in GetItemInfo, which are 0 to 5.
             IToolBarDef_ItemCount = 6
             Exit Property
-EH:         ErrorHandling.HandleError(True, "IToolBarDef_ItemCount C:\watershed\SWATToolBar.cls " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+EH:         ErrorHandling.HandleError(True, "IToolBarDef_ItemCount C:\watershed\SWATToolBar.cls " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
         End Get
     End Property
 
@@ -88,7 +88,7 @@ EH:         ErrorHandling.HandleError(True, "IToolBarDef_ItemCount C:\watershed\
             On Error GoTo EH
             IToolBarDef_Name = "ToolBar"
             Exit Property
-EH:         ErrorHandling.HandleError(True, "IToolBarDef_Name C:\watershed\SWATToolBar.cls " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+EH:         ErrorHandling.HandleError(True, "IToolBarDef_Name C:\watershed\SWATToolBar.cls " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
         End Get
     End Property
 
@@ -108,7 +108,7 @@ EH:         ErrorHandling.HandleError(True, "IToolBarDef_Name C:\watershed\SWATT
         End Select
 
         Exit Sub
-EH:     ErrorHandling.HandleError(True, "IToolBarDef_GetItemInfo C:\watershed\SWATToolBar.cls " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+EH:     ErrorHandling.HandleError(True, "IToolBarDef_GetItemInfo C:\watershed\SWATToolBar.cls " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
     End Sub
 
 #End Region

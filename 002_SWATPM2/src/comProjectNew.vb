@@ -87,12 +87,12 @@ Public Class comProjectNew
 	End Property
 	
 	Sub ICommand_OnClick() Implements ICommand.OnClick
-		Dim sMsg As String
+		Dim sTemplate As String
 		
         ' The first template is read before the current document is saved or replaced.
-        Dim pDocT As ITemplates = m_pApp.Templates
+        Dim pTemplates As ITemplates = m_pApp.Templates
         ' The first template is passed to NewDocument below, so the new map is built from it.
-        sMsg = pDocT(0)
+        sTemplate = pTemplates(0)
 		
 		' Answering No drops any unsaved changes, because the document is replaced right after.
 		If MsgBox("Save current document?", MsgBoxStyle.YesNo, "ArcSWAT") = MsgBoxResult.Yes Then
@@ -100,7 +100,7 @@ Public Class comProjectNew
 		End If
 		
         ' False stops the template picker from opening, so the template read above is used.
-        m_pApp.NewDocument(False, sMsg)
+        m_pApp.NewDocument(False, sTemplate)
 		
 		' The set-up form opens only after the new document exists. The new project is therefore
 		' created in an empty map, not the old one.

@@ -54,7 +54,7 @@ Friend Class frmProjectCopy
 		
 		Exit Sub
 ErrHand: 
-		ErrorHandling.HandleError(True, "init frmprojectcopy.frm " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_pApp.hWnd, 0, 0, 0)
+		ErrorHandling.HandleError(True, "init frmprojectcopy.frm " & ErrorHandling.GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_pApp.hWnd, 0, 0, 0)
 		
 	End Sub
 	

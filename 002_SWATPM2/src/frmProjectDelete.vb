@@ -83,7 +83,7 @@ Friend Class frmProjectDelete
 
         Exit Sub
 ErrHand:
-        HandleError(True, "init " & c_sModuleFileName & " " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND)
+        HandleError(True, "init " & c_sModuleFileName & " " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND)
     End Sub
 
     Private Sub cmdBrowseOutGDB_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBrowseOutGDB.Click
@@ -288,7 +288,7 @@ errhand:
 
 		Exit Sub
 ErrHand:
-        HandleError(True, "Form_Activate " & c_sModuleFileName & " " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND)
+        HandleError(True, "Form_Activate " & c_sModuleFileName & " " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND)
 
 	End Sub
 
@@ -311,7 +311,7 @@ ErrHand:
 
         Exit Sub
 ErrHand:
-        HandleError(True, "Form_Load " & c_sModuleFileName & " " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND)
+        HandleError(True, "Form_Load " & c_sModuleFileName & " " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND)
     End Sub
 
 	Private Sub frmProjectDelete_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing

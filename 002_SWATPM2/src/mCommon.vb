@@ -504,25 +504,25 @@ L0:
     ''' an error. A missing path also raises.
     ''' </summary>
     Public Sub DeleteFolder(ByVal filename As String)
-        Dim X As New Scripting.FileSystemObject
+        Dim fso As New Scripting.FileSystemObject
 
         ' Asserts full file access for this path only, so the permission check stops here instead
         ' of walking the callers.
-        Dim y As New System.Security.Permissions.FileIOPermission(System.Security.Permissions.FileIOPermissionAccess.AllAccess, filename)
-        y.Assert()
+        Dim fio As New System.Security.Permissions.FileIOPermission(System.Security.Permissions.FileIOPermissionAccess.AllAccess, filename)
+        fio.Assert()
 
-        X.DeleteFolder(filename$, False)
+        fso.DeleteFolder(filename$, False)
     End Sub
     ''' <summary>
     ''' Force is False, so a read-only file is not deleted and the call raises an error.
     ''' </summary>
     Public Sub DeleteFile(ByVal filename As String)
-        Dim X As New Scripting.FileSystemObject
+        Dim fso As New Scripting.FileSystemObject
 
-        Dim y As New System.Security.Permissions.FileIOPermission(System.Security.Permissions.FileIOPermissionAccess.AllAccess, filename)
-        y.Assert()
+        Dim fio As New System.Security.Permissions.FileIOPermission(System.Security.Permissions.FileIOPermissionAccess.AllAccess, filename)
+        fio.Assert()
 
-        X.DeleteFile(filename$, False)
+        fso.DeleteFile(filename$, False)
     End Sub
 
 End Module

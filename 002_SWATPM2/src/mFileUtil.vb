@@ -352,15 +352,13 @@ L0:
         'function to find temporary directory
         On Error Resume Next
         Dim lBufLen As Short
-        Dim sPath As String
         Dim sTemp As String
 
         sTemp = Space(255)
         ' GetTempPath writes a null-terminated path ending in a backslash into the 255-space
         ' buffer, and the text is cut at that null.
         lBufLen = GetTempPath(Len(sTemp), sTemp)
-        sPath = ReturnWOTrails(sTemp)
-        GetTempDirectory = sPath
+        GetTempDirectory = ReturnWOTrails(sTemp)
     End Function
 
     Private Function ReturnWOTrails(ByRef sString As String) As String

@@ -305,12 +305,12 @@ Module mSetupCode
             CreateSeriesTable(pFieldsEdit, "MGT1_Checked", 1, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger)
             CreateSeriesTable(pFieldsEdit, "ArcSWAT_V_Create", 3 * 4, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
             ' 3 * 4 = 12 is exactly the length of the version text "2012.10_7.26" written into
-            ' this field and the next at 323 and 324, so a longer version string would need a
-            ' wider field here.
+            ' this field and the next by the two ArcSWAT_V_* writes below, so a longer version
+            ' string would need a wider field here.
             CreateSeriesTable(pFieldsEdit, "ArcSWAT_V_Curr", 3 * 4, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
             CreateSeriesTable(pFieldsEdit, "AccessExePath", 50 * 4, ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
 
-            ' pUID is only set in this branch. TimeSeries creation at 340 reuses it, so it is
+            ' pUID is only set in this branch. The TimeSeries CreateTable call reuses it, so it is
             ' Nothing there whenever MasterProgress already existed.
             pUID = New ESRI.ArcGIS.esriSystem.UID
             pUID.Value = "esriGeodatabase.Row.1"
@@ -416,9 +416,9 @@ errHand:
 
     ''' <summary>
     ''' Upgrades the project input database on cnSwatInput. Each table step runs only when the
-    ''' column its upgrade adds is absent, so a second run skips finished tables. The version stamp
-    ''' at 440 is written even when intSetupDone is not 1. An exception shows a message and skips
-    ''' the remaining steps and the stamp.
+    ''' column its upgrade adds is absent, so a second run skips finished tables. The final UPDATE
+    ''' MasterProgress (the version stamp) is written even when intSetupDone is not 1. An exception
+    ''' shows a message and skips the remaining steps and the stamp.
     ''' </summary>
     Public Sub UpdateDatabase(ByRef intSetupDone As Integer, ByRef intMgt1Check As Integer)
         Try

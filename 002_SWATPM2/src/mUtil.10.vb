@@ -122,10 +122,10 @@ ErrHandler:
         pMap = pMxDoc.FocusMap
 
         'Use dataset object for Name object
-        Dim pOutDS As ESRI.ArcGIS.Geodatabase.IDataset
-        pOutDS = pInTab
-        Dim pOutDsNm As ESRI.ArcGIS.Geodatabase.IDatasetName
-        pOutDsNm = pOutDS.FullName
+        Dim pInDS As ESRI.ArcGIS.Geodatabase.IDataset
+        pInDS = pInTab
+        Dim pInDsNm As ESRI.ArcGIS.Geodatabase.IDatasetName
+        pInDsNm = pInDS.FullName
 
         Dim pFields As ESRI.ArcGIS.Geodatabase.IFields
         pFields = pInTab.Fields

@@ -40,7 +40,7 @@ Partial Module mUtil
         Dim pSnapWin As ISnappingWindow
         Dim pSnapAgt As IFeatureSnapAgent
         Dim pSnapAgt2 As IFeatureSnapAgent
-        Dim ptnWrkspFPass0 As IPoint
+        Dim pSnapPnt As IPoint
         Dim pPntNetFeat As INetworkFeature
         Dim pPntFCursor As IEnumFeature
         Dim pPntFeat As IFeature
@@ -103,15 +103,15 @@ Partial Module mUtil
                 ' Non-point features in the edit selection are skipped but still counted in i.
                 If pPntFeat.Shape.GeometryType = esriGeometryType.esriGeometryPoint Then
 
-                    ptnWrkspFPass0 = New ESRI.ArcGIS.Geometry.Point
+                    pSnapPnt = New ESRI.ArcGIS.Geometry.Point
                     ' ShapeCopy gives a separate geometry, so SnapPoint can change it without
                     ' touching the feature until the result is assigned back.
-                    ptnWrkspFPass0 = pPntFeat.ShapeCopy
+                    pSnapPnt = pPntFeat.ShapeCopy
 
                     ' SnapPoint returns False when no target lies within tolerance. Such points
                     ' keep their place and are not added to pMoveSS.
-                    If pSnapEnv.SnapPoint(ptnWrkspFPass0) Then
-                        pPntFeat.Shape = ptnWrkspFPass0
+                    If pSnapEnv.SnapPoint(pSnapPnt) Then
+                        pPntFeat.Shape = pSnapPnt
                         ctr = ctr + 1
                         pPntFeat.Store()
                         pMoveSS.Add(pPntFeat.OID)
@@ -120,7 +120,7 @@ Partial Module mUtil
                             pPntNetFeat.Connect()
                         End If
                     End If
-                    ptnWrkspFPass0 = Nothing
+                    pSnapPnt = Nothing
 
                 End If
 
@@ -145,7 +145,7 @@ Partial Module mUtil
         pMxDoc = Nothing
         pEdtr = Nothing
         pSnapEnv = Nothing
-        ptnWrkspFPass0 = Nothing
+        pSnapPnt = Nothing
         pPntFeat = Nothing
         pPntFCursor = Nothing
         pPntNetFeat = Nothing
@@ -584,9 +584,7 @@ eh:
         Try
             ' When the key itself is absent, GetValue returns Nothing and ToString throws, so the
             ' user sees a message and gets "".
-            Dim keyValue As String = Registry.GetValue("HKEY_CURRENT_USER\Software\GarteVan\ArcSWAT", "CurrentProject", "").ToString()
-
-            Return keyValue
+            Return Registry.GetValue("HKEY_CURRENT_USER\Software\GarteVan\ArcSWAT", "CurrentProject", "").ToString()
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "ArcSWAT")

@@ -255,12 +255,10 @@ ErrorHandler:
 
     Public Function WS_OpenAccessFeatureClass(ByRef sDBName As String, ByRef sFCName As String) As IFeatureClass
         Dim pWS As IFeatureWorkspace
-        Dim pFC As IFeatureClass
         pWS = WS_OpenAccessDatabase(sDBName)
         ' There is no handler here: if the database does not open, pWS is Nothing and this call
         ' raises to the caller.
-        pFC = pWS.OpenFeatureClass(sFCName)
-        WS_OpenAccessFeatureClass = pFC
+        WS_OpenAccessFeatureClass = pWS.OpenFeatureClass(sFCName)
 
 ErrorHandler:
     End Function
@@ -460,7 +458,6 @@ errorhandler:
         Dim pWorkspace As IWorkspace
         Dim pWSFact As AccessWorkspaceFactory
         Dim pWSName As IWorkspaceName
-        Dim i As Object
 
         ' Errors in this function show a message and return Nothing.
         If bOverwrite = True Then
@@ -470,8 +467,7 @@ errorhandler:
             End If
         End If
 
-        i = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
-        pWSFact = i
+        pWSFact = CreateObject("esriDataSourcesGDB.AccessWorkspaceFactory")
         pWSName = pWSFact.Create(sDir, sDBName, Nothing, 0)
 
         pName = pWSName

@@ -387,19 +387,19 @@ ErrHandler:
 
     Public Function Raster_GetCellsize(ByRef pRaster As ESRI.ArcGIS.DataSourcesRaster.Raster) As Double
         On Error GoTo ErrHandler
-        Dim q As IRasterBand
+        Dim pRasterBand As IRasterBand
         Dim pRB As IRasterBandCollection
         pRB = pRaster
-        q = pRB.Item(0)
+        pRasterBand = pRB.Item(0)
 
-        Dim pRaset As ESRI.ArcGIS.Geodatabase.IRasterDataset
-        pRaset = q.RasterDataset
+        Dim pRasterDS As ESRI.ArcGIS.Geodatabase.IRasterDataset
+        pRasterDS = pRasterBand.RasterDataset
         ' Goes from band to dataset and back to a fresh default band, so the properties read are
         ' those of the stored dataset.
-        pRB = pRaset
-        q = pRB.Item(0)
+        pRB = pRasterDS
+        pRasterBand = pRB.Item(0)
         Dim rasterProperty As IRasterProps
-        rasterProperty = q
+        rasterProperty = pRasterBand
         With rasterProperty
             'get the X, and Y cell size
             If .MeanCellSize.X <= .MeanCellSize.Y Then
@@ -410,8 +410,8 @@ ErrHandler:
         End With
 
         pRB = Nothing
-        q = Nothing
-        pRaset = Nothing
+        pRasterBand = Nothing
+        pRasterDS = Nothing
         rasterProperty = Nothing
         Exit Function
 ErrHandler:

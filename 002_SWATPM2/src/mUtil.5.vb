@@ -123,10 +123,8 @@ Partial Module mUtil
         'Outputs:   Return ESRI.ArcGIS.Geodatabase.IFeatureClass.
         '**************************************************************************************
         Dim pFeatureClassContainer As ESRI.ArcGIS.Geodatabase.IFeatureClassContainer
-        Dim pFeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass
         pFeatureClassContainer = pFeatureDataset
-        pFeatureClass = pFeatureClassContainer.Class(0)
-        conv_FeatureDatasetToFeatureClass = pFeatureClass
+        conv_FeatureDatasetToFeatureClass = pFeatureClassContainer.Class(0)
     End Function
 
     ''' <summary>
@@ -459,12 +457,10 @@ Partial Module mUtil
         Dim clsid As ESRI.ArcGIS.esriSystem.IUID
         clsid = New ESRI.ArcGIS.esriSystem.UID
         clsid.Value = "esriGeoDatabase.Feature"
-        Dim pNewFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
 
         ' The shape field name passed here must match the "Shape" field named above, or the class
         ' has no valid geometry field.
-        pNewFC = pFeatureWorkspace.CreateFeatureClass(className, pFields, clsid, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
-        Return pNewFC
+        Return pFeatureWorkspace.CreateFeatureClass(className, pFields, clsid, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
     End Function
 
     '*************************************************************
@@ -482,11 +478,9 @@ Partial Module mUtil
         Dim clsid As ESRI.ArcGIS.esriSystem.IUID
         clsid = New ESRI.ArcGIS.esriSystem.UID
         clsid.Value = "esriGeoDatabase.Feature"
-        Dim pNewFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
         ' The "Shape" argument must match the geometry field name built by
         ' Table_CreateBasicFields.
-        pNewFC = pFDS.CreateFeatureClass(sFCName, pFields, clsid, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
-        Return pNewFC
+        Return pFDS.CreateFeatureClass(sFCName, pFields, clsid, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, "Shape", "")
     End Function
 
     ''' <summary>

@@ -80,14 +80,14 @@ Partial Module mUtil
     ' one will be returned
     '---------------------------------------------------------------------------
     Public Function feature_findSamePoint(ByRef pFL As ESRI.ArcGIS.Carto.IFeatureLayer, ByRef pSrcePnt As ESRI.ArcGIS.Geometry.IPoint) As ESRI.ArcGIS.Geodatabase.IFeature
-        Dim pFC As ESRI.ArcGIS.Geodatabase.IFeatureCursor
+        Dim pFCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor
         Dim pTestFeat As ESRI.ArcGIS.Geodatabase.IFeature
         Dim pTestPnt As ESRI.ArcGIS.Geometry.IPoint
 
         ' A non-recycling cursor keeps each returned feature valid after the cursor moves on. This
         ' is required because the matching feature is returned to the caller.
-        pFC = pFL.Search(Nothing, False)
-        pTestFeat = pFC.NextFeature
+        pFCursor = pFL.Search(Nothing, False)
+        pTestFeat = pFCursor.NextFeature
 
         Do While Not pTestFeat Is Nothing
             ' Assigning the shape to an IPoint needs a point layer; any other geometry type fails
@@ -98,7 +98,7 @@ Partial Module mUtil
             If pSrcePnt.Compare(pTestPnt) = 0 Then
                 Exit Do
             End If
-            pTestFeat = pFC.NextFeature
+            pTestFeat = pFCursor.NextFeature
         Loop
         ' When nothing matches, the loop runs out and Nothing is returned.
         feature_findSamePoint = pTestFeat

@@ -298,7 +298,7 @@ ErrorHandler:
         Editor_StopEditing = True
         Exit Function
 ErrorHandler:
-        HandleError(True, "StopEditing " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, 4, 0, 0, 0, 0)
+        HandleError(True, "StopEditing " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, 0, 0, 0, 0)
         Exit Function
     End Function
 

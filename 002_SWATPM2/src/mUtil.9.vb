@@ -44,10 +44,8 @@ Partial Module mUtil
             ' GetRow looks up a row by object ID, not by position, so RowIndex must be an existing
             ' object ID in the attribute table.
             pRow = pTable.GetRow(RowIndex)
-            Dim vV As Object
-            vV = pRow.Value(iColumnIndex)
 
-            MsgBox(vV)
+            MsgBox(pRow.Value(iColumnIndex))
         End If
     End Sub
 
@@ -164,10 +162,10 @@ Partial Module mUtil
                                        ByRef ProIDType As mshWS_PROGIDTYPE) As ITable
 
         On Error GoTo ErrHandler
-        Dim pOutDS As IDataset
-        pOutDS = pInputDataset
+        Dim pInDS As IDataset
+        pInDS = pInputDataset
         Dim pInDsName As IDatasetName
-        pInDsName = pOutDS.FullName
+        pInDsName = pInDS.FullName
         Dim pOutWSFct As IWorkspaceFactory
         ' Only the Access and shapefile types set a factory. Any other value leaves pOutWSFct
         ' empty; the resulting error is shown in a message box and the function returns Nothing.

@@ -115,7 +115,7 @@ ErrHand:
 
         Exit Function
 ErrHand:
-        VB.MsgBox("Failed in getting Spatial settings. " & Err.Description, 48, "ArcSWAT")
+        VB.MsgBox("Failed in getting Spatial settings. " & Err.Description, MsgBoxStyle.Exclamation, "ArcSWAT")
     End Function
 
     Sub ArcLicense_SetSpatialAnalysisSettings(ByRef pEnvDestination As IRasterAnalysisEnvironment, ByRef pEnvSource As IRasterAnalysisEnvironment)
