@@ -93,7 +93,7 @@ namespace SWAT_InputFileEdit
         public void OnClick()
         {
             Module1.frmSelPtSrcForm = new frmSelPtSrc();
-            ((System.Windows.Forms.Form)Module1.frmSelPtSrcForm).Text = "Select Inlet";
+            Module1.frmSelPtSrcForm.Text = "Select Inlet";
             Module1.frmSelPtSrcForm.mLabelText = "Select Inlet";
             // The type code "ppi" tells the shared selector to list inlets; the form decides what
             // each code means.

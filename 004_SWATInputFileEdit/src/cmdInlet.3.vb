@@ -115,8 +115,7 @@ Public Class cmdInlet
         ' frmSelPtSrc serves both this command and cmdPointSource. The window text, label and
         ' mType are all set before ShowDialog, so the form opens already configured for inlets.
         frmSelPtSrcForm = New frmSelPtSrc
-        ' The cast reaches the Form's own Text property, the window title.
-        DirectCast(frmSelPtSrcForm, System.Windows.Forms.Form).Text = "Select Inlet"
+        frmSelPtSrcForm.Text = "Select Inlet"
         frmSelPtSrcForm.mLabelText = "Select Inlet"
         ' mType selects which kind of record the form handles: "ppi" here, "pp" in cmdPointSource.
         frmSelPtSrcForm.mType = "ppi"

@@ -97,8 +97,6 @@ Public Class cmdPointSource
 
             Dim rasGDBname As String
 
-            Dim SwatGDBName As String
-
             projDB = FileName(m_wsnOutGDB, False)
 
             pWorkspace = openAccessWorkspace(m_wsnOutGDB)
@@ -117,9 +115,7 @@ Public Class cmdPointSource
             ' stored.
             m_wsnRasGDB = m_wsnProject & "\" & rasGDBname
 
-            SwatGDBName = pRow.Value(pRow.Fields.FindField("SwatGDB"))
-
-            m_wsnSwatGDB = SwatGDBName
+            m_wsnSwatGDB = pRow.Value(pRow.Fields.FindField("SwatGDB"))
 
             m_wsnTextInOut = m_wsnProject & "\Scenarios\Default\TxtInOut"
 

@@ -179,7 +179,7 @@ Public Class cmdPointSource
     Public Sub OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
 
         frmSelPtSrcForm = New frmSelPtSrc
-        DirectCast(frmSelPtSrcForm, System.Windows.Forms.Form).Text = "Select Point Source"
+        frmSelPtSrcForm.Text = "Select Point Source"
         frmSelPtSrcForm.mLabelText = "Select Point Source"
         ' "pp" is the point-source mode of the shared selection form; cmdInlet uses "ppi".
         frmSelPtSrcForm.mType = "pp"

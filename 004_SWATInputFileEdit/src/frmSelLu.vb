@@ -30,12 +30,12 @@ Public Class frmSelLu
     End Sub
 
     Private Sub cmdOkOp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOkOp.Click
-        Dim m_strLUtoChange As String
-        m_strLUtoChange = frmLupEditForm.lstLandUse.SelectedItem
+        Dim strLuToChange As String
+        strLuToChange = frmLupEditForm.lstLandUse.SelectedItem
         Dim drowLupEdit As DataRow
         drowLupEdit = frmLupEditForm.tbLupEdit.NewRow
 
-        drowLupEdit.Item(0) = m_strLUtoChange
+        drowLupEdit.Item(0) = strLuToChange
         ' Only the first four characters are kept, with spaces trimmed. For example, "ABC "
         ' becomes "ABC".
         drowLupEdit.Item(1) = Trim(Strings.Left(lstCrops.SelectedItem, 4))
@@ -43,7 +43,7 @@ Public Class frmSelLu
         frmLupEditForm.tbLupEdit.Rows.Add(drowLupEdit)
         frmLupEditForm.dgLuUp.Refresh()
         ' The parent form records which land use this row replaces.
-        frmLupEditForm.strLuToChange = m_strLUtoChange
+        frmLupEditForm.strLuToChange = strLuToChange
         frmSelLuForm.Close()
     End Sub
 

@@ -22,7 +22,7 @@ Public Class frmSelPtSrc
     Public mType As String 'Allows the SQL statement in frmSelPtSrc to be modified with "pp" for point source and "ppi" for inlet.
 
     Private Sub frmSelPtSrc_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Dim rowsFound As Integer 'Stores some number
+        Dim iLastRow As Integer 'The index of the table's last row.
 
         ' Replaces the shared module connection, so other forms that use cnSwatInput afterwards
         ' use this one.
@@ -39,10 +39,10 @@ Public Class frmSelPtSrc
         ' subbasin numbers remain.
         cboSubbasin.Items.Clear() 'Removes all items in cboSubbasin.
         ' Holds -1 for an empty table, so the loop below adds nothing.
-        rowsFound = tbPtSrc.Rows.Count - 1 'Stores the index of the last DataTable row in tbPtSrc. 
+        iLastRow = tbPtSrc.Rows.Count - 1 'Stores the index of the last DataTable row in tbPtSrc. 
 
         'Populate the Subbasin items in cboSubbasin from DataTable values.
-        For i = 0 To rowsFound
+        For i = 0 To iLastRow
             cboSubbasin.Items.Add(tbPtSrc.Rows(i).Item("SUBBASIN"))
         Next i
 

@@ -17,12 +17,10 @@ Module mInputFileEdit_Functions
         On Error GoTo errHandle
         'declare variables
         Dim pWSF As IWorkspaceFactory
-        Dim pWs As IWorkspace
         openAccessWorkspace = Nothing
         'open the workspace
         pWSF = New AccessWorkspaceFactory
-        pWs = pWSF.OpenFromFile(connString, 0)
-        Return pWs
+        Return pWSF.OpenFromFile(connString, 0)
 
 errHandle:
         MsgBox(Err.Description, MsgBoxStyle.Information, "openAccessWorkspace")

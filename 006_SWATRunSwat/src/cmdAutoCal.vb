@@ -62,8 +62,8 @@ Public Class cmdAutoCal
     Public ReadOnly Property Enabled() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Enabled
         Get
             Dim fso As New FileSystemObject
-            Dim fsoOutlets As Folders
-            Dim fsoOutlet As Folder
+            Dim fsoScenarios As Folders
+            Dim fsoScenario As Folder
             Dim OutCount As Integer
             OutCount = 0
 
@@ -71,12 +71,12 @@ Public Class cmdAutoCal
                 ' m_wsnProject is filled by cmdRunSwat.Enabled. While it is Nothing the count
                 ' stays 0 and the command stays disabled.
                 If Not m_wsnProject Is Nothing Then
-                    fsoOutlet = .GetFolder(m_wsnProject & "\Scenarios\")
-                    fsoOutlets = fsoOutlet.SubFolders
-                    For Each fsoOutlet In fsoOutlets
+                    fsoScenario = .GetFolder(m_wsnProject & "\Scenarios\")
+                    fsoScenarios = fsoScenario.SubFolders
+                    For Each fsoScenario In fsoScenarios
                         ' This comparison is case-sensitive, so a folder named "default" is
                         ' counted.
-                        If fsoOutlet.Name <> "Default" Then
+                        If fsoScenario.Name <> "Default" Then
                             OutCount = OutCount + 1
                         End If
                     Next

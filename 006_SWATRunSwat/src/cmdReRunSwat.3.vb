@@ -43,18 +43,18 @@ Public Class cmdReRunSwat
     Public ReadOnly Property Enabled() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Enabled
         Get
             Dim fso As New FileSystemObject
-            Dim fsoOutlets As Folders
-            Dim fsoOutlet As Folder
+            Dim fsoScenarios As Folders
+            Dim fsoScenario As Folder
             ' Cleared on each poll, so removing every AutoCal folder disables the command.
             bSwatAutoCal = False
 
             With fso
                 If Not m_wsnProject Is Nothing Then
-                    fsoOutlet = .GetFolder(m_wsnProject & "\Scenarios\")
-                    fsoOutlets = fsoOutlet.SubFolders
-                    For Each fsoOutlet In fsoOutlets
-                        If fsoOutlet.Name <> "Default" Then
-                            If .FolderExists(m_wsnProject & "\Scenarios\" & fsoOutlet.Name & "\TxtInOut\AutoCal") Then
+                    fsoScenario = .GetFolder(m_wsnProject & "\Scenarios\")
+                    fsoScenarios = fsoScenario.SubFolders
+                    For Each fsoScenario In fsoScenarios
+                        If fsoScenario.Name <> "Default" Then
+                            If .FolderExists(m_wsnProject & "\Scenarios\" & fsoScenario.Name & "\TxtInOut\AutoCal") Then
                                 bSwatAutoCal = True
                             End If
 

@@ -59,8 +59,8 @@ Public Class cmdReports
     Public ReadOnly Property Enabled() As Boolean Implements ESRI.ArcGIS.SystemUI.ICommand.Enabled
         Get
             Dim fso As New FileSystemObject
-            Dim fsoOutlets As Folders
-            Dim fsoOutlet As Folder
+            Dim fsoScenarios As Folders
+            Dim fsoScenario As Folder
             ' Both flags are cleared on every poll, so a deleted folder clears its flag. If
             ' m_wsnProject is Nothing, both stay False.
             bSwatAutoCal = False
@@ -68,18 +68,18 @@ Public Class cmdReports
 
             With fso
                 If Not m_wsnProject Is Nothing Then
-                    fsoOutlet = .GetFolder(m_wsnProject & "\Scenarios\")
-                    fsoOutlets = fsoOutlet.SubFolders
+                    fsoScenario = .GetFolder(m_wsnProject & "\Scenarios\")
+                    fsoScenarios = fsoScenario.SubFolders
                     bSwatAutoCal = False
-                    For Each fsoOutlet In fsoOutlets
+                    For Each fsoScenario In fsoScenarios
                         ' Default is skipped even if it holds AutoCal or Sensitivity folders.
-                        If fsoOutlet.Name <> "Default" Then
+                        If fsoScenario.Name <> "Default" Then
                             ' Inside the loop the flags are only ever set to True, so one matching
                             ' scenario is enough.
-                            If .FolderExists(m_wsnProject & "\Scenarios\" & fsoOutlet.Name & "\TxtInOut\AutoCal") Then
+                            If .FolderExists(m_wsnProject & "\Scenarios\" & fsoScenario.Name & "\TxtInOut\AutoCal") Then
                                 bSwatAutoCal = True
                             End If
-                            If .FolderExists(m_wsnProject & "\Scenarios\" & fsoOutlet.Name & "\TxtInOut\Sensitivity") Then
+                            If .FolderExists(m_wsnProject & "\Scenarios\" & fsoScenario.Name & "\TxtInOut\Sensitivity") Then
                                 bSensitivity = True
                             End If
                         End If

@@ -82,7 +82,7 @@ Public Class cmdRunSwat
             Dim cmd As OleDb.OleDbCommand
             Dim da As OleDb.OleDbDataAdapter
             Dim ds As DataSet
-            Dim strSWAT_RunSwat As String
+            Dim strSwatGDB As String
             Dim FSO As Scripting.FileSystemObject
             Dim TempFile As String
 
@@ -129,8 +129,8 @@ Public Class cmdRunSwat
                 ds = New DataSet()
                 da.Fill(ds, "tblMaster")
                 Dim sn As System.Data.DataTable = ds.Tables("tblMaster")
-                strSWAT_RunSwat = sn.Rows(0).Item("SwatGDB")
-                m_wsnSwatGDB = strSWAT_RunSwat
+                strSwatGDB = sn.Rows(0).Item("SwatGDB")
+                m_wsnSwatGDB = strSwatGDB
                 ' This always points at the Default scenario.
                 m_wsnTextInOut = m_wsnProject & "\Scenarios\Default\TxtInOut"
                 'Check to see if model has been setup

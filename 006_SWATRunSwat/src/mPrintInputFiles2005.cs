@@ -138,10 +138,10 @@ namespace SWAT_InputFileGen
                 strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(dr[2]);
                 I1 = strText.Length;
                 strLine += strText + mInputFileEdit_Functions.SpaceString(8 - I1) + "        ";
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[3], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[3], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText + "        ";
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[4], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[4], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
@@ -185,27 +185,27 @@ namespace SWAT_InputFileGen
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(17 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[3], "0.0"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[3], "0.0");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(10 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[4], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[4], "0.00");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[5], "0.0"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[5], "0.0");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[6], "0.0"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[6], "0.0");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[7], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[7], "0.00");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[8], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[8], "0.000");
                 I1 = strText.Length;
                 //
                 strLine += mInputFileEdit_Functions.SpaceString(11 - I1) + strText;
@@ -252,35 +252,35 @@ namespace SWAT_InputFileGen
                 // than 8.
                 strLine += " " + mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[3], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[3], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[4], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[4], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[5], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[5], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[6], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[6], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[7], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[7], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[8], "#.00E+00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[8], "#.00E+00");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[9], "#.00E+00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[9], "#.00E+00");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[10], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[10], "0.000");
                 I1 = strText.Length;
                 //
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
@@ -325,47 +325,47 @@ namespace SWAT_InputFileGen
                 // The third field is right-aligned to 55 characters after a leading space.
                 strLine += " " + mInputFileEdit_Functions.SpaceString(55 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[4], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[4], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[5], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[5], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 Microsoft.VisualBasic.FileSystem.PrintLine(1, strLine);
 
                 //
                 strLine = "    ";
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[6], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[6], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[7], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[7], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[8], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[8], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[9], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[9], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[10], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[10], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[11], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[11], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[12], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[12], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
 
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[18], "0.0"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[18], "0.0");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
                 //
@@ -384,10 +384,9 @@ namespace SWAT_InputFileGen
             for (I = 0; I <= tbUrban.Rows.Count - 1; I++)
             {
                 dr = tbUrban.Rows[I];
-                // The + operators act on the row objects and strings before ToString converts the
-                // result. A DBNull field would make this expression throw, and the catch would
-                // leave UrbanLu.txt partly written.
-                strLine = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(dr["IUNUM"] + ", " + dr["URBNAME"] + ", " + dr["URBFLNM"]);
+                // The + operators join the row objects and strings into one string. A DBNull field
+                // adds nothing, so its place between the commas is left empty.
+                strLine = dr["IUNUM"] + ", " + dr["URBNAME"] + ", " + dr["URBFLNM"];
                 Microsoft.VisualBasic.FileSystem.PrintLine(1, strLine);
             }
             Microsoft.VisualBasic.FileSystem.FileClose(1);
@@ -431,34 +430,34 @@ namespace SWAT_InputFileGen
                 Microsoft.VisualBasic.FileSystem.PrintLine(1, strLine);
                 //
                 strLine = " ";
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[5], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[5], "0.00");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[6], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[6], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[7], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[7], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[8], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[8], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[9], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[9], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[10], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[10], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[11], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[11], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[12], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[12], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[13], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[13], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[14], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[14], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
                 //
@@ -466,34 +465,34 @@ namespace SWAT_InputFileGen
 
                 //
                 strLine = " ";
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[15], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[15], "0.00");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[16], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[16], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[17], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[17], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[18], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[18], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[19], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[19], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[20], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[20], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[21], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[21], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[22], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[22], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[23], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[23], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[24], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[24], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
 
@@ -502,57 +501,57 @@ namespace SWAT_InputFileGen
 
                 //
                 strLine = " ";
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[25], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[25], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[26], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[26], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[27], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[27], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[28], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[28], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(5 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[29], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[29], "0.000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[30], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[30], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[31], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[31], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(8 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[32], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[32], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[33], "0.0000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[33], "0.0000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(7 - I1) + strText;
 
                 //
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[40], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[40], "0.000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
                 Microsoft.VisualBasic.FileSystem.PrintLine(1, strLine);
 
                 //
                 strLine = " ";
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[41], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[41], "0.000");
                 I1 = strText.Length;
                 strLine += mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
                 // Column 42 uses the format "0" and is written as a whole number. For example,
                 // 12.6 becomes "13".
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[42], "0"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[42], "0");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(4 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[43], "0.00"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[43], "0.00");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[44], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[44], "0.000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
-                strText = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(Microsoft.VisualBasic.Strings.Format(dr[45], "0.000"));
+                strText = Microsoft.VisualBasic.Strings.Format(dr[45], "0.000");
                 I1 = strText.Length;
                 strLine += "  " + mInputFileEdit_Functions.SpaceString(6 - I1) + strText;
 
@@ -573,7 +572,7 @@ namespace SWAT_InputFileGen
             for (I = 0; I <= tbCrop.Rows.Count - 1; I++)
             {
                 dr = tbCrop.Rows[I];
-                strLine = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(dr["ICNUM"] + ", " + dr["CPNM"] + ", " + dr["CROPNAME"]);
+                strLine = dr["ICNUM"] + ", " + dr["CPNM"] + ", " + dr["CROPNAME"];
                 Microsoft.VisualBasic.FileSystem.PrintLine(1, strLine);
             }
             Microsoft.VisualBasic.FileSystem.FileClose(1);
@@ -675,7 +674,7 @@ namespace SWAT_InputFileGen
         dr = tbSnow.Select("SUBBASIN = " + Microsoft.VisualBasic.CompilerServices.Conversions.ToString(intSub));
         
         string intStr = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(intSub);
-        string strTemp = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(mInputFileEdit_Functions.sStringFname(intStr));
+        string strTemp = mInputFileEdit_Functions.sStringFname(intStr);
         // A blank base name means no file should be written for this subbasin. Returning here
         // happens before file number 2 is opened, so the catch has nothing left open.
         if (Microsoft.VisualBasic.Strings.StrComp(strTemp, "", CompareMethod.Binary) == 0)
