@@ -285,7 +285,7 @@ ErrHandler:
 
         Exit Sub
 ErrHandler:
-        HandleError(True, "setenvironment LUGridShp.vb " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+        HandleError(True, "setenvironment LUGridShp.vb " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
 
     End Sub
 

@@ -125,7 +125,7 @@ Partial Module LUGridShp
         Dim sLuSwat As String
         Dim sSoil As String
         Dim sMukey As String
-        Dim htLandings As Hashtable
+        Dim htName As Hashtable
         Dim htSoil As Hashtable
         Dim bMuidFieldExists As Boolean
 
@@ -150,11 +150,11 @@ Partial Module LUGridShp
         Dim pRelTab As ITable
         'added for streamgrid
         ''''''''''''''''''''''''''''''''''''''''
-        Dim llbridaTra As IRasterLayer
+        Dim pConvLayer As IRasterLayer
         Dim pDisplayRelClass As IDisplayRelationshipClass
         Dim iFieldPosition As Integer 'used for creating hash table
         Dim hst As Hashtable
-        Dim htLakes As Hashtable
+        Dim htS5id As Hashtable
         Dim iStmuidField As Integer
         Dim iMuidField As Integer
         Dim iSeqnField As Integer
@@ -455,14 +455,14 @@ Partial Module LUGridShp
 
                 ' The conversion layer is used both as the display table for the relate and as the
                 ' table that is searched afterwards.
-                llbridaTra = pConversionLayer
+                pConvLayer = pConversionLayer
                 ' It needs a name, an object class from, a selection
                 ' set from, an object class to, a selection set to,
                 ' a name for the origin to destination
                 ' direction, a name for the dest to origin direction
                 ' and the cardinality
 
-                pRelTableClass = llbridaTra
+                pRelTableClass = pConvLayer
                 pRelTable = pRelTableClass.DisplayTable
 
                 pMemRelFact = New MemoryRelationshipClassFactoryClass
@@ -476,23 +476,19 @@ Partial Module LUGridShp
 
 
                 'Add it to the Map (IDisplayRelationshipClass)
-                pDisplayRelClass = llbridaTra
+                pDisplayRelClass = pConvLayer
                 ' A left outer join keeps every conversion-layer row, including rows with no
                 ' matching feature. The joined fields then appear in the layer's table, which is
                 ' read below as pRelTab.
                 pDisplayRelClass.DisplayRelationshipClass(pRelClass, esriJoinType.esriLeftOuterJoin)
 
-                Dim pRelTableTemp As ITable
-                pRelTableTemp = llbridaTra
-
-                pRelTab = pRelTableTemp
+                pRelTab = pConvLayer
                 '''''''''''''''''''''''Relate Query handled though
                 '''''''''''''''''''''
                 '''''''''''''''''''''''''''''''''
             Else
 
             End If
-            Dim pRelitabletest As ITable
             Dim iStmuidFieldPosRela As Integer
             Dim iMuidFieldPosRela As Integer
             Dim iSeqnFieldPosRela As Integer
@@ -518,10 +514,9 @@ Partial Module LUGridShp
                     iSeqn = CInt(pReadingRow.Value(1))
                     pPixelCount = CInt(pReadingRow.Value(2))
 
-                    pRelitabletest = pRelTab
-                    iDCount = pRelitabletest.RowCount(Nothing)
+                    iDCount = pRelTab.RowCount(Nothing)
                     Dim iFieldDCount As Integer
-                    iFieldDCount = pRelitabletest.Fields.FieldCount
+                    iFieldDCount = pRelTab.Fields.FieldCount
                     Dim iValueDField As Integer
                     Dim iMukeyDField As Integer
                     Dim pFilterD As IQueryFilter
@@ -679,10 +674,10 @@ Partial Module LUGridShp
                     hst = New Hashtable
 
                     iS5idFieldPosition = 0
-                    htLakes = New Hashtable
+                    htS5id = New Hashtable
 
                     iNameFieldPosition = 0
-                    htLandings = New Hashtable
+                    htName = New Hashtable
 
                     iSoilFieldPosition = 0
                     htSoil = New Hashtable
@@ -780,12 +775,12 @@ Partial Module LUGridShp
                         End If
                         ' '''''''''''''hash table for S5id values'''''''''''''''''''''''''''
                         If iS5idFieldPosition > 0 Then
-                            htLakes.Add(pTRows.Value(iValueField), pTRows.Value(iS5idFieldPosition))
+                            htS5id.Add(pTRows.Value(iValueField), pTRows.Value(iS5idFieldPosition))
 
                         End If
                         ''''''''''''''hashtable for name''''''''''''''''''''''''''
                         If iNameFieldPosition > 0 Then
-                            htLandings.Add(pTRows.Value(iValueField), pTRows.Value(iNameFieldPosition))
+                            htName.Add(pTRows.Value(iValueField), pTRows.Value(iNameFieldPosition))
 
                         End If
                         ''''''''''''''hashtable for soil''''''''''''''''''''''''''
@@ -838,11 +833,11 @@ Partial Module LUGridShp
                         End If
 
                         If iS5idFieldPosition > 0 Then
-                            sTablesS5id = CStr(htLakes(iSeqn))
+                            sTablesS5id = CStr(htS5id(iSeqn))
                         End If
 
                         If iNameFieldPosition > 0 Then
-                            sTableName2 = CStr(htLandings(iSeqn))
+                            sTableName2 = CStr(htName(iSeqn))
                         End If
 
                         If iSoilFieldPosition > 0 Then

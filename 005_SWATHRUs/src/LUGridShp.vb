@@ -1384,7 +1384,7 @@ Partial Module LUGridShp
 1846:   lngTotalRecords = pTableCursor.RowCount(pQFilter)
 
 1851:   Dim D As New Scripting.Dictionary
-1852:   D.CompareMode = 0
+1852:   D.CompareMode = Scripting.CompareMethod.BinaryCompare
 
 1854:   Rows = pTableSortRiv.Rows
 
@@ -1608,7 +1608,7 @@ Partial Module LUGridShp
 ErrorHandler:
         ' Reached from any step after On Error. The report carries the method and file name so the
         ' message points back here.
-        HandleError(True, "SetupResData LUGridShp.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, 0, 0, 0, 0)
+        HandleError(True, "SetupResData LUGridShp.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, 0, 0, 0, 0)
 
     End Sub
 

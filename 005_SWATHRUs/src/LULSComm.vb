@@ -63,7 +63,6 @@ Imports ESRI.ArcGIS.ADF.CATIDs
             Dim pTable As ESRI.ArcGIS.Geodatabase.ITable
             Dim strGridValidate As String
             Dim strRasValidate As String
-            Dim strCodeToSWAT As String
             Dim strWatershedValidate As String
 
             'Get the path for the SWATHRUs extention
@@ -100,8 +99,7 @@ Imports ESRI.ArcGIS.ADF.CATIDs
             ' stored.
             m_wsnRasGDB = m_wsnProject & "\" & strRasValidate
 
-            strCodeToSWAT = pRow.Value(pRow.Fields.FindField("SwatGDB"))
-            m_wsnSwatGDB = strCodeToSWAT
+            m_wsnSwatGDB = pRow.Value(pRow.Fields.FindField("SwatGDB"))
 
             ' Fixed subfolders of the project folder. For a project folder P these become
             ' P\Watershed\Grid, P\Watershed\text and P\Scenarios\Default\TxtInOut.

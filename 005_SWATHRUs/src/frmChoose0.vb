@@ -59,7 +59,7 @@ Public Class frmChoose0
         Dim pWorkspaceFactory2 As IWorkspaceFactory
         Dim pTable2 As ITable
         Dim pArray As IArray
-        Dim pFWorkspace As IRasterWorkspace
+        Dim pRasWorkspace As IRasterWorkspace
         Dim pMxDoc As IMxDocument
         Dim pWorkspaceFactory3 As IWorkspaceFactory
         Dim pFeatureWorkspace As IFeatureWorkspace
@@ -680,9 +680,9 @@ Public Class frmChoose0
 415:
 416:
 417:    pWorkspaceFactory2 = New RasterWorkspaceFactory
-418:    pFWorkspace = pWorkspaceFactory2.OpenFromFile(sTablesLocation, 0)
+418:    pRasWorkspace = pWorkspaceFactory2.OpenFromFile(sTablesLocation, 0)
 419:
-420:    pRasterDataset = pFWorkspace.OpenRasterDataset(sLandName)
+420:    pRasterDataset = pRasWorkspace.OpenRasterDataset(sLandName)
         ' Runs on the saved grid before its band's attribute table is read below; keep that order.
         mSwatUtil.BuildRasterTable(sTablesLocation & sLandName)
 421:

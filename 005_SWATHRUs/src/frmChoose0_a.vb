@@ -273,7 +273,7 @@ Public Class frmChoose0_a
         Exit Sub
 
 ErrorHandler:
-        HandleError(True, "cmdOpen3LUSoilsfunctions.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, 0, 0, 0, 0)
+        HandleError(True, "cmdOpen3LUSoilsfunctions.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, 0, 0, 0, 0)
     End Sub
 
     Private Sub ListBox1_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedValueChanged
@@ -286,7 +286,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        HandleError(True, "ListBox1_Change LUSoilsfunctions.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, 0, 0, 0, 0)
+        HandleError(True, "ListBox1_Change LUSoilsfunctions.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, 0, 0, 0, 0)
     End Sub
 
     Private Sub ListBox2_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox2.SelectedValueChanged
@@ -297,7 +297,7 @@ ErrorHandler:
         Exit Sub
 
 ErrorHandler:
-        HandleError(True, "ListBox2_Change LUSoilsfunctions.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, 0, 0, 0, 0)
+        HandleError(True, "ListBox2_Change LUSoilsfunctions.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, 0, 0, 0, 0)
     End Sub
 
     Private Sub optGrid0_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles optGrid0.Click

@@ -580,7 +580,7 @@ Public Class frmChoose2
 Err_Renamed:
         HandleError(True, "frmChoose2LUSoilsfunctions.vb " & GetErrorLineNumberString(Erl()), Err.Number, _
                     Err.Source, Err.Description, _
-                    4, m_ParentHWND, 0, 0, 0)
+                    LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
 
     End Sub
     ''' <summary>

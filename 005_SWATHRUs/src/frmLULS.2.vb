@@ -123,7 +123,7 @@ GoodExit1:
         newfrmChoose1.Show()
         Exit Sub
 ErrHandler:
-        HandleError(True, "cmdOpen1 LUSoilsfunctions.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND, 0, 0, 0)
+        HandleError(True, "cmdOpen1 LUSoilsfunctions.vb " & GetErrorLineNumberString(Erl()), Err.Number, Err.Source, Err.Description, LOG_LEVELS.FATAL, m_ParentHWND, 0, 0, 0)
 
     End Sub
 

@@ -59,7 +59,7 @@ Partial Friend Class frmLULS
         Dim sGridCode As String
         Dim sLunameCurrent As String
         Dim textField As String
-        Dim bReclassFlag As Integer
+        Dim iSameSoilCount As Integer
         Dim bContinue As Boolean
         Dim pSoilMUID As String
         Dim pSoilMUIDCurrent As String
@@ -665,7 +665,7 @@ Partial Friend Class frmLULS
                 For l = 1 To j
                     ' Counts the rows that share this row's soil key, the row itself included, so
                     ' a count above 1 means at least two grid values carry the same soil.
-                    bReclassFlag = 0
+                    iSameSoilCount = 0
                     ' The key is column 2 alone for SSURGO, user soils and single-code STATSGO,
                     ' and column 2 joined to column 3 for the combined STATSGO choices; for
                     ' example Stmuid 12345 and Seqn 3 give "123453".
@@ -673,20 +673,20 @@ Partial Friend Class frmLULS
                         SoilID = frmLuSoils.FlexGridSoils.get_TextMatrix(l, 2)
                         For sl = 1 To j
                             If SoilID = frmLuSoils.FlexGridSoils.get_TextMatrix(sl, 2) Then
-                                bReclassFlag = bReclassFlag + 1
+                                iSameSoilCount = iSameSoilCount + 1
                             End If
                         Next sl
                     ElseIf optStatsgo.Checked = True And (cboSTATSGO.Text = "Stmuid+Seq" Or cboSTATSGO.Text = "Stmuid+Name") Then
                         SoilID = frmLuSoils.FlexGridSoils.get_TextMatrix(l, 2) + frmLuSoils.FlexGridSoils.get_TextMatrix(l, 3)
                         For sl = 1 To j
                             If SoilID = frmLuSoils.FlexGridSoils.get_TextMatrix(sl, 2) + frmLuSoils.FlexGridSoils.get_TextMatrix(sl, 3) Then
-                                bReclassFlag = bReclassFlag + 1
+                                iSameSoilCount = iSameSoilCount + 1
                             End If
                         Next sl
                     End If
                     ' One shared soil is enough to start the reclassification, so the scan stops
                     ' at the first one.
-                    If bReclassFlag > 1 Then
+                    If iSameSoilCount > 1 Then
                         bContinue = True
                         Exit For
                     Else

@@ -34,7 +34,7 @@ Partial Friend Class frmLULS
         Dim sFileType As String
         Dim sFileCode As String
         Dim lPos As Long
-        Dim pFlexTable As IFeatureWorkspace
+        Dim pFWS As IFeatureWorkspace
         Dim sDefaultName As String
         Dim bExist As Boolean
         Dim sTemp As String
@@ -60,8 +60,8 @@ Partial Friend Class frmLULS
         m_wsnProject = FileDir(m_wsnOutGDB)
         sDefaultName = m_wsnOutGDB
         sFileType = FileName(sDefaultName, bExist)
-        pFlexTable = openAccessWorkspace(m_wsnOutGDB)
-        pProTable = pFlexTable.OpenTable("MasterProgress")
+        pFWS = openAccessWorkspace(m_wsnOutGDB)
+        pProTable = pFWS.OpenTable("MasterProgress")
 
         ' Only the first MasterProgress row is read, so the table must hold at least one row.
         pCursor = pProTable.Search(Nothing, False)
@@ -85,7 +85,7 @@ Partial Friend Class frmLULS
         pCursor = Nothing
         pRow = Nothing
         pProTable = Nothing
-        pFlexTable = Nothing
+        pFWS = Nothing
 
         'Load Min, Max, Mean and STDEV values
         pRasterDataset = ws_opendataset(m_wsnGrid, "Slope")

@@ -654,7 +654,7 @@ Public Function feat_CreateFeatureClass( _
     fieldEdit.Type = esriFieldType.esriFieldTypeOID
     fieldEdit.AliasName = "Object ID"
     fieldEdit.IsNullable = False
-    fieldsEdit.Field(0) = CType(pField, IField)
+    fieldsEdit.Field(0) = pField
 
     '//Create a geometry field. Note that the object creating the feature
     '//class must add the SHAPE_AREA and SHAPE_LENGTH fields after the
@@ -682,7 +682,7 @@ Public Function feat_CreateFeatureClass( _
     fieldEdit.Editable = True
     fieldEdit.AliasName = "Shape"
     fieldEdit.GeometryDef = geomDef
-    fieldsEdit.Field(1) = CType(pField, IField)
+    fieldsEdit.Field(1) = pField
 
     '//create the feature class
     Dim featureClassUID As UID
@@ -1014,11 +1014,8 @@ End Sub
 Public Function openAccessWorkspace(ByVal connString As String) As IWorkspace
     On Error GoTo errorHandler
     
-    Dim pWorkspace As IWorkspace = Nothing
     Dim pWorkspaceFactory As IWorkspaceFactory = New AccessWorkspaceFactoryClass
-    pWorkspace = pWorkspaceFactory.OpenFromFile(connString, 0)
-    
-    openAccessWorkspace = pWorkspace
+    openAccessWorkspace = pWorkspaceFactory.OpenFromFile(connString, 0)
     Exit Function
 
 errorHandler:
