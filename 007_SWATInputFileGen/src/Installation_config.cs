@@ -65,7 +65,7 @@ namespace SWAT_InputFileGen
 				
 				string strPath = objAssembly.Location;
 				// The trailing backslash lets the DLL name be appended directly.
-				string sRuburm = System.IO.Path.GetDirectoryName(strPath) + "\\";
+				string sDllFolder = System.IO.Path.GetDirectoryName(strPath) + "\\";
 				
 				if (oFSO.FileExists(@"C:\Program Files (x86)\Common Files\ArcGIS\bin\ESRIRegAsm.exe"))
 				{
@@ -84,7 +84,7 @@ namespace SWAT_InputFileGen
 					return;
 				}
 				
-				string sDllFile = sRuburm + "SWAT_InputFileGen.dll";
+				string sDllFile = sDllFolder + "SWAT_InputFileGen.dll";
 				
 				// /p:Desktop targets the desktop product and /s runs silently; the DLL path is put
 				// in front in quotes.
@@ -122,7 +122,7 @@ namespace SWAT_InputFileGen
 				objAssembly = Assembly.GetExecutingAssembly();
 				
 				string strPath = objAssembly.Location;
-				string sRuburm = System.IO.Path.GetDirectoryName(strPath) + "\\";
+				string sDllFolder = System.IO.Path.GetDirectoryName(strPath) + "\\";
 				
 				if (oFSO.FileExists(@"C:\Program Files (x86)\Common Files\ArcGIS\bin\ESRIRegAsm.exe"))
 				{
@@ -138,7 +138,7 @@ namespace SWAT_InputFileGen
 					return;
 				}
 				
-				string sDllFile = sRuburm + "SWAT_InputFileGen.dll";
+				string sDllFile = sDllFolder + "SWAT_InputFileGen.dll";
 				
 				sArguments = " /p:Desktop /u /s";
 				

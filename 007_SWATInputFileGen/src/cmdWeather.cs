@@ -138,7 +138,7 @@ namespace SWAT_InputFileGen
                 // RasterGDB holds only a file name and is joined to the project folder. SwatGDB,
                 // by contrast, is stored as given with no folder added.
                 Module1.m_wsnRasGDB = Module1.m_wsnProject + @"\" + sfilename;
-                Module1.m_wsnSwatGDB = (string)Conversions.ToString(pWsnRow.get_Value(pWsnRow.Fields.FindField("SwatGDB")));
+                Module1.m_wsnSwatGDB = Conversions.ToString(pWsnRow.get_Value(pWsnRow.Fields.FindField("SwatGDB")));
 
                 Module1.m_wsnSoilsGDB = Module1.strSWATAppPath + @"Databases\SWAT_US_Soils.mdb";
                 Module1.m_wsnSSURGOGDB = Module1.strSWATAppPath + @"Databases\SWAT_US_SSURGO_Soils.mdb";

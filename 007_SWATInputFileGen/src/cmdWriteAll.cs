@@ -107,7 +107,7 @@ namespace SWAT_InputFileGen
                 {
                     // The Jet 4.0 provider reads .mdb files and exists only as a 32-bit provider,
                     // so the host process must be 32-bit.
-                    Module1.cnSwatInput = new OleDbConnection(((string)("Provider=" + "Microsoft.Jet.OLEDB.4.0" + ";" + "Data Source=")) + Module1.m_wsnOutGDB);
+                    Module1.cnSwatInput = new OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + Module1.m_wsnOutGDB);
                     Module1.cnSwatInput.Open();
                 }
 
@@ -148,7 +148,7 @@ namespace SWAT_InputFileGen
                 // will be disabled. A bad SwatGDB path therefore throws from Enabled.
                 if (Module1.cnSwatParam == null)
                 {
-                    Module1.cnSwatParam = new OleDbConnection(((string)("Provider=" + "Microsoft.Jet.OLEDB.4.0" + ";" + "Data Source=")) + Module1.m_wsnSwatGDB);
+                    Module1.cnSwatParam = new OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + Module1.m_wsnSwatGDB);
                     Module1.cnSwatParam.Open();
                 }
                 if (Module1.cnSwatParam.State == System.Data.ConnectionState.Closed)

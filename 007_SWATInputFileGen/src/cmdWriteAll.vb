@@ -301,7 +301,7 @@ Public Class cmdWriteAll
 
 
         'update masterprogress
-        prow.Value(pITable.FindField("DoneModelSetup")) = CInt(1)
+        prow.Value(pITable.FindField("DoneModelSetup")) = 1
         prow.Store()
 
         prow = Nothing

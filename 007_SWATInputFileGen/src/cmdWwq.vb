@@ -109,7 +109,7 @@ Public Class cmdWwq
         Dim prow As IRow
         prow = pcursor.NextRow
         'update masterprogress
-        prow.Value(pITable.FindField("DoneModelSetup")) = CInt(1)
+        prow.Value(pITable.FindField("DoneModelSetup")) = 1
         prow.Store()
         prow = Nothing
         pcursor = Nothing

@@ -43,11 +43,11 @@ namespace SWAT_InputFileGen
 			//
 			// Now you open the table using the IFeatureWorkspace interface
 			//
-            ESRI.ArcGIS.Geodatabase.IFeatureWorkspace FeatureWpace;
+            ESRI.ArcGIS.Geodatabase.IFeatureWorkspace pFeatureWorkspace;
             // The Access workspace must contain a table named ovnrng, or OpenTable throws and the
             // form fails to load.
-            FeatureWpace = (ESRI.ArcGIS.Geodatabase.IFeatureWorkspace)mSwatUtil_InputFileGen.openAccessWorkspace(Module1.m_wsnSwatGDB);
-            pOvnRng = FeatureWpace.OpenTable("ovnrng");
+            pFeatureWorkspace = (ESRI.ArcGIS.Geodatabase.IFeatureWorkspace)mSwatUtil_InputFileGen.openAccessWorkspace(Module1.m_wsnSwatGDB);
+            pOvnRng = pFeatureWorkspace.OpenTable("ovnrng");
 
 			//
 			// Put column headers in grid

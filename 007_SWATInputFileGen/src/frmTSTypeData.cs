@@ -241,19 +241,19 @@ namespace SWAT_InputFileGen
         {
             try
             {
-                String flag;
+                String sCaption;
                 // The caption is the only input that selects the variable names. Callers must set
                 // Text to one of the five exact strings compared below, with case-sensitive
                 // matching (CompareString with textCompare false). Any other caption leaves
                 // sVariable and sVariable1 at whatever they already held.
-                flag = this.Text;
-            if (Operators.CompareString(flag, "Precipitation Data", false) == 0)
+                sCaption = this.Text;
+            if (Operators.CompareString(sCaption, "Precipitation Data", false) == 0)
                 {
                     sVariable = "Amount of Precipitation";
                 }
                 else
                 {
-                    if (Operators.CompareString(flag, "Temperature Data", false) == 0)
+                    if (Operators.CompareString(sCaption, "Temperature Data", false) == 0)
                     {
                         sVariable = "Daily Maximum Temperature";
                         // Temperature is the only kind with two variables, a maximum and a
@@ -262,19 +262,19 @@ namespace SWAT_InputFileGen
                     }
                     else
                     {
-                        if (Operators.CompareString(flag, "Wind Speed Data", false) == 0)
+                        if (Operators.CompareString(sCaption, "Wind Speed Data", false) == 0)
                         {
                             sVariable = "Daily Average Wind Speed";
                         }
                         else
                         {
-                            if (Operators.CompareString(flag, "Solar Radiation Data", false) == 0)
+                            if (Operators.CompareString(sCaption, "Solar Radiation Data", false) == 0)
                             {
                                 sVariable = "Daily Solar Radiation";
                             }
                             else
                             {
-                                if (Operators.CompareString(flag, "Relative Humidity Data", false) == 0)
+                                if (Operators.CompareString(sCaption, "Relative Humidity Data", false) == 0)
                                 {
                                     sVariable = "Daily Relative Humidity";
                                 }

@@ -187,8 +187,8 @@ namespace SWAT_InputFileGen
                     // Brackets are stripped only for the Columns.Contains checks, because
                     // DataTable column names come back without the quoting brackets a CRNAME may
                     // carry.
-                    strVarName = System.Convert.ToString(Strings.Replace(strVarName, "[", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary));
-                    strVarName = System.Convert.ToString(Strings.Replace(strVarName, "]", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary));
+                    strVarName = Strings.Replace(strVarName, "[", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);
+                    strVarName = Strings.Replace(strVarName, "]", "", 1, -1, Microsoft.VisualBasic.CompareMethod.Binary);
                     if (Microsoft.VisualBasic.CompilerServices.Operators.ConditionalCompareObjectEqual(rstRange.Rows[i]["REPEAT_VAR"], 1, false))
                     {
                         if (!rstVal.Columns.Contains(strVarName))
@@ -237,16 +237,15 @@ namespace SWAT_InputFileGen
 
                         // Takes the range row recorded for this column key, so a repeated
                         // variable (key "X3") uses the row of its base CRNAME "X".
-                        System.Data.DataRow[] foundRows = new System.Data.DataRow[] { (System.Data.DataRow)htRow[strVar] };
-                        double Default = Convert.ToDouble(foundRows[0]["Default"]);
+                        double Default = Convert.ToDouble(((System.Data.DataRow)htRow[strVar])["Default"]);
 
                         if (string.Compare(strType, "INTEGER", false) == 0)
                         {
                             // Integer columns get the default truncated toward negative infinity
                             // by Int, then rounded to an int: a default of 2.7 is stored as 2,
                             // -2.5 as -3.
-                            int dblVal = Convert.ToInt32(Math.Round(Conversion.Int(Default)));
-                            strSQL = "UPDATE " + strValTable + " SET " + strVar + " = " + Convert.ToString(dblVal) + ";";
+                            int iDefault = Convert.ToInt32(Math.Round(Conversion.Int(Default)));
+                            strSQL = "UPDATE " + strValTable + " SET " + strVar + " = " + Convert.ToString(iDefault) + ";";
                             cmd = new OleDb.OleDbCommand(strSQL, Module1.cnSwatInput);
                             cmd.CommandTimeout = 30;
                             cmd.ExecuteNonQuery();
@@ -304,7 +303,7 @@ namespace SWAT_InputFileGen
         private void cmdUpdate_Click(object sender, System.EventArgs e)
         {
             OleDb.OleDbCommand cmd;
-            string strValTable = null;
+            string strRangeTable = null;
             // Errors are shown to the user rather than propagated.
             try
             {
@@ -317,67 +316,67 @@ namespace SWAT_InputFileGen
                     string switchVar = strTable;
                     if (string.Compare(switchVar, "sol", false) == 0)
                     {
-                        strValTable = "solrng";
+                        strRangeTable = "solrng";
                     }
                     else if (string.Compare(switchVar, "wgn", false) == 0)
                     {
-                        strValTable = "wgnrng";
+                        strRangeTable = "wgnrng";
                     }
                     else if (string.Compare(switchVar, "sub", false) == 0)
                     {
-                        strValTable = "subrng";
+                        strRangeTable = "subrng";
                     }
                     else if (string.Compare(switchVar, "hru", false) == 0)
                     {
-                        strValTable = "hrurng";
+                        strRangeTable = "hrurng";
                     }
                     else if (string.Compare(switchVar, "rte", false) == 0)
                     {
-                        strValTable = "rterng";
+                        strRangeTable = "rterng";
                     }
                     else if (string.Compare(switchVar, "gw", false) == 0)
                     {
-                        strValTable = "gwrng";
+                        strRangeTable = "gwrng";
                     }
                     else if (string.Compare(switchVar, "wus", false) == 0)
                     {
-                        strValTable = "wusrng";
+                        strRangeTable = "wusrng";
                     }
                     else if (string.Compare(switchVar, "mgt", false) == 0)
                     {
-                        strValTable = "mgt1rng";
+                        strRangeTable = "mgt1rng";
                     }
                     else if (string.Compare(switchVar, "chm", false) == 0)
                     {
-                        strValTable = "chmrng";
+                        strRangeTable = "chmrng";
                     }
                     else if (string.Compare(switchVar, "pnd", false) == 0)
                     {
-                        strValTable = "pndrng";
+                        strRangeTable = "pndrng";
                     }
                     else if (string.Compare(switchVar, "swq", false) == 0)
                     {
-                        strValTable = "swqrng";
+                        strRangeTable = "swqrng";
                     }
                     else if (string.Compare(switchVar, "bsn", false) == 0)
                     {
-                        strValTable = "bsnrng";
+                        strRangeTable = "bsnrng";
                     }
                     else if (string.Compare(switchVar, "wwq", false) == 0)
                     {
-                        strValTable = "wwqrng";
+                        strRangeTable = "wwqrng";
                     }
                     else if (string.Compare(switchVar, "res", false) == 0)
                     {
-                        strValTable = "resrng";
+                        strRangeTable = "resrng";
                     }
                     else if (string.Compare(switchVar, "sep", false) == 0)
                     {
-                        strValTable = "seprng";
+                        strRangeTable = "seprng";
                     }
                     else if (string.Compare(switchVar, "ops", false) == 0)
                     {
-                        strValTable = "opsrng";
+                        strRangeTable = "opsrng";
                     }
 
                     // mgt is split over mgt1 and mgt2, each checked against its own range table;
@@ -391,9 +390,8 @@ namespace SWAT_InputFileGen
                     }
                     else
                     {
-                        // strValTable here holds the range table name for this item, from the
-                        // switch above.
-                        CheckTable(strTable, ref strValTable);
+                        // The range table name for this item comes from the switch above.
+                        CheckTable(strTable, ref strRangeTable);
                     }
                 }
                 if (Module1.cnSwatParam.State == System.Data.ConnectionState.Closed)
@@ -405,8 +403,8 @@ namespace SWAT_InputFileGen
                 // which is always replaced.
                 if (!(mSwatFunctions.AccessTableExists2(ref Module1.cnSwatParam, ref strTableName)))
                 {
-                    strValTable = "lidrng";
-                    string strSQL = "SELECT * INTO " + strValTable + " IN '" + Module1.m_wsnSwatGDB + "' FROM " + strValTable + ";";
+                    strRangeTable = "lidrng";
+                    string strSQL = "SELECT * INTO " + strRangeTable + " IN '" + Module1.m_wsnSwatGDB + "' FROM " + strRangeTable + ";";
                     cmd = new OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
                     cmd.CommandTimeout = 30;
                     cmd.ExecuteNonQuery();
@@ -418,8 +416,8 @@ namespace SWAT_InputFileGen
                 strTableName = "ElevationBandrng";
                 if (!(mSwatFunctions.AccessTableExists2(ref Module1.cnSwatParam, ref strTableName)))
                 {
-                    strValTable = "ElevationBandrng";
-                    string strSQL = "SELECT * INTO " + strValTable + " IN '" + Module1.m_wsnSwatGDB + "' FROM " + strValTable + ";";
+                    strRangeTable = "ElevationBandrng";
+                    string strSQL = "SELECT * INTO " + strRangeTable + " IN '" + Module1.m_wsnSwatGDB + "' FROM " + strRangeTable + ";";
                     cmd = new OleDb.OleDbCommand(strSQL, cnSWAT2012Default);
                     cmd.CommandTimeout = 30;
                     cmd.ExecuteNonQuery();

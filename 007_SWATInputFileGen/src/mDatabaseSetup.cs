@@ -63,8 +63,7 @@ namespace SWAT_InputFileGen
 				
 				WSFeatClass = pFeatureWorkspace.OpenFeatureClass("Watershed");
 				pwscursor = (ICursor) WSFeatClass.Search(null, false);
-				IRow pWSFeature = new RowClass();
-				pWSFeature = pwscursor.NextRow();
+				IRow pWSFeature = pwscursor.NextRow();
 				intSubbasinIndex = WSFeatClass.FindField("Subbasin");
 				
 				string strWhere = "Type = 'RNG' OR Type = 'TMPG' OR Type = 'RLHG' OR Type = 'WNDG' OR Type = 'SLRG'";
@@ -190,8 +189,7 @@ namespace SWAT_InputFileGen
 				IWorkspaceFactory pWorkspaceFactory = new ShapefileWorkspaceFactoryClass();
 				IWorkspace pWorkspace = pWorkspaceFactory.OpenFromFile(sPth, 0);
 				IFeatureWorkspace pFeatureWorkspace = (IFeatureWorkspace) pWorkspace;
-				ITable pTable = pFeatureWorkspace.OpenTable(Module1.sFileName);
-				functionReturnValue = pTable;
+				functionReturnValue = pFeatureWorkspace.OpenTable(Module1.sFileName);
 			}
 			catch (Exception ex)
 			{

@@ -40,13 +40,13 @@ namespace SWAT_InputFileGen
 		/// </summary>
 		public static ISpatialReference GiveSpatRef()
 		{
-			IMap pMap = (IMap)((IMxDocument)Module1.m_pApp.Document).FocusMap;
-			for (int i = 0; i < Conversions.ToInteger(pMap.LayerCount); i++)
+			IMap pMap = ((IMxDocument)Module1.m_pApp.Document).FocusMap;
+			for (int i = 0; i < pMap.LayerCount; i++)
 			{
 				IFeatureLayer pFeatureLayer = pMap.Layer(i) as IFeatureLayer;
 				if (pFeatureLayer != null && pFeatureLayer.Name == "Watershed" && pFeatureLayer.FeatureClass != null)
 				{
-					ISpatialReference pSpatRef = ((IGeoDataset)pFeatureLayer.FeatureClass).SpatialReference as ISpatialReference;
+					ISpatialReference pSpatRef = ((IGeoDataset)pFeatureLayer.FeatureClass).SpatialReference;
 					if (pSpatRef is IUnknownCoordinateSystem)
 					{
 						return null;
