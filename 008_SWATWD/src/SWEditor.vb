@@ -221,7 +221,7 @@ Partial Public Class SWEditor
                 ' The point is projected onto a copy, so Xpr/Ypr keep map coordinates while
                 ' Long_/lat get values in the DEM's geographic system. m_pGCS must already be set
                 ' by init.
-                pPnt1.Project(CType(m_pGCS, ISpatialReference))
+                pPnt1.Project(m_pGCS)
                 obj.Value(obj.Fields.FindField("Long_")) = pPnt1.X
                 obj.Value(obj.Fields.FindField("lat")) = pPnt1.Y
 
@@ -270,7 +270,7 @@ Partial Public Class SWEditor
                     pQueryFilter.WhereClause = "GRID_CODE=" & Str(pTargetGeo.Value(lngGridCodeFld))
                     ' From here on m_pEditLayer is the MonitoringPoint layer, and the rendering at
                     ' the end of this method and OnStopEditing both act on it.
-                    m_pEditLayer = CType(frmMainForm.MonitoringPoint, IFeatureLayer)
+                    m_pEditLayer = frmMainForm.MonitoringPoint
                     pFeatureLayer = CType(frmMainForm.Outlet, IFeatureLayer)
                     pFcur = pFeatureLayer.Search(pQueryFilter, False)
                     pFeatLayerFeat = pFcur.NextFeature
@@ -351,7 +351,7 @@ Partial Public Class SWEditor
 
                     ' This repeats the outlet search with the same filter, taking the first match
                     ' again to read its HydroID.
-                    pTargetGeo2 = CType(pFeatureLayer.Search(pQueryFilter, False).NextFeature, IFeature)
+                    pTargetGeo2 = pFeatureLayer.Search(pQueryFilter, False).NextFeature
                     lngTargetHydroIDFld = pTargetGeo2.Fields.FindField("HydroID")
 
                     pFeatSubDAT = obj

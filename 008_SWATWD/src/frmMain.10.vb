@@ -553,8 +553,8 @@ Partial Friend Class frmMain
         ' Only the first MasterProgress row is updated. If the table is empty, pRow is Nothing
         ' and the assignment raises an error.
         pRow = pCursor.NextRow()
-        pRow.Value(pTable.FindField("WshdGrid")) = m_dsn(8)
-        pRow.Value(pTable.FindField("ClipDemGrid")) = m_dsn(7)
+        pRow.Value(pTable.FindField("WshdGrid")) = m_dsn(SWWorkspace.mxeSWDSN.mxeSWDSN_RWSD)
+        pRow.Value(pTable.FindField("ClipDemGrid")) = m_dsn(SWWorkspace.mxeSWDSN.mxeSWDSN_RCLIPDEM)
 
         pRow.Store()
 

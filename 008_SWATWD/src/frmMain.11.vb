@@ -248,8 +248,8 @@ Partial Friend Class frmMain
 120:            m_pTable = m_pWksFact.OpenTable("MasterProgress")
 121:            pCursor = m_pTable.Search(Nothing, False)
 122:            pRow = pCursor.NextRow
-123:            pRow.Value(m_pTable.FindField("WshdGrid")) = m_dsn(8)
-124:            pRow.Value(m_pTable.FindField("ClipDemGrid")) = m_dsn(7)
+123:            pRow.Value(m_pTable.FindField("WshdGrid")) = m_dsn(SWWorkspace.mxeSWDSN.mxeSWDSN_RWSD)
+124:            pRow.Value(m_pTable.FindField("ClipDemGrid")) = m_dsn(SWWorkspace.mxeSWDSN.mxeSWDSN_RCLIPDEM)
 125:            pRow.Store()
 126:
 127:

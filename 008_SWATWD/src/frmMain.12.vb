@@ -85,7 +85,7 @@ Partial Friend Class frmMain
         m_pCEditor.App = mSWGlobal.m_pApp
         m_pCEditor.EditLayer = pMPFL
         ' EditType 1 marks an add session. cmdResvRemove_Click uses 2 for removal.
-        m_pCEditor.EditType = 1
+        m_pCEditor.EditType = SWEditor.mxEDITTYPE.eADD_mxEDITTYPE
 
         cmdResvRemove.Enabled = True
 
@@ -132,7 +132,7 @@ ErrHandler:
 
         m_pCEditor.App = mSWGlobal.m_pApp
         m_pCEditor.EditLayer = pMPFL
-        m_pCEditor.EditType = 1
+        m_pCEditor.EditType = SWEditor.mxEDITTYPE.eADD_mxEDITTYPE
 
         pMPFL = Nothing
 
@@ -157,7 +157,7 @@ ErrHandler:
 
         m_pCEditor.App = mSWGlobal.m_pApp
         m_pCEditor.EditLayer = pMPFL
-        m_pCEditor.EditType = 1
+        m_pCEditor.EditType = SWEditor.mxEDITTYPE.eADD_mxEDITTYPE
 
         tmpUID = Nothing
         pMPFL = Nothing
@@ -206,7 +206,7 @@ ErrHandler:
 
         m_pCEditor.EditLayer = m_pMPFL
         m_pCEditor.App = mSWGlobal.m_pApp
-        m_pCEditor.EditType = 2
+        m_pCEditor.EditType = SWEditor.mxEDITTYPE.eDELETE_mxEDITTYPE
         pSFMPL = Nothing
         tmpUID = Nothing
         bolResDeleted = True

@@ -309,12 +309,12 @@ Partial Friend Class frmMain
 
             ' gxe_btnIDClicked is the last step the user reached. Steps below 5 need only the DEM
             ' parameters.
-            If gxe_btnIDClicked < 5 Then
+            If gxe_btnIDClicked < mxeBTN.mxeBTN_flowdirAcc Then
                 If Not GetDEMParams(m_sdemrl) Then
                     Exit Sub
                 End If
 
-            ElseIf gxe_btnIDClicked >= 5 Then
+            ElseIf gxe_btnIDClicked >= mxeBTN.mxeBTN_flowdirAcc Then
                 gxerl = 5
 
 
@@ -391,7 +391,7 @@ Partial Friend Class frmMain
             gxerl = 6
             ' Steps 6 to 10 restore layers for either user-defined watersheds or a computed stream
             ' network. A non-empty saved user watershed path selects the first.
-            If gxe_btnIDClicked >= 6 And gxe_btnIDClicked <= 10 Then
+            If gxe_btnIDClicked >= mxeBTN.mxeBTN_strDef And gxe_btnIDClicked <= mxeBTN.mxeBTN_redefine Then
                 If gxdic.Exists(mxePST.ePST_txtUserWshds) = True And gxdic.Item(mxePST.ePST_txtUserWshds) <> "" Then
                     optStreamDef(1).Checked = True
                     txtUserWs.Text = gxdic.Item(mxePST.ePST_txtUserWshds)
@@ -471,7 +471,7 @@ Partial Friend Class frmMain
                     m_pUDWSDFL = m_pWS.GetLayerByName(SWWorkspace.mxeSWDir.mxeSWDirFGDB, SWWorkspace.mxeSWDSN.mxeSWDSN_SDFUDWSD)
                 End If
 
-            ElseIf gxe_btnIDClicked >= 11 And gxe_btnIDClicked < 13 Then
+            ElseIf gxe_btnIDClicked >= mxeBTN.mxeBTN_select And gxe_btnIDClicked < mxeBTN.mxeBTN_wsdDelin Then
                 If gxdic.Exists(mxePST.ePST_txtUserWshds) = True And gxdic.Item(mxePST.ePST_txtUserWshds) <> "" Then
                     optStreamDef(1).Checked = True
                     'Watershed delineation
@@ -493,7 +493,7 @@ Partial Friend Class frmMain
 
                 End If
 
-            ElseIf gxe_btnIDClicked >= 13 And gxe_btnIDClicked < 14 Then
+            ElseIf gxe_btnIDClicked >= mxeBTN.mxeBTN_wsdDelin And gxe_btnIDClicked < mxeBTN.mxeBTN_SBNParamsCalc Then
                 gxerl = 6
 
                 If gxdic.Exists(mxePST.ePST_txtUserWshds) = True And gxdic.Item(mxePST.ePST_txtUserWshds) <> "" Then
@@ -552,7 +552,7 @@ Partial Friend Class frmMain
                 If Not pRasDS Is Nothing Then
                     m_pClipDEMGDS = cvs_rds2r(pRasDS)
                 End If
-            ElseIf gxe_btnIDClicked >= 14 Then
+            ElseIf gxe_btnIDClicked >= mxeBTN.mxeBTN_SBNParamsCalc Then
 
                 If gxdic.Exists(mxePST.ePST_txtUserWshds) = True And gxdic.Item(mxePST.ePST_txtUserWshds) <> "" Then
                     optStreamDef(1).Checked = True

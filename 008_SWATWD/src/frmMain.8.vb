@@ -420,7 +420,7 @@ ErrHandler:
         m_pCEditor.init(m_pApp) = m_pEditor
         m_pCEditor.EditLayer = m_pMPFL
         m_pCEditor.App = m_pApp
-        m_pCEditor.EditType = 2
+        m_pCEditor.EditType = SWEditor.mxEDITTYPE.eDELETE_mxEDITTYPE
 
         pFeatSel = Nothing
         uid = Nothing
@@ -471,7 +471,7 @@ ErrHandler:
         m_pCEditor.init(m_pApp) = m_pEditor
         m_pCEditor.App = m_pApp
         m_pCEditor.EditLayer = pFLayer
-        m_pCEditor.EditType = 1
+        m_pCEditor.EditType = SWEditor.mxEDITTYPE.eADD_mxEDITTYPE
 
         ' With the first stream option, all point tools are re-enabled after adding. Otherwise
         ' only removal is available.

@@ -22,7 +22,6 @@ Partial Friend Class frmMain
     ''' it stay in the map point class.
     ''' </summary>
     Private Sub AddPntSrcsToAll(ByVal strStream As String, ByVal strType As String)
-        Dim pMapDox As String = mSWGlobal.m_wsnOutGDB
 
         ' The output geodatabase is opened as a personal (Access) geodatabase.
         Dim pWSF As IWorkspaceFactory = New AccessWorkspaceFactoryClass
@@ -64,13 +63,13 @@ Partial Friend Class frmMain
 
                     'we must have geometry params set to the points feature class or we 
                     'won't be able to check shapes into the geodatabase
-                    pFeat.Shape = DirectCast(pPoint, IGeometry)
+                    pFeat.Shape = pPoint
 
                     Dim pPntGeog As IPoint
                     ' The projection is done on a copy, so the stored shape keeps projected
                     ' coordinates.
                     pPntGeog = pFeat.ShapeCopy 'Project a copy of the new feature's shape to geographic coordinates
-                    pPntGeog.Project(DirectCast(m_pGCS, ISpatialReference))
+                    pPntGeog.Project(m_pGCS)
                     'MapPoint Subbasin ID
                     pFeat.Value(2) = pFeat.Value(0)
 
@@ -121,11 +120,11 @@ Partial Friend Class frmMain
 
                     'we must have geometry params set to the points feature class or we 
                     'won't be able to check shapes into the geodatabase
-                    pFeat.Shape = DirectCast(pPoint, IGeometry)
+                    pFeat.Shape = pPoint
 
                     Dim pPntGeog As IPoint
                     pPntGeog = pFeat.ShapeCopy 'Project a copy of the new feature's shape to geographic coordinates
-                    pPntGeog.Project(DirectCast(m_pGCS, ISpatialReference))
+                    pPntGeog.Project(m_pGCS)
                     'MapPoint Subbasin ID
                     pFeat.Value(2) = pFeat.Value(0)
 

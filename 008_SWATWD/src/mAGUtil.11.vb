@@ -232,14 +232,11 @@ errHand:
     Public Function ras_Statistics(ByRef pRaster As ESRI.ArcGIS.Geodatabase.IRaster) As ESRI.ArcGIS.DataSourcesRaster.IRasterStatistics
         Dim pRasterBands As IRasterBandCollection
         Dim pRasterBand As IRasterBand
-        Dim pRasterStatistics As IRasterStatistics
 
         pRasterBands = pRaster
         pRasterBand = pRasterBands.Item(0)
 
-        pRasterStatistics = pRasterBand.Statistics
-
-        ras_Statistics = pRasterStatistics
+        ras_Statistics = pRasterBand.Statistics
 
         pRasterBands = Nothing
         pRasterBand = Nothing

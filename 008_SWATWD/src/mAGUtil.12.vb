@@ -644,8 +644,7 @@ errHandler:
 
 errHandler:
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "ArcSWAT")
-        Dim iTable As ITable = Nothing
-        Return iTable
+        Return Nothing
     End Function
 
 	''' <summary>

@@ -280,7 +280,6 @@ CleanExit:
         Dim pProjCoordSys As IProjectedCoordinateSystem2
         Dim pLinearUnit As ILinearUnit
         Dim dMetersPerUnit As Double
-        Dim dConvFactor As Double
         pMxdSR = pMap.SpatialReference
         ' The map must have a projected coordinate system. For a geographic or unknown reference
         ' this assignment throws.
@@ -289,8 +288,7 @@ CleanExit:
         pLinearUnit = pProjCoordSys.CoordinateUnit
         dMetersPerUnit = pLinearUnit.MetersPerUnit
         ' For a linear unit this is meters per unit, for example 0.3048 for international feet.
-        dConvFactor = pLinearUnit.ConversionFactor
-        unit_ConversionFactor = dConvFactor
+        unit_ConversionFactor = pLinearUnit.ConversionFactor
 
     End Function
     ''Purpose: Gets the name of the vertical units for the data frame of a given layer
@@ -520,14 +518,11 @@ Err_Handler:
     End Function
     Public Function Op_ExtractbyPolygon(ByRef pInGeoDS As IGeoDataset, ByRef pMaskFeature As IFeature) As IGeoDataset
         Dim pSAExtOp As IExtractionOp
-        Dim pGDS2 As IGeoDataset
 
         pSAExtOp = New RasterExtractionOp
 
         ' True keeps the cells inside the mask polygon.
-        pGDS2 = pSAExtOp.Polygon(pInGeoDS, pMaskFeature.Shape, True)
-
-        Op_ExtractbyPolygon = pGDS2
+        Op_ExtractbyPolygon = pSAExtOp.Polygon(pInGeoDS, pMaskFeature.Shape, True)
 
         pSAExtOp = Nothing
     End Function

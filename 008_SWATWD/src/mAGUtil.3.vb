@@ -219,12 +219,10 @@ No:
         Resume Next
     End Function
     Private Function GetLastBrowseLocation() As String
-        Dim sLastLoc As String = ""
         On Error GoTo No
         Dim MyShellObject As Object = CreateObject("WScript.Shell")
         ' This is the last folder browsed in the catalog, read from the current user's registry.
-        sLastLoc = MyShellObject.RegRead("HKEY_CURRENT_USER\Software\ESRI\ArcCatalog\Settings\LastBrowseLocation")
-        Return sLastLoc
+        Return MyShellObject.RegRead("HKEY_CURRENT_USER\Software\ESRI\ArcCatalog\Settings\LastBrowseLocation")
 No:
         ' A missing key or failed read gives "Catalog".
         Return "Catalog"
@@ -328,18 +326,13 @@ eh:
     Public Function ws_CreateAccessFeatureClass(ByRef pFDS As IFeatureDataset, ByRef sFCName As String, ByRef ShapeType As esriGeometryType, ByRef hasM As Boolean, ByRef hasZ As Boolean, ByRef pDomain As IEnvelope) As IFeatureClass
         'creates a feature class in a feature dataset for a feature workspace
 
-        Dim pFC As IFeatureClass
         Dim pFlds As IFields
-        Dim pOut As IFeatureClass
         pFlds = Table_CreateBasicFields(ShapeType, hasM, hasZ, pDomain)
         Dim pUID As New UID
         pUID.Value = "esriGeoDatabase.Feature"
         ' "Shape" must match the geometry field name in pFlds. There is no handler, so a failed
         ' create raises to the caller.
-        pFC = pFDS.CreateFeatureClass(sFCName, pFlds, pUID, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-
-        pOut = pFC
-        Return pOut
+        Return pFDS.CreateFeatureClass(sFCName, pFlds, pUID, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
     End Function
     Public Function ws_OpenShapefileWorkspace(ByRef sDir As String) As IWorkspace
         'opens a workspace in a directory containing shapefiles

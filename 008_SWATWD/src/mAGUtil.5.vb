@@ -161,7 +161,6 @@ ErrHandler:
 
     Function ws_OpenFeatureClass(ByRef dir_Renamed As String, ByRef Name As String, ByRef isConnect As Boolean) As IFeatureClass
         Dim pFeatureClassContainer As IFeatureClassContainer
-        Dim pFeatureClass As IFeatureClass
         Dim pFeatureDataset As IFeatureDataset
         Dim pFeatureWorkspace As IFeatureWorkspace
         Dim pPropset As IPropertySet
@@ -179,8 +178,7 @@ ErrHandler:
                 pPropset = New PropertySet
                 pPropset.SetProperty("DATABASE", (dir_Renamed))
                 mShapeWorkspace = mShapeFileWorkspaceFactory.Open(pPropset, 0)
-                pFeatureClass = mShapeWorkspace.OpenFeatureClass(Name)
-                Return pFeatureClass
+                Return mShapeWorkspace.OpenFeatureClass(Name)
             End If
         Else
             pFeatureWorkspace = ws_openWorkspace(dir_Renamed, mxeWSType.mxeWSTypeShape)

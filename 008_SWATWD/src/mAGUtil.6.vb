@@ -699,13 +699,11 @@ EH:
 
     Public Function cvs_fds2fc(ByRef pFeatureDataset As IFeatureDataset) As IFeatureClass
         'convert and return
-        Dim pFCls As IFeatureClass
         Dim pFClsC As IFeatureClassContainer
 
         pFClsC = pFeatureDataset
         ' Only the first feature class in the dataset is returned; any others are ignored.
-        pFCls = pFClsC.Class(0)
-        cvs_fds2fc = pFCls
+        cvs_fds2fc = pFClsC.Class(0)
     End Function
 
     Public Function cvs_FeatureDatasetToFeatureLayer(ByRef pFeatureDataset As IFeatureDataset) As IFeatureLayer

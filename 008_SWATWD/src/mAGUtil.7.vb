@@ -348,8 +348,7 @@ errH:
         Dim pClassID As UID = New UID
         pClassID.Value = "esriGeoDatabase.Feature"
 
-        Dim ipFC As IFeatureClass = pFDS.CreateFeatureClass(sFCName, pFields, pClassID, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
-        CreateFeatureClassDS = ipFC
+        CreateFeatureClassDS = pFDS.CreateFeatureClass(sFCName, pFields, pClassID, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
 
     End Function
 

@@ -403,7 +403,7 @@ hell:
         Resume Next
     End Function
 
-    Public Function Dialogs_BrowseToSavmxeLyrTypeRaster() As String
+    Public Function Dialogs_BrowseToSaveRaster() As String
         On Error GoTo hell
         Dim pGxDialog As ESRI.ArcGIS.CatalogUI.IGxDialog
         Dim pGxObjectFilter As ESRI.ArcGIS.Catalog.IGxObjectFilter
@@ -418,7 +418,7 @@ hell:
             .Title = sTitle
             .ObjectFilter = pGxObjectFilter
             If .DoModalSave(0) Then
-                Dialogs_BrowseToSavmxeLyrTypeRaster = EnsureBackslash(.FinalLocation.FullName) & .Name
+                Dialogs_BrowseToSaveRaster = EnsureBackslash(.FinalLocation.FullName) & .Name
                 GoTo custExit
             End If
         End With

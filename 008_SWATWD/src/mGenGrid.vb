@@ -497,7 +497,6 @@ ErrHandler:
         Dim pDSName As IDatasetName
         Dim pFCName As IFeatureClassName
         Dim pFC As IFeatureClass
-        Dim pNewFC As IFeatureClass
 
         Dim pMxDoc As IMxDocument
         'Get application and map objects
@@ -532,8 +531,7 @@ ErrHandler:
         pDSName.Name = OutName
         pDSName.WorkspaceName = pWorkspaceName
         pGeoProc = New BasicGeoprocessor
-        pNewFC = pGeoProc.Clip(pTable, useSelectedInput, pTableClip, useSelectedClip, tol, pFCName)
-        ClipFeatureclass = pNewFC
+        ClipFeatureclass = pGeoProc.Clip(pTable, useSelectedInput, pTableClip, useSelectedClip, tol, pFCName)
 
     End Function
 

@@ -432,7 +432,7 @@ Partial Module mSWFlow
         Loop
         ' The whole block is written back to Streams at origin (0, 0).
         pixelBlock2.SafeArray(0) = pblockVals
-        rawPix2.Write(pnt, CType(pixelBlock2, ESRI.ArcGIS.Geodatabase.IPixelBlock))
+        rawPix2.Write(pnt, pixelBlock2)
 
         rastBand = Nothing
         rastBandCol = Nothing

@@ -352,7 +352,7 @@ Err:
         Dim pntBuffer As IPnt
 
         Dim RowBufferCursor As IPixelBlockCursor
-        Dim rasterpintln As IPixelBlockCursor
+        Dim pStreamBlockCursor As IPixelBlockCursor
         Dim pixelBlock2 As IPixelBlock
         Dim OutPixels As Object
         Dim pixelValue As Object
@@ -381,13 +381,13 @@ Err:
         RowBufferCursor = New PixelBlockCursor
         RowBufferCursor.InitByRawPixels(rawpixels, 3500, 3500)
 
-        rasterpintln = New PixelBlockCursor
-        rasterpintln.InitByRawPixels(rawpixels2, 3500, 3500)
+        pStreamBlockCursor = New PixelBlockCursor
+        pStreamBlockCursor.InitByRawPixels(rawpixels2, 3500, 3500)
 
         ' Both cursors must tile the two rasters identically, since the FDR block's offset is also
         ' used to index and write the stream block.
         rowBuffer = CType(RowBufferCursor.NextBlock(colOffset, rowOffset, numCols, numRows), IPixelBlock3)
-        pixelBlock2 = rasterpintln.NextBlock(colOffset2, rowOffset2, numCols2, numRows2)
+        pixelBlock2 = pStreamBlockCursor.NextBlock(colOffset2, rowOffset2, numCols2, numRows2)
         ' The cache is held for the whole trace and returned only after the last block.
         pRasterCache = rawpixels2.AcquireCache
         stopvalue = pRasBnd2.Statistics.Maximum
@@ -551,7 +551,7 @@ Err:
             rawpixels2.Write(pntBuffer, pixelBlock2)
 
 180:        rowBuffer = RowBufferCursor.NextBlock(colOffset, rowOffset, numCols, numRows)
-181:        pixelBlock2 = rasterpintln.NextBlock(colOffset2, rowOffset2, numCols2, numRows2)
+181:        pixelBlock2 = pStreamBlockCursor.NextBlock(colOffset2, rowOffset2, numCols2, numRows2)
 182:        If xCoord < numCols + colOffset And xCoord >= colOffset And yCoord < numRows + rowOffset And yCoord >= rowOffset Then
 183:            If rowBuffer.GetVal(0, xCoord - colOffset, yCoord - rowOffset) <> rasterprops.NoDataValue Then
 184:                theReturnValue = pixelBlock2.GetVal(0, xCoord - colOffset, yCoord - rowOffset)
@@ -599,7 +599,7 @@ Err:
         Dim MathOp As IMathSupportOp
         Dim pFillInGDS As IGeoDataset
         Dim pDEMRasSt As IRasterStatistics
-        Dim DEMMax As Integer
+        Dim DEMRange As Integer
 
         ' Burn the streams into the DEM
 
@@ -614,9 +614,9 @@ Err:
         ' Example: minimum 100 and maximum 350 give 250, so a non-stream cell at 120 becomes 370,
         ' above every stream cell, which stay at most 350. Rounding the range can leave the lowest
         ' non-stream cells within half a unit below the original maximum.
-        DEMMax = Math.Round(pDEMRasSt.Maximum - pDEMRasSt.Minimum)
+        DEMRange = Math.Round(pDEMRasSt.Maximum - pDEMRasSt.Minimum)
 
-        pFillInGDS = MathOp.Plus(pDEMGDS, pRMO.MakeConstant(DEMMax, True))
+        pFillInGDS = MathOp.Plus(pDEMGDS, pRMO.MakeConstant(DEMRange, True))
         ' Con takes the raised value where IsNull is true, that is, off the streams.
         pBurnedDem = pCondOp.Con(pLogicalOp.IsNull(pStreamRL.Raster), pFillInGDS, pDEMGDS)
 

@@ -229,7 +229,6 @@ L0:
         Call ErrHandler(Err.Number, Err.Description, "mSWGlobal", "TopMost", Nothing)
     End Function
     Public Function extentDiff(ByRef coord1 As Double, ByRef coord2 As Double, ByRef cellSize As Double) As Double
-        Dim unit As Double
         Dim diff As Double
         Dim iDiff As Integer
         diff = Math.Abs(coord1 - coord2)
@@ -237,8 +236,7 @@ L0:
         ' can exceed the real gap: a gap of 37 with cell 10 gives 40, and a gap of 25 gives 20. A
         ' zero cellSize makes CInt throw an OverflowException.
         iDiff = CInt(diff / cellSize)
-        unit = iDiff * cellSize
-        extentDiff = unit
+        extentDiff = iDiff * cellSize
     End Function
     ''' <summary>
     ''' Each edge of pExt1 that lies outside pExt2 is pulled inward by a whole number of cells, so

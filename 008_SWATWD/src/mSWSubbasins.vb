@@ -26,7 +26,6 @@ Module mSWSubbasins
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetInitialGridCode(ByRef pRL As IRasterLayer) As Object
-        Dim varReturn As Object
         Dim j As Short
         Dim varRows As Object
         
@@ -43,8 +42,7 @@ Module mSWSubbasins
             Next
             ReDim Preserve varRows(j)
         End If
-        varReturn = varRows
-        GetInitialGridCode = varReturn
+        GetInitialGridCode = varRows
     End Function
     ''' <summary>
     ''' save the subbasin ID to grid code
