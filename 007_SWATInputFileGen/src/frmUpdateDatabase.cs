@@ -380,7 +380,7 @@ namespace SWAT_InputFileGen
                     }
 
                     // mgt is split over mgt1 and mgt2, each checked against its own range table;
-                    // the mgtrng name chosen above is not used on this path.
+                    // the mgt1rng name chosen above is not used on this path.
                     if (string.Compare(strTable, "mgt", false) == 0)
                     {
                         strTableName = "mgt1rng";
