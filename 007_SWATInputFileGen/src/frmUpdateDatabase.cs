@@ -134,7 +134,6 @@ namespace SWAT_InputFileGen
             ad.Fill(rstVal);
 
             System.Collections.Hashtable ht = new System.Collections.Hashtable();
-            System.Collections.Hashtable htRow = new System.Collections.Hashtable();
 
             int i = 0;
             if (string.Compare(strValTable, "wgn", false) == 0)
@@ -196,8 +195,7 @@ namespace SWAT_InputFileGen
                             // The key keeps CRNAME as written, brackets included, so the ALTER
                             // TABLE below receives the bracketed name while the existence check
                             // used the stripped one.
-                            ht.Add(rstRange.Rows[i]["CRNAME"], rstRange.Rows[i]["FORMAT"]);
-                            htRow.Add(rstRange.Rows[i]["CRNAME"], rstRange.Rows[i]);
+                            ht.Add(rstRange.Rows[i]["CRNAME"], rstRange.Rows[i]);
                         }
                     }
                     else
@@ -211,8 +209,7 @@ namespace SWAT_InputFileGen
                                 // Repeated variables get one column per index: with CRNAME "X" and
                                 // REPEAT_VAR 3 the missing columns among X1, X2, X3 are queued,
                                 // each with the same FORMAT type.
-                                ht.Add(System.Convert.ToString(rstRange.Rows[i]["CRNAME"]) + System.Convert.ToString(j), rstRange.Rows[i]["FORMAT"]);
-                                htRow.Add(System.Convert.ToString(rstRange.Rows[i]["CRNAME"]) + System.Convert.ToString(j), rstRange.Rows[i]);
+                                ht.Add(System.Convert.ToString(rstRange.Rows[i]["CRNAME"]) + System.Convert.ToString(j), rstRange.Rows[i]);
                             }
                         }
                     }
@@ -227,7 +224,7 @@ namespace SWAT_InputFileGen
                         de = default(System.Collections.DictionaryEntry);
                         de = de_loopVariable;
                         string strVar = System.Convert.ToString(de.Key);
-                        string strType = System.Convert.ToString(de.Value);
+                        string strType = System.Convert.ToString(((System.Data.DataRow)de.Value)["FORMAT"]);
                         // FORMAT is used verbatim as the Jet column type, so it must be a valid
                         // type clause such as INTEGER or TEXT(n).
                         string strSQL = "ALTER TABLE " + strValTable + " ADD COLUMN " + strVar + " " + strType + ";";
@@ -237,7 +234,7 @@ namespace SWAT_InputFileGen
 
                         // Takes the range row recorded for this column key, so a repeated
                         // variable (key "X3") uses the row of its base CRNAME "X".
-                        double Default = Convert.ToDouble(((System.Data.DataRow)htRow[strVar])["Default"]);
+                        double Default = Convert.ToDouble(((System.Data.DataRow)de.Value)["Default"]);
 
                         if (string.Compare(strType, "INTEGER", false) == 0)
                         {
