@@ -82,7 +82,6 @@ Public Class cmdRunSwat
             Dim cmd As OleDb.OleDbCommand
             Dim da As OleDb.OleDbDataAdapter
             Dim ds As DataSet
-            Dim strSwatGDB As String
             Dim FSO As Scripting.FileSystemObject
             Dim TempFile As String
 
@@ -129,8 +128,7 @@ Public Class cmdRunSwat
                 ds = New DataSet()
                 da.Fill(ds, "tblMaster")
                 Dim sn As System.Data.DataTable = ds.Tables("tblMaster")
-                strSwatGDB = sn.Rows(0).Item("SwatGDB")
-                m_wsnSwatGDB = strSwatGDB
+                m_wsnSwatGDB = sn.Rows(0).Item("SwatGDB")
                 ' This always points at the Default scenario.
                 m_wsnTextInOut = m_wsnProject & "\Scenarios\Default\TxtInOut"
                 'Check to see if model has been setup
