@@ -278,6 +278,7 @@ ErrorHandler:
                 ' skips the rest of the load.
                 If Left(strArcSWAT_V_Curr, 4) = "2009" Then
                     MsgBox("ArcSWAT 2012.10_7.26 is not currently compatible with older ArcSWAT 2009 projects.", MsgBoxStyle.Information, c_sModuleFileName)
+                    cnSwatInput.Close()
                     m_ipApp.Shutdown()
                     Exit Sub
                 End If
