@@ -82,6 +82,10 @@ Imports System.Runtime.InteropServices
             Dim args As String = """" & dllPath & """" & param
             ' Waits up to 10000 ms for the registration tool.
             Dim exitCode As Integer = ExecuteCommand(ESRIRegAsm, args, 10000)
+            If exitCode <> 0 Then
+                MsgBox("Registration of 'SWAT_PM2.dll' failed with exit code " & exitCode & ".", MsgBoxStyle.Information, "ArcSWAT")
+                Exit Sub
+            End If
             Try
                 ' Writing under HKEY_LOCAL_MACHINE needs administrator rights. A failure is shown
                 ' but does not fail the install.
@@ -139,10 +143,13 @@ Imports System.Runtime.InteropServices
             ' UseShellExecute must be False for CreateNoWindow to take effect.
             MyProcess.UseShellExecute = False
             ProcessObj = System.Diagnostics.Process.Start(MyProcess)
-            ProcessObj.WaitForExit(Timeout)
-            Dim exitCode As Integer = ProcessObj.ExitCode
-            ProcessObj.Close()
-            Return exitCode
+            Try
+                ProcessObj.WaitForExit(Timeout)
+                Dim exitCode As Integer = ProcessObj.ExitCode
+                Return exitCode
+            Finally
+                ProcessObj.Close()
+            End Try
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information)
         End Try

@@ -85,6 +85,9 @@ Namespace SWAT_InputFileEdit
 
             ' Run "ESRIRegAsm.exe SWAT_InputFileEdit.dll /p:Desktop /s" with a 10 second timeout
             iRtrn = ExecuteCommand(sESRIRegAsmPath, sParams, 10000)
+            If iRtrn <> 0 Then
+                MsgBox("Registration of 'SWAT_InputFileEdit.dll' failed with exit code " & iRtrn & ".", MsgBoxStyle.Information, "ArcSWAT")
+            End If
         Catch ex As Exception
 
         End Try

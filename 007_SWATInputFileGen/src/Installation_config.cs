@@ -92,9 +92,10 @@ namespace SWAT_InputFileGen
 				
 				sArguments = "\"" + sDllFile + "\"" + sArguments;
 				
-				// The exit code is not checked, so a failed registration shows nothing to the
-				// user.
+				// A failed registration is shown to the user.
 				iExitCode = Installation_config.ExecuteCommand(sFile, sArguments, 10000);
+				if (iExitCode != 0)
+					Interaction.MsgBox("Registration of 'SWAT_InputFileGen.dll' failed with exit code " + iExitCode + ".", MsgBoxStyle.Information, "ArcSWAT");
 			}
 			catch (Exception ex)
 			{
@@ -168,10 +169,16 @@ namespace SWAT_InputFileGen
 				procStartInfo.CreateNoWindow = true;
 				procStartInfo.UseShellExecute = false;
 				Process proc = Process.Start(procStartInfo);
-				proc.WaitForExit(Timeout);
-				int retVal = proc.ExitCode;
-				proc.Close();
-				functionReturnValue = retVal;
+				try
+				{
+					proc.WaitForExit(Timeout);
+					int retVal = proc.ExitCode;
+					functionReturnValue = retVal;
+				}
+				finally
+				{
+					proc.Close();
+				}
 			}
 			catch (Exception ex)
 			{
