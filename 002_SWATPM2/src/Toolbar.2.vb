@@ -52,8 +52,8 @@ Partial Public Class ToolBar
         ' When the parent key is absent, nothing is deleted.
         Dim regKey2 As RegistryKey = Registry.CurrentUser.OpenSubKey(mySubKeyString, True)
         If Not regKey2 Is Nothing Then
-            ' DeleteSubKey with only a name throws when that subkey does not exist.
-            regKey2.DeleteSubKey(myToolbarName)
+            ' DeleteSubKey with False does not throw when that subkey does not exist.
+            regKey2.DeleteSubKey(myToolbarName, False)
             regKey2.Close()
         End If
 
