@@ -129,8 +129,7 @@ ErrHand:
 
         On Error GoTo errhand
 
-        ' With an empty project directory nothing is deleted, yet the message below is still
-        ' shown.
+        ' With an empty project directory nothing is deleted and no message is shown.
         If txtPrjDir.Text <> "" Then
             This_directory_GDS = txtPrjDir.Text
 
@@ -160,7 +159,11 @@ ErrHand:
             Dim tbl As ITable
             tbl = fwRas.OpenTable("MasterProgress")
             Dim row As IRow
-            row = tbl.Search(Nothing, False).NextRow
+            Dim cur As ICursor
+            cur = tbl.Search(Nothing, False)
+            row = cur.NextRow
+            If System.Runtime.InteropServices.Marshal.IsComObject(cur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(cur)
+            cur = Nothing
             ' Only the first row of MasterProgress is read. If the table is empty, row is Nothing
             ' and the error handler below takes over.
             rgdb = row.Value(tbl.FindField("RasterGDB"))
@@ -215,8 +218,8 @@ ErrHand:
             wksFactory = Nothing
             System.Security.CodeAccessPermission.RevertAssert()
 
-            If FSO.FileExists(This_directory_GDS & "\" & Microsoft.VisualBasic.Left(txtOutGDB.Text, Len(txtOutGDB.Text) - 3) & ".ldb") Then
-                FSO.DeleteFile(This_directory_GDS & "\" & Microsoft.VisualBasic.Left(txtOutGDB.Text, Len(txtOutGDB.Text) - 3) & ".ldb", False)
+            If FSO.FileExists(Microsoft.VisualBasic.Left(CStr(gdba), Len(CStr(gdba)) - 4) & ".ldb") Then
+                FSO.DeleteFile(Microsoft.VisualBasic.Left(CStr(gdba), Len(CStr(gdba)) - 4) & ".ldb", False)
             End If
 
             ' Keeps everything up to and including the "." of ".mdb", then appends "mxd". Example:
@@ -271,15 +274,15 @@ ErrHand:
             If FSO.FolderExists(rgdb_idb) Then
                 DeleteFolder((rgdb_idb))
             End If
+            MsgBox("Project Deleted!", vbInformation, "ArcSWAT")
         End If
-        MsgBox("Project Deleted!", vbInformation, "ArcSWAT")
         Me.Hide()
 
         Exit Sub
 ' Every error in the block ends here, not only permission failures. Deletions already done are not
 ' undone.
 errhand:
-        MsgBox("You do not have proper permissions to delete this SWAT project.", vbExclamation, "ArcSWAT")
+        HandleError(True, "cmdOK_Click " & c_sModuleFileName & " " & GetErrorLineNumberString(Erl), Err.Number, Err.Source, Err.Description, 4, m_ParentHWND)
     End Sub
 
 	Private Sub frmProjectDelete_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated

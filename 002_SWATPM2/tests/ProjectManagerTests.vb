@@ -204,8 +204,24 @@ Public Class ProjectManagerTests
             Click("SWAT_PM2.comProjectDelete")
             If sGDB = "" Then Assert.True(File.Exists(Local(sWork & "\Basin.mdb")))
         Next
-        Assert.Equal({"You do not have proper permissions to delete this SWAT project.", "Project Deleted!"}, m_User.Messages.Skip(2))
+        Assert.Matches("^Error \d+ in cmdOK_Click ", m_User.Messages(2))
+        Assert.Equal({"Project Deleted!"}, m_User.Messages.Skip(3))
         Assert.Equal({"SWAT2012.mdb"}, Directory.GetFileSystemEntries(Local(sWork)).Select(Function(s) Path.GetFileName(s)))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteProjectWithNoFolderGivenSaysNothingIsDeleted()
+        Dim sWork As String = NewProject("Basin")
+        m_User.On("Delete SWAT Project", Sub(f)
+                                             Dim frm As frmProjectDelete = CType(f, frmProjectDelete)
+                                             frm.txtPrjDir.Text = ""
+                                             frm.txtOutGDB.Text = sWork & "\Basin.mdb"
+                                             frm.cmdOk.PerformClick()
+                                             If frm.Visible Then frm.Hide()
+                                         End Sub)
+        Click("SWAT_PM2.comProjectDelete")
+        Assert.DoesNotContain("Project Deleted!", m_User.Messages)
+        Assert.True(File.Exists(Local(sWork & "\Basin.mdb")))
     End Sub
 
     <Fact>
