@@ -176,10 +176,10 @@ Module mDatabaseUpdateFunctions
         CmdCrop.CommandTimeout = 30
         CmdCrop.ExecuteNonQuery()
 
-        Dim strSQL = "UPDATE crop SET " & _
+        Dim strSQL = "UPDATE " & strTable & " SET " & _
                   "BM_DIEOFF = 0.1;"
 
-        CmdCrop = New OleDb.OleDbCommand(strSQL, cnSwatInput)
+        CmdCrop = New OleDb.OleDbCommand(strSQL, cnSwatParam)
         CmdCrop.CommandTimeout = 30
         CmdCrop.ExecuteNonQuery()
 
@@ -1568,7 +1568,7 @@ Module mDatabaseUpdateFunctions
 
             'Update fields
             Dim strSQL = "UPDATE hrus SET " & _
-                          "HRU_GIS = 000000000;"
+                          "HRU_GIS = '000000000';"
 
             CmdHrus = New OleDb.OleDbCommand(strSQL, cnSwatInput)
             CmdHrus.CommandTimeout = 30
@@ -2393,8 +2393,8 @@ Module mDatabaseUpdateFunctions
                 Dim CmdParams As New OleDb.OleDbCommand("DELETE * FROM seprng;", cnSwatParam)
                 CmdParams.ExecuteNonQuery()
                 ' cnSwatParam is closed while the second connection writes into its file and is
-                ' reopened afterwards. If the INSERT throws, the Catch closes only cn, and
-                ' cnSwatParam stays closed.
+                ' reopened afterwards. If the INSERT throws, the Catch closes cn and reopens
+                ' cnSwatParam.
                 cnSwatParam.Close()
 
                 cn = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strPath)
@@ -2409,6 +2409,7 @@ Module mDatabaseUpdateFunctions
         Catch ex As Exception
             MsgBox(ex.Message & ": Unable to updated seprng table.", MsgBoxStyle.Information, "ArcSWAT")
             cn.Close()
+            If cnSwatParam.State <> ConnectionState.Open Then cnSwatParam.Open()
         End Try
 
         cn.Close()
@@ -2428,7 +2429,7 @@ Module mDatabaseUpdateFunctions
                 ' Deleted before the copy; a failed copy leaves septwqrng empty.
                 Dim CmdParams As New OleDb.OleDbCommand("DELETE * FROM septwqrng;", cnSwatParam)
                 CmdParams.ExecuteNonQuery()
-                ' If the INSERT below throws, cnSwatParam is not reopened by this method.
+                ' If the INSERT below throws, cnSwatParam is reopened by the Catch.
                 cnSwatParam.Close()
 
                 cn = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strPath)
@@ -2441,6 +2442,7 @@ Module mDatabaseUpdateFunctions
         Catch ex As Exception
             MsgBox(ex.Message & ": Unable to updated septwqrng table.", MsgBoxStyle.Information, "ArcSWAT")
             cn.Close()
+            If cnSwatParam.State <> ConnectionState.Open Then cnSwatParam.Open()
         End Try
 
         cn.Close()
@@ -2486,7 +2488,7 @@ Module mDatabaseUpdateFunctions
                 ' Parameters bind by position: OP_NUM first, then ID, matching the placeholder
                 ' order in CmdStr.
                 Dim prmParameter As OleDb.OleDbParameter = prmtr.Add("@OP_NUM", OleDb.OleDbType.Integer, 0, "OP_NUM")
-                prmParameter = prmtr.Add("@ID", OleDb.OleDbType.VarChar, 0, "ID")
+                prmParameter = prmtr.Add("@ID", OleDb.OleDbType.Integer, 0, "ID")
                 ' The WHERE uses the ID as it was read from the database.
                 prmParameter.SourceVersion = DataRowVersion.Original
                 daOPS.UpdateCommand.CommandText = CmdStr
