@@ -2,6 +2,7 @@ Imports System.Runtime.InteropServices
 Imports ESRI.ArcGIS.Geodatabase
 Imports System.Security.Permissions
 Imports System.Security.AccessControl
+Imports System.Security.Principal
 
 Module mFileUtil
     ''' <summary>
@@ -162,7 +163,7 @@ L0:
 
         iStart = iPos + 1
         If iStart - 1 = Len(sFilePath) Then
-            sTemp = Left(sFilePath, 1)
+            sTemp = ""
         Else
             sTemp = Mid(sFilePath, iStart)
         End If
@@ -416,14 +417,28 @@ L0:
             Dim rule As FileSystemAccessRule = CType(r, FileSystemAccessRule)
             Console.WriteLine(r.IdentityReference.Value)
             Console.WriteLine(rule.AccessControlType.ToString())
-            ' FileSystemRights.Write combines several write bits, and any one of them in any rule
-            ' sets the result to True. The rule's Allow or Deny type is only printed.
-            If ((rule.FileSystemRights And FileSystemRights.Write) <> 0) Then bRet = True
+            ' FileSystemRights.Write combines several write bits. A rule holding any of them for the
+            ' current user or one of its groups sets the result, and a Deny rule returns False.
+            If ((rule.FileSystemRights And FileSystemRights.Write) <> 0) AndAlso RuleAppliesToCurrentUser(rule) Then
+                If rule.AccessControlType = AccessControlType.Deny Then Return False
+                bRet = True
+            End If
 
         Next
 
         Return bRet
 
+    End Function
+
+    Private Function RuleAppliesToCurrentUser(ByVal rule As AuthorizationRule) As Boolean
+        Try
+            Dim sid As SecurityIdentifier = CType(rule.IdentityReference.Translate(GetType(SecurityIdentifier)), SecurityIdentifier)
+            Dim user As WindowsIdentity = WindowsIdentity.GetCurrent()
+            If sid.Equals(user.User) Then Return True
+            Return New WindowsPrincipal(user).IsInRole(sid)
+        Catch
+            Return False
+        End Try
     End Function
 
     Public Function CheckPermission(ByVal strFolder As String) As Boolean
@@ -433,9 +448,9 @@ L0:
 
         oWrite.Assert()
         Try
-            ' FileMode.Open requires log.txt to already exist, and a missing file returns False.
-            ' The text overwrites the start of the file without truncating it.
-            Dim oWrite2 As New IO.StreamWriter(IO.File.Open(strFolder & "\log.txt", IO.FileMode.Open))
+            ' FileMode.Append creates log.txt when it is missing, and otherwise adds the text at
+            ' the end of the file.
+            Dim oWrite2 As New IO.StreamWriter(IO.File.Open(strFolder & "\log.txt", IO.FileMode.Append))
 
             oWrite2.WriteLine("Permission Check")
             oWrite2.Flush()

@@ -1111,7 +1111,7 @@ Public Function FileName(ByVal sFilePath As String, Optional ByRef bNoExtension 
     j = i + 1
     
     If j - 1 = Len(sFilePath) Then
-        sOut = Left(sFilePath, 1)
+        sOut = ""
     Else
         sOut = Mid(sFilePath, j)
     End If
