@@ -241,7 +241,7 @@ Module mSetupCode
                     pFileSystemObject.DeleteFile(strSWATAccessDB, True)
                     WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
                     WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
-                Case MsgBoxResult.No
+                Case MsgBoxResult.No, MsgBoxResult.Cancel
                     SetupDirStruct = False
                     Exit Function
             End Select
@@ -254,7 +254,7 @@ Module mSetupCode
                     pFileSystemObject.DeleteFile(CStr(strPropertyValue), True)
                     WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
                     WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
-                Case MsgBoxResult.No
+                Case MsgBoxResult.No, MsgBoxResult.Cancel
                     SetupDirStruct = False
                     Exit Function
             End Select
@@ -824,7 +824,7 @@ errHand:
 
             'update the old SWAT project to add missing tables (this is becuase the project was setup with version previous to 2009.93.6)
             'a. septwq tables
-            Dim sourceCon As New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strSWATAppPath & "Databases\swat2009.mdb")
+            Using sourceCon As New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strSWATAppPath & "Databases\swat2009.mdb")
             sourceCon.Open()
             ' Doubling single quotes keeps the path a valid Jet string literal inside IN '...'.
             ' For example, C:\a'b\SWAT.mdb becomes C:\a''b\SWAT.mdb.
@@ -856,6 +856,7 @@ errHand:
             End If
             ' The new tables are already written, so the source connection is no longer needed.
             sourceCon.Close()
+            End Using
             'The following closing and opening of the cnSwatParam access db connection is to get the new db table schema to be recognized.
             'Its hit and miss (sometimes a problem, other times not).
             cnSwatParam.Close()

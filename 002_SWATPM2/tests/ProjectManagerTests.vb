@@ -115,6 +115,16 @@ Public Class ProjectManagerTests
     End Sub
 
     <Fact>
+    Public Sub SetupStopsWhenTheOverwriteOfOneDatabaseIsCancelled()
+        Dim sWork As String = Folder("Kept")
+        Assert.True(mSetupCode.SetupDirStruct(m_App, sWork, "Kept.mdb", "RasterStore.mdb", ""))
+        File.Delete(Local(sWork & "\RasterStore.mdb"))
+        m_User.Answers("Cancel")
+        Assert.False(mSetupCode.SetupDirStruct(m_App, sWork, "Kept.mdb", "RasterStore.mdb", ""))
+        Assert.EndsWith("already exists. Do you want to overwrite it?", m_User.Messages.Last())
+    End Sub
+
+    <Fact>
     Public Sub SaveThenOpenGeodatabaseRestoresTheProject()
         Dim sWork As String = NewProject("Basin")
         File.Delete(Local(sWork & "\Basin.mxd"))
