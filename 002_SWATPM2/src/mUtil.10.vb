@@ -33,10 +33,12 @@ Partial Module mUtil
 
             ' FindField returns -1 when the name is absent. An existing name shows a message and
             ' returns without adding anything.
-            If pFeature.Fields.FindField(sFieldName) <> -1 Then
+            If pFCursor.Fields.FindField(sFieldName) <> -1 Then
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFCursor)
                 MsgBox(sFieldName & " table arleady exists")
                 Exit Sub
             End If
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFCursor)
 
             ftLayer = pLayer
             ' The feature layer is used as an ITable so the field is added to its underlying
@@ -187,7 +189,7 @@ ErrHandler:
         Dim pInsertCur As ESRI.ArcGIS.Geodatabase.ICursor
         Dim pRow As ESRI.ArcGIS.Geodatabase.IRow
         Dim pRowBuffer As ESRI.ArcGIS.Geodatabase.IRowBuffer
-        Dim i, j As Short
+        Dim i, j As Integer
 
         pInsertCur = pNewTable.Insert(True)
         ' One row buffer is reused for every inserted row. A field not assigned for the current
@@ -216,6 +218,8 @@ ErrHandler:
                 pInsertCur.InsertRow(pRowBuffer)
             End If 'pRow nothing
         Next
+        pInsertCur.Flush()
+        If System.Runtime.InteropServices.Marshal.IsComObject(pInsertCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pInsertCur)
 
         If bShowTOC = True Then
             'Add dataset to map
@@ -607,7 +611,7 @@ ErrHandler:
             Case mshGEO_UNIT.eCENTIMETERS : Unit_ZFactor = 0.01
             Case mshGEO_UNIT.eFEET_mshGEO_UNIT : Unit_ZFactor = 0.3048
             Case mshGEO_UNIT.eINCHES_mshGEO_UNIT : Unit_ZFactor = 0.0254
-            Case mshGEO_UNIT.eYARDS_mshGEO_UNIT
+            Case mshGEO_UNIT.eYARDS_mshGEO_UNIT : Unit_ZFactor = 0.9144
         End Select
 
     End Function
