@@ -115,7 +115,7 @@ Partial Module mUtil
                         ctr = ctr + 1
                         pPntFeat.Store()
                         pMoveSS.Add(pPntFeat.OID)
-                        If pPntFeat.FeatureType = esriFeatureType.esriFTSimpleEdge Then
+                        If pPntFeat.FeatureType = esriFeatureType.esriFTSimpleJunction Then
                             pPntNetFeat = pPntFeat
                             pPntNetFeat.Connect()
                         End If
@@ -138,6 +138,8 @@ Partial Module mUtil
                 pMxDoc = pApp.Document
                 pMxDoc.ActiveView.Refresh()
             End If
+        Else
+            pEdtr.StopEditing(False)
         End If
 
         BatchSnapping = pMoveSS
@@ -477,7 +479,7 @@ eh:
     ''' </summary>
     Public Function ResizeArray(ByRef inputArray) As Object
         Dim count As Short
-        count = UBound(inputArray) - LBound(inputArray) - 1
+        count = UBound(inputArray) - LBound(inputArray)
 
         For i = 0 To count
             If IsNothing(inputArray(i)) Then
@@ -715,7 +717,11 @@ eh:
 
         pFSO = New FileSystemObject
         If Not pFSO.FolderExists(sDir + "\" + sName) = False Or (pFSO.FileExists(sDir + "\" + sName)) = True Then
-            pFSO.DeleteFile(sDir + "\" + sName)
+            If pFSO.FolderExists(sDir + "\" + sName) Then
+                pFSO.DeleteFolder(sDir + "\" + sName)
+            Else
+                pFSO.DeleteFile(sDir + "\" + sName)
+            End If
             WS_DeleteFile = True
             Exit Function
         End If

@@ -169,8 +169,8 @@ Partial Module mUtil
                         pFeat.Store()
 
                         pTargetSelSet.Add(pFeat.OID)
-                        ' Connect is called only for features whose FeatureType is simple edge.
-                        If pFeat.FeatureType = esriFeatureType.esriFTSimpleEdge Then
+                        ' Connect is called only for features whose FeatureType is simple junction.
+                        If pFeat.FeatureType = esriFeatureType.esriFTSimpleJunction Then
                             pNetworkFeat = pFeat
                             pNetworkFeat.Connect()
                         End If
