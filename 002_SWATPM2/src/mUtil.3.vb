@@ -62,7 +62,10 @@ ErrorHandler:
         pDS = Nothing
         pEnumDS = Nothing
 
+        WS_DeleteClass = True
+        Exit Function
 ErrorHandler:
+        MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Error Number: " & Err.Number)
         WS_DeleteClass = False
         Exit Function
     End Function
