@@ -454,7 +454,7 @@ ErrHandler:
         Dim pUVR As IUniqueValueRenderer
         pUVR = New UniqueValueRenderer
 
-        Dim cursor As Short
+        Dim cursor As Integer
         Dim pSymbol As ISimpleMarkerSymbol
         pSymbol = New SimpleMarkerSymbol
         pSymbol.Style = esriSimpleMarkerStyle.esriSMSCircle
@@ -487,7 +487,11 @@ ErrHandler:
             pFeatureInput = pFcursor.NextFeature()
             ' Values are compared as strings, so each distinct text form gets one entry and
             ' repeats are skipped.
-            UVvalue = pFeatureInput.Value(fieldPosition)
+            If IsDBNull(pFeatureInput.Value(fieldPosition)) Then
+                UVvalue = ""
+            Else
+                UVvalue = pFeatureInput.Value(fieldPosition)
+            End If
             bAlreadyExits = False
             Dim i As Short
             For i = 0 To pUVR.ValueCount - 1
@@ -500,6 +504,7 @@ ErrHandler:
             End If
             cursor = cursor + 1
         Loop
+        If System.Runtime.InteropServices.Marshal.IsComObject(pFcursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFcursor)
 
         ' One colour per unique value; the seed fixed at 50 gives the same colours for the same
         ' value count on every run.
