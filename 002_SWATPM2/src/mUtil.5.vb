@@ -211,7 +211,7 @@ Partial Module mUtil
         ElseIf TypeOf pInDataset Is ESRI.ArcGIS.Geodatabase.IFeatureClass Then
             pFC = pInDataset
             pFL = conv_FeatureClassToFeatureLayer(pFC)
-        ElseIf TypeOf pInDataset Is ESRI.ArcGIS.Geodatabase.ITable Then
+        ElseIf TypeOf pInDataset Is ESRI.ArcGIS.Geodatabase.ITable AndAlso TypeOf pInDataset Is ESRI.ArcGIS.Geodatabase.IFeatureClass Then
             pFC = pInDataset
             pFL = conv_FeatureClassToFeatureLayer(pFC)
         Else
@@ -257,6 +257,8 @@ Partial Module mUtil
             pTargetFBuf.Shape = pTargetGeom
         End If
         pTargetFCurs.InsertFeature(pTargetFBuf)
+        pTargetFCurs.Flush()
+        If System.Runtime.InteropServices.Marshal.IsComObject(pTargetFCurs) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pTargetFCurs)
     End Sub
     ''' <summary>
     ''' Store writes the new feature immediately. The class must accept the given geometry type.
@@ -360,6 +362,7 @@ Partial Module mUtil
         ' cursor.
         pFeatureCursor = pFC.Search(Nothing, False)
         pFeature = pFeatureCursor.NextFeature
+        If System.Runtime.InteropServices.Marshal.IsComObject(pFeatureCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeatureCursor)
         Dim pPoint As ESRI.ArcGIS.Geometry.IPoint
         Dim PShape As ESRI.ArcGIS.Geometry.IGeometry
         pPoint = pFeature.Shape
@@ -712,6 +715,8 @@ eHandle:
             ' The output copies the source's field set and shape field name, so features inserted
             ' whole below match its schema.
             pNewFC = pWS.CreateFeatureClass(sOutName, pFields, Nothing, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, pSrceFeatCls.ShapeFieldName, "")
+        Else
+            pNewFC = pSrceFeatCls.FeatureDataset.CreateFeatureClass(sOutName, pFields, Nothing, Nothing, ESRI.ArcGIS.Geodatabase.esriFeatureType.esriFTSimple, pSrceFeatCls.ShapeFieldName, "")
         End If
 
         Dim pTableSort As ESRI.ArcGIS.Geodatabase.ITableSort
@@ -733,7 +738,11 @@ eHandle:
         End If
 
         Dim pFCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor
-        pFCursor = pTableSort.Rows
+        If pTableSort Is Nothing Then
+            pFCursor = pSrceFeatCls.Search(pSortQFlt, False)
+        Else
+            pFCursor = pTableSort.Rows
+        End If
 
         Dim pNextFeat As ESRI.ArcGIS.Geodatabase.IFeature
         pNextFeat = pFCursor.NextFeature
