@@ -125,6 +125,7 @@ Partial Module mUtil
                     pGeom = pFeature.Shape
                     eLayerGeomType = pGeom.GeometryType
                 End If
+                If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeatCursor)
                 pFeatCursor = Nothing
                 pFeature = Nothing
                 If eLayerGeomType = geomType Then
@@ -232,6 +233,7 @@ ErrorHandler:
         End If
         Exit Function
 ErrorHandler:
+        Err.Raise(Err.Number, Err.Source, Err.Description)
         Exit Function
     End Function
 
@@ -378,7 +380,7 @@ ErrorHandler:
     Public Function Layer_GetByName2(ByRef pMap As ESRI.ArcGIS.Carto.IMap, ByRef sLayerName As String) As ESRI.ArcGIS.Carto.ILayer
         Dim lLayerNum As Integer
         lLayerNum = Layer_Find(pMap, sLayerName)
-        Layer_GetByName2 = pMap.Layer(lLayerNum)
+        If lLayerNum <> -1 Then Layer_GetByName2 = pMap.Layer(lLayerNum)
     End Function
     ''' <summary>
     ''' Only top-level layers of the map are compared, case-insensitively. The first match wins, and
@@ -399,6 +401,7 @@ ErrorHandler:
         Exit Function
 ErrorHandler:
         MsgBox("Find:  " & Err.Description)
+        Layer_Find = -1
         Exit Function
     End Function
     ''' <summary>
@@ -503,7 +506,7 @@ ErrorHandler:
             pMap.AddLayer(pFeatLayer)
             Layer_Add2 = pFeatLayer
         ElseIf TypeOf pGeoDataset Is IFeatureLayer Then
-            pFeatLayer = New FeatureLayer
+            pFeatLayer = pGeoDataset
             pFeatLayer.Name = sName
             pMap.AddLayer(pFeatLayer)
             Layer_Add2 = pFeatLayer
