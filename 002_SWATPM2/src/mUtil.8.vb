@@ -57,6 +57,8 @@ Partial Module mUtil
                     pRasterLayer = .Layer(idx)
                     pIDataset = pRasterLayer
                     pLayer = pRasterLayer
+                Else
+                    Continue For
                 End If
 
                 ' Workspace paths are compared case-insensitively, and a stored path with one
@@ -103,6 +105,7 @@ ErrHandler:
         i = Layer_Find(pMap, pLayer.Name)
         If (i = -1) Then
             Layer_delete = False
+            Exit Function
         End If
 
         pMap.DeleteLayer(pLayer)
@@ -174,7 +177,7 @@ ErrHandler:
             If TypeOf Map.Layer(i) Is ESRI.ArcGIS.Carto.IFeatureLayer Then
                 pFeatLayer  = Map.Layer(i)
                 pFeatCls = pFeatLayer.FeatureClass
-                If (pFeatCls.ShapeType = eSel) Then argArray.Add(pFeatLayer)
+                If (pFeatCls.ShapeType = Layer_ShapeToGeometryType(eSel)) Then argArray.Add(pFeatLayer)
             End If
         Next i
         Layer_FindFeatureLayers = argArray
@@ -208,7 +211,7 @@ ErrHandler:
             If TypeOf pMap.Layer(i) Is ESRI.ArcGIS.Carto.IFeatureLayer Then
                 pFeatLayer = pMap.Layer(i)
                 pFeatCls = pFeatLayer.FeatureClass
-                If (pFeatCls.ShapeType = eSel) Then pMap.DeleteLayer(pFeatLayer)
+                If (pFeatCls.ShapeType = Layer_ShapeToGeometryType(eSel)) Then pMap.DeleteLayer(pFeatLayer)
             End If
         Next i
 
@@ -216,6 +219,17 @@ ErrHandler:
 ErrHandler:
         MsgBox("Unable to process command - DeleteFeatureLayers.")
     End Sub
+
+    Private Function Layer_ShapeToGeometryType(ByVal eShape As ESRI.ArcGIS.Geometry.esriShapeType) As ESRI.ArcGIS.Geometry.esriGeometryType
+        Select Case eShape
+            Case esriShapeType.esriShapeMultipoint
+                Return esriGeometryType.esriGeometryMultipoint
+            Case esriShapeType.esriShapePolygon
+                Return esriGeometryType.esriGeometryPolygon
+            Case Else
+                Return CType(eShape, esriGeometryType)
+        End Select
+    End Function
 
     '''<summary>
     ''' Delete all the feature layers from map
@@ -450,6 +464,7 @@ ErrHandler:
 
         pfields = pFeatCls.Fields
         Qry_GetField = pfields.Field(pfields.FindField(FieldName))
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
         pCursor = Nothing
         pfields = Nothing
         pQueryFilter = Nothing
@@ -684,6 +699,7 @@ ErrHandler:
                 Next iy
             Next ix
         End If
+        pPixelBlock.SafeArray(0) = vArrayVals
         pPnt = New ESRI.ArcGIS.DataSourcesRaster.DblPnt
         pPnt.SetCoords(0, 0)
         ' Writes the pixel block back at the top-left origin, the same place it was read from.

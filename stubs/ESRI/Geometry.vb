@@ -33,6 +33,7 @@ Namespace ESRI.ArcGIS.Geometry
 
     Public Enum esriShapeType
         esriShapePolygon = 5
+        esriShapeMultipoint = 8
     End Enum
 
     Public Enum esriSRGeoCSType
