@@ -140,7 +140,7 @@ Partial Module mUtil
             pFeature.Shape = pPolygon
         ElseIf eFType = esriGeometryType.esriGeometryPolyline Then
             pPolyline = New Polyline
-            pPolyline = pTopoOp.Buffer(dblBufferValue)
+            pPolyline = CType(pTopoOp.Buffer(dblBufferValue), ITopologicalOperator).Boundary
             pFeature.Shape = pPolyline
         End If
         ' The changed shape is written back to the data source even when eFType matches none of
@@ -509,6 +509,7 @@ ErrHandler:
         pTab = pFC
         Dim pFCur As IFeatureCursor
         pFCur = pFC.Update(Nothing, False)
+        If Marshal.IsComObject(pFCur) Then Marshal.ReleaseComObject(pFCur)
         Dim pFlds As IFields
         pFlds = pFC.Fields
         Dim pFld As IFieldEdit
@@ -565,7 +566,7 @@ ErrHandler:
 
         End With
         Dim pF As IField
-        pF = objNewField
+        pF = pFeatureCls.Fields.Field(pFeatureCls.Fields.FindField(sFieldName))
         ' Delete the field from the feature class.
         pFeatureCls.DeleteField(pF)
 

@@ -326,7 +326,7 @@ Partial Module mUtil
             If FieldPrecision > 0 Then .Precision = FieldPrecision
             If FieldScale > 0 Then .Scale = FieldScale
         End With
-        pField = pFieldEdit    'Cast from the editable one(Field Edit) to IField
+        pField = pFeatureCls.Fields.Field(pFeatureCls.Fields.FindField(sFieldName))
         pFeatureCls.DeleteField(pField)
 
         Exit Sub

@@ -169,6 +169,7 @@ Namespace ESRI.ArcGIS.Geometry
         Sub Simplify()
         Sub ConstructUnion(ByVal geometries As IEnumGeometry)
         Function Union(ByVal other As IGeometry) As IGeometry
+        ReadOnly Property Boundary() As IGeometry
     End Interface
 
     Public Interface IRelationalOperator

@@ -119,6 +119,12 @@ Namespace ESRI.ArcGIS.Geometry
             Return FromNts(ToNtsGeometry().Union(ToNts(other)), SpatialReference)
         End Function
 
+        Public ReadOnly Property Boundary() As IGeometry Implements ITopologicalOperator.Boundary
+            Get
+                Return FromNts(ToNtsGeometry().Boundary, SpatialReference)
+            End Get
+        End Property
+
         Public Function Contains(ByVal other As IGeometry) As Boolean Implements IRelationalOperator.Contains
             Return ToNtsGeometry().Contains(ToNts(other))
         End Function
