@@ -401,7 +401,7 @@ Handler:
         Dim pGxObjectFilter As IGxObjectFilter
         Dim sThisTitle As String
 
-        pGxObjectFilter = New GxLayerClass
+        pGxObjectFilter = New GxFilterLayers
         sThisTitle = "Save Layer"
         pGxDialog = New GxDialogClass
         With pGxDialog
@@ -569,8 +569,9 @@ ErrorHandler:
 
         If GxDialog.DoModalSave(lParentWindow) Then
 
-            ' ".lyr" is always appended, so a typed "roads.lyr" becomes "roads.lyr.lyr".
-            sFileName = GxDialog.Name & ".lyr"
+            ' ".lyr" is appended only when the typed name does not already end in it.
+            sFileName = GxDialog.Name
+            If UCase(Right(sFileName, 4)) <> ".LYR" Then sFileName = sFileName & ".lyr"
             sFileLoc = GxDialog.FinalLocation.FullName
             ' This adds a backslash to a folder such as "C:\out" to give "C:\out\". A root such as
             ' "C:\" already ends in one and is left unchanged.
@@ -654,6 +655,7 @@ ErrHandler:
 
         If pArray Is Nothing Then
             MsgBox("Nothing is identified")
+            Exit Function
         End If
 
         pRIdObj = pArray.Element(0)
@@ -695,7 +697,7 @@ Error_Handler:
         Dim pRProps As IRasterProps
         Dim pFeaCursor As IFeatureCursor
         Dim pFeature As IFeature
-        Dim iNumPoint As Short
+        Dim iNumPoint As Integer
         Dim iCount As Short
         Dim sStreamLinkValue As String
         Dim pIdentify As IIdentify
@@ -720,8 +722,7 @@ Error_Handler:
         ' One point is reused for every feature. Only X and Y are copied into it, so the feature
         ' shapes are never passed to Identify.
         pPnt = New ESRI.ArcGIS.Geometry.Point
-        ' The count is held in a Short. More than 32,767 features raises an overflow that ends the
-        ' sub in ErrHandler before any value is written.
+        ' The count is held in an Integer. It is not used further below.
         iNumPoint = pFeatureClass.FeatureCount(Nothing)
 
         ' With the default True, only selected features are visited, and an empty selection writes
@@ -766,10 +767,12 @@ Error_Handler:
             pFeature = pFeaCursor.NextFeature
         End While
 
+        If Not pFeaCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeaCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeaCursor)
         Exit Sub
 ErrHandler:
         ' An error stops the loop. Features stored before it keep their new values.
         MsgBox(Err.Description)
+        If Not pFeaCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFeaCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeaCursor)
     End Sub
 
 #End Region
