@@ -44,7 +44,7 @@ Namespace SWAT_PM
         If (Not skey Is Nothing) Then
             ' Only the subkey named after this class is removed. The PremierToolbars key itself
             ' stays in place.
-            skey.DeleteSubKey(name)
+            skey.DeleteSubKey(name, False)
             skey.Close()
         End If
     End Sub
