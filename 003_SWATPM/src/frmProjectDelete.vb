@@ -126,6 +126,7 @@ ErrHand:
             Dim masterWks As IFeatureWorkspace
             Dim tblMP As ITable
             Dim rowMP As IRow
+            Dim curMP As ICursor
             Dim RasNme As String
             Dim RasIdb As String
 
@@ -165,8 +166,11 @@ ErrHand:
             ' MasterProgress is removed with the other tables below. Only the first row is used.
             ' An empty table leaves rowMP as Nothing and ends in ErrHand.
             tblMP = masterWks.OpenTable("MasterProgress")
-            rowMP = tblMP.Search(Nothing, False).NextRow
+            curMP = tblMP.Search(Nothing, False)
+            rowMP = curMP.NextRow
             RasNme = rowMP.Value(tblMP.FindField("RasterGDB"))
+            If System.Runtime.InteropServices.Marshal.IsComObject(curMP) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(curMP)
+            curMP = Nothing
             RasNme = ProjNme & "\" & RasNme & ".mdb"
             ' "C:\P\RasterStore.mdb" becomes "C:\P\RasterStore.idb", which is removed later as a
             ' folder, not as a file.
@@ -249,17 +253,17 @@ ErrHand:
 
             If fs.FileExists(RasNme) Then DeleteFile(RasNme)
             If fs.FolderExists(RasIdb) Then DeleteFolder(RasIdb)
-        End If
 
-        ' Also shown when txtPrjDir is empty, in which case nothing was deleted.
-        MsgBox("Project Deleted!", MsgBoxStyle.OKOnly + MsgBoxStyle.Information, "ArcSWAT")
+            ' Shown only when txtPrjDir is not empty and the deletion finished.
+            MsgBox("Project Deleted!", MsgBoxStyle.OKOnly + MsgBoxStyle.Information, "ArcSWAT")
+        End If
         Me.Hide()
 
         Exit Sub
 ErrHand:
-        ' Every failure above lands here with the same message. Steps already completed are not
-        ' undone.
-        MsgBox("You do not have proper permissions to delete this SWAT project.", MsgBoxStyle.OKOnly + MsgBoxStyle.Exclamation, "ArcSWAT")
+        ' Every failure above lands here and its description is shown. Steps already completed are
+        ' not undone.
+        MsgBox("The SWAT project could not be fully deleted. Some parts may already have been removed." & vbCrLf & "Error " & Err.Number & ": " & Err.Description, MsgBoxStyle.OKOnly + MsgBoxStyle.Exclamation, "ArcSWAT")
     End Sub
 
     Private Sub frmProjectDelete_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
