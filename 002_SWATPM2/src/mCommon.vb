@@ -348,7 +348,7 @@ Module mCommon
         ''' </summary>
         Function SetExtent(ByRef pSrceExtent As IEnvelope, ByRef pTargetR As IRaster, ByRef dblMargin As Double) As IEnvelope
             On Error GoTo L0
-            Dim i As Short
+            Dim i As Integer
             Dim pExtent2Envlp As IEnvelope
             Dim pTargetRBandCol As IRasterBandCollection
             Dim pBand As IRasterBand
@@ -375,9 +375,7 @@ Module mCommon
                 ' i = 4 and XMax 880. A source edge outside the raster exits at i = 0, so the edge
                 ' stays at the raster edge.
                 Do
-                    ' The step count i is a Short, so a raster more than 32767 cells from the
-                    ' source edge overflows into the error handler. A cell size of zero never
-                    ' meets this test.
+                    ' A cell size of zero never meets this test.
                     If pTargetRProps.Extent.XMax - (pTargetRProps.MeanCellSize.X * (i)) <= (pSrceExtent.XMax + dblMargin) Then Exit Do
                     i = i + 1
                 Loop

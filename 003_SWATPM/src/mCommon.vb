@@ -438,13 +438,13 @@ Module mCommon
 
     '   Function to set the exntent
     Public Function SetExtent(ByRef pSrceExtent As IEnvelope, ByRef pTargetR As ESRI.ArcGIS.Geodatabase.IRaster, ByRef dblMargin As Double) As IEnvelope
-        ' If the step counter overflows past 32767 cells, or the raster calls fail, the error
+        ' If the step counter overflows, or the raster calls fail, the error
         ' branch reports the error and the function returns Nothing.
         On Error GoTo L0
 
         ' This local counter shadows the module-level i, so the loops leave the shared counter
         ' untouched.
-        Dim i As Short
+        Dim i As Integer
         Dim pNewEnvelope As IEnvelope
         Dim pRasterBandCol As ESRI.ArcGIS.DataSourcesRaster.IRasterBandCollection
         Dim pRasterBand As ESRI.ArcGIS.DataSourcesRaster.IRasterBand
