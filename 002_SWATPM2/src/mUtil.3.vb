@@ -244,8 +244,7 @@ ErrorHandler:
     End Function
 
     Public Function WS_OpenAccessDatabase(ByRef sDBName As String) As IFeatureWorkspace
-        ' Any failure returns Nothing without a message.
-        On Error Resume Next
+        ' A database that does not open raises its error to the caller.
         Dim pWS As IFeatureWorkspace
         Dim pWSFact As IWorkspaceFactory
 
@@ -259,8 +258,8 @@ ErrorHandler:
     Public Function WS_OpenAccessFeatureClass(ByRef sDBName As String, ByRef sFCName As String) As IFeatureClass
         Dim pWS As IFeatureWorkspace
         pWS = WS_OpenAccessDatabase(sDBName)
-        ' There is no handler here: if the database does not open, pWS is Nothing and this call
-        ' raises to the caller.
+        ' There is no handler here: if the database does not open, the error raises to the
+        ' caller.
         WS_OpenAccessFeatureClass = pWS.OpenFeatureClass(sFCName)
 
 ErrorHandler:

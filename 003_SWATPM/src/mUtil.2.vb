@@ -234,7 +234,7 @@ ErrHandler:
         Dim pFWS As IFeatureWorkspace
 
         'Set the workspace factory
-        On Error Resume Next
+        On Error GoTo 0
 
         pWSF = New AccessWorkspaceFactory
         pFWS = pWSF.OpenFromFile(sDBName, 0)
