@@ -218,9 +218,8 @@ exitfunc:
         Exit Function
 
 ErrorHandler:
-        ' Any failing step is skipped; if creation fails, the function returns Nothing with no
-        ' message.
-        Resume Next
+        ' A failing step shows its error and the function returns Nothing.
+        MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Error Number: " & Err.Number)
     End Function
     Function WS_CreateShapefile2(ByRef featWorkspace As IFeatureWorkspace, ByRef strName As String, _
                              ByRef geomType As esriGeometryType, Optional ByRef pFields As IFields = Nothing, Optional ByRef pCLSID As UID = Nothing) As IFeatureClass

@@ -50,7 +50,8 @@ Partial Module mUtil
         End If
         Return pShapeFeatureClass
 ErrHandler:
-        Resume Next
+        ErrHandler(Err.Number, Err.Description, "mutil", "WS_CreateShapefile", "")
+        Return Nothing
     End Function
     Function WS_CreateShapefile2(ByRef featWorkspace As ESRI.ArcGIS.Geodatabase.IFeatureWorkspace, _
         ByRef strName As String, _
@@ -312,7 +313,7 @@ ErrHandler:
         pUVRend.DefaultSymbol = pSMS
         ' Features whose value is not in the list are drawn with the plain circle default symbol.
         pUVRend.UseDefaultSymbol = True
-        Dim i, jday As Short
+        Dim i, jday As Integer
         Dim ij As Integer
         Dim bIsValue As Boolean
         Dim fClassCount As Integer
@@ -324,7 +325,7 @@ ErrHandler:
         pFields = pFeatCursor.Fields
         jday = pFields.FindField(FieldName)
         i = 0
-        Dim j As Short
+        Dim j As Integer
         ' The loop is bounded by the count from the same query filter as the cursor, not by
         ' NextFeature returning Nothing.
         Do While i <> fClassCount
@@ -336,7 +337,7 @@ ErrHandler:
             Dim sValue As String
             ' Keys are compared and stored as strings, so values that print the same share one
             ' class.
-            sValue = CStr(pFeature.Value(jday))
+            sValue = Convert.ToString(pFeature.Value(jday))
             ' Does the value already exist in the renderer?
             bIsValue = False
             ' This is a linear scan of the values already added, so duplicates keep one entry and
@@ -355,6 +356,8 @@ ErrHandler:
             End If
             i = i + 1
         Loop
+        If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeatCursor)
+        pFeatCursor = Nothing
         ' The ramp has exactly one colour per distinct value, handed out in the order the values
         ' were added. For example, 3 distinct codes give a ramp of 3 colours.
         pRandomColorRamp.Size = pUVRend.ValueCount
@@ -683,8 +686,9 @@ ErrHandler:
             pFeatClass = pInDataset
             pFLayer = conv_FeatureClassToFeatureLayer(pFeatClass)
         ElseIf TypeOf pInDataset Is ESRI.ArcGIS.Geodatabase.ITable Then
-            pFeatClass = pInDataset
-            pFLayer = conv_FeatureClassToFeatureLayer(pFeatClass)
+            ' A table that is not a feature class has no geometry for a feature layer.
+            MsgBox("Dataset is not feature data")
+            Exit Function
         Else
             ' Any other dataset type returns Nothing after the message.
             MsgBox("Dataset is not feature data")
