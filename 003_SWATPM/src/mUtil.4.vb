@@ -38,6 +38,8 @@ Module mUtil
         End If
 
         pPTFCur.InsertFeature(pFBuf1)
+        pPTFCur.Flush()
+        If System.Runtime.InteropServices.Marshal.IsComObject(pPTFCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pPTFCur)
     End Sub
 
     ''' <summary>
@@ -395,7 +397,7 @@ NextCode:
         Dim pFld As IFields
         pFld = pSrceFL.FeatureClass.Fields
         Dim pOutFClss As IFeatureClass
-        ' The output class is created only when the source class is not inside a feature dataset.
+        ' The output class is created in the workspace, or in the source's feature dataset when it has one.
         If pSrceFClss.FeatureDataset Is Nothing Then
             If Not bNewOutName Then
                 'delete outname file if it exists
@@ -428,6 +430,8 @@ NextCode:
             ' The output reuses the source field set and shape field name, so copied buffers line
             ' up field for field.
             pOutFClss = pFeatWorkspace.CreateFeatureClass(sOutName, pFld, Nothing, Nothing, esriFeatureType.esriFTSimple, pSrceFClss.ShapeFieldName, "")
+        Else
+            pOutFClss = pSrceFClss.FeatureDataset.CreateFeatureClass(sOutName, pFld, Nothing, Nothing, esriFeatureType.esriFTSimple, pSrceFClss.ShapeFieldName, "")
         End If
 
         Dim pQFtr As ITableSort
@@ -443,7 +447,11 @@ NextCode:
             pQFtr.Sort(Nothing)
         End If
         Dim pFCur As IFeatureCursor
-        pFCur = pQFtr.Rows
+        If pQFtr Is Nothing Then
+            pFCur = pSrceFClss.Search(pSortQFlt, False)
+        Else
+            pFCur = pQFtr.Rows
+        End If
         Dim pFtr As IFeature
         pFtr = pFCur.NextFeature
         Dim pGeom As IGeometry
