@@ -262,7 +262,7 @@ Partial Module mUtil
         If pTargetFDS Is Nothing Then
             If pSrceFC.FeatureDataset Is Nothing Then
                 If Not bNewOutName Then
-                    pEnumDataset = pTargetFDS.Subsets
+                    pEnumDataset = CType(pFeatureWS, IWorkspace).Datasets(esriDatasetType.esriDTFeatureClass)
                     pDataset = pEnumDataset.Next
 
                     Do Until pDataset Is Nothing
@@ -276,7 +276,7 @@ Partial Module mUtil
                     ' Each pass restarts the enumeration from the first dataset. The outer loop
                     ' ends only when a full pass finds no dataset with the current name.
                     Do
-                        pEnumDataset = pTargetFDS.Subsets
+                        pEnumDataset = CType(pFeatureWS, IWorkspace).Datasets(esriDatasetType.esriDTFeatureClass)
                         pDataset = pEnumDataset.Next
 
                         Do Until pDataset Is Nothing
@@ -480,7 +480,7 @@ L2:
         Dim pWorkspace As ESRI.ArcGIS.Geodatabase.IWorkspace
         Dim pEnumGeodatabaseDatasets As ESRI.ArcGIS.Geodatabase.IEnumDataset
         Dim pUID As ESRI.ArcGIS.esriSystem.IUID
-        Dim iCount As Object
+        Dim iCount As Object = 0
 
 
         pSrceFC = pSrceFL.FeatureClass
@@ -509,10 +509,13 @@ L2:
                 Loop
             Else
                 Do
+                    pEnumGeodatabaseDatasets.Reset()
+                    pExistDataset = pEnumGeodatabaseDatasets.Next
                     Do Until pExistDataset Is Nothing
                         If pExistDataset.BrowseName = sOutName Then
                             sOutName = sOutName & Str(iCount)
                             iCount = iCount + 1
+                            Exit Do
                         End If
                         pExistDataset = pEnumGeodatabaseDatasets.Next
                     Loop

@@ -69,7 +69,7 @@ Partial Module mUtil
 
                 If Not bNewOutName Then
                     ' See if shapefile exists in selected/specified folder
-                    pEDS = pTargetFDS.Subsets
+                    pEDS = CType(pFWS, IWorkspace).Datasets(esriDatasetType.esriDTFeatureClass)
                     pDS = pEDS.Next
 
 
@@ -86,10 +86,10 @@ Partial Module mUtil
                 Else
                     ' Make sure the name of the new shapefile is unique.
                     Do
-                        ' Subsets is enumerated again on each pass because the name has just
+                        ' The workspace datasets are enumerated again on each pass because the name has just
                         ' changed. The outer loop ends only after a full pass finds no dataset
                         ' with the current name.
-                        pEDS = pTargetFDS.Subsets
+                        pEDS = CType(pFWS, IWorkspace).Datasets(esriDatasetType.esriDTFeatureClass)
                         pDS = pEDS.Next
                         Do While Not pDS Is Nothing
                             If pDS.BrowseName = sOutName Then
@@ -315,7 +315,7 @@ ErrorHandler:
         If pFC.FeatureDataset Is Nothing Then
             '       Creating a new feature class in the database.
 
-            Dim value As Object
+            Dim value As Object = 0
 
             ' Without bNewOutName a feature class already named sOutName is deleted so the new one
             ' can take its place. Only the first match is removed.
@@ -330,6 +330,8 @@ ErrorHandler:
                 Loop
             Else
                 Do
+                    pDatasets.Reset()
+                    pDS2 = pDatasets.Next
                     Do Until pDS2 Is Nothing
                         If pDS2.BrowseName = sOutName Then
                             sOutName = sOutName & Str(value)
@@ -620,16 +622,17 @@ ErrorHandler:
 
             '   Check geometry type
             pFC = pFL.FeatureClass
-            ' The geometry type is taken from the first feature. A layer with no features leaves
-            ' pFeat as Nothing and raises an unhandled error.
+            ' The geometry type is taken from the feature class. A layer with no features leaves
+            ' pFeat as Nothing, so its shape is not read.
             pFCur = pFL.Search(Nothing, False)
             pFeat = pFCur.NextFeature
-            pGeom = pFeat.Shape
+            If Not pFeat Is Nothing Then pGeom = pFeat.Shape
 
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFCur)
             pFCur = Nothing
             pFeat = Nothing
 
-            If pGeom.GeometryType <> geomType Then
+            If pFC.ShapeType <> geomType Then
                 MsgBox("This is not pertinent geometric type", MsgBoxStyle.Critical)
                 Editor_StartEditing = False
                 Exit Function
