@@ -368,7 +368,7 @@ ErrorHandler:
             pMap.AddLayer(pFeatureLayer)
             Layer_Add2 = pFeatureLayer
         ElseIf TypeOf pGeoDataset Is IFeatureLayer Then
-            pFeatureLayer = New FeatureLayer
+            pFeatureLayer = pGeoDataset
             pFeatureLayer.Name = sName
             pMap.AddLayer(pFeatureLayer)
             Layer_Add2 = pFeatureLayer
@@ -495,10 +495,13 @@ ErrorHandler:
                     pRL = .Layer(lLayerIndex)
                     pDS = pRL
                     pL = pRL
+                Else
+                    pDS = Nothing
                 End If
                 ' A workspace path with a trailing backslash also matches. For example, argument
                 ' "C:\Data" matches path "C:\DATA\".
-                If UCase(pDS.Workspace.PathName) = UCase(WorkspaceName) Or UCase(pDS.Workspace.PathName) = UCase(WorkspaceName) & "\" Then
+                If pDS Is Nothing Then
+                ElseIf UCase(pDS.Workspace.PathName) = UCase(WorkspaceName) Or UCase(pDS.Workspace.PathName) = UCase(WorkspaceName) & "\" Then
                     If UCase(pDS.Name) = UCase(DatasetName) Then
                         Layer_FindLayerByDataset = pL
                         Exit For
@@ -528,6 +531,7 @@ ErrorHandler:
         lIndex = Layer_Find(pMap, pLayer.Name)
         If lIndex = -1 Then
             Layer_delete = False
+            Exit Function
         End If
 
         pMap.DeleteLayer(pLayer)
@@ -581,7 +585,7 @@ ErrorHandler:
                 If TypeOf .Layer(i) Is IFeatureLayer Then
                     pFeatureLayer = CType(.Layer(i), IFeatureLayer)
                     pFeatureClass = pFeatureLayer.FeatureClass
-                    If pFeatureClass.ShapeType = eSel Then
+                    If pFeatureClass.ShapeType = Layer_ShapeToGeometryType(eSel) Then
                         FeatureLayers.Add(CType(pFeatureLayer, Object))
                     End If
                 End If
@@ -615,7 +619,7 @@ ErrorHandler:
                 If TypeOf .Layer(i) Is IFeatureLayer Then
                     pFeatureLayer = CType(.Layer(i), IFeatureLayer)
                     pFeatureClass = pFeatureLayer.FeatureClass
-                    If pFeatureClass.ShapeType = eSel Then
+                    If pFeatureClass.ShapeType = Layer_ShapeToGeometryType(eSel) Then
                         pMap.DeleteLayer(pFeatureLayer)
                     End If
                 End If
@@ -626,6 +630,14 @@ ErrorHandler:
 ErrorHandler:
         MsgBox("Unable to process command - DeleteFeatureLayers.")
     End Sub
+
+    Private Function Layer_ShapeToGeometryType(ByVal eSel As ESRI.ArcGIS.Geometry.esriShapeType) As esriGeometryType
+        Select Case eSel
+            Case ESRI.ArcGIS.Geometry.esriShapeType.esriShapePolygon : Return esriGeometryType.esriGeometryPolygon
+            Case ESRI.ArcGIS.Geometry.esriShapeType.esriShapeMultipoint : Return esriGeometryType.esriGeometryMultipoint
+            Case Else : Return CType(eSel, esriGeometryType)
+        End Select
+    End Function
 
 
     Public Sub Layer_DeleteAllFeatureLayers(ByRef pMap As IMap)
