@@ -132,8 +132,8 @@ Partial Module mUtil
         If eFType = esriGeometryType.esriGeometryPoint Then
             pPoint = New Point
             ' The buffer distance is in the units of the feature's spatial reference.
-            pPoint = pTopoOp.Buffer(dblBufferValue)
-            pFeature.Shape = pPoint
+            pPolygon = pTopoOp.Buffer(dblBufferValue)
+            pFeature.Shape = pPolygon
         ElseIf eFType = esriGeometryType.esriGeometryPolygon Then
             pPolygon = New Polygon
             pPolygon = pTopoOp.Buffer(dblBufferValue)

@@ -163,6 +163,7 @@ Err_Renamed:
         pField = pFields.Field(pFields.FindField(FieldName))
 
         'clean pointer
+        If pTmpCursor IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pTmpCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pTmpCursor)
         pTmpCursor = Nothing
         pFields = Nothing
         pQFilter = Nothing
@@ -369,6 +370,7 @@ Err_Renamed:
                 Next
         End Select
 
+        pPB.SafeArray(0) = vArr
         pPnt = New DblPnt
         pPnt.SetCoords(0, 0)
         ' The block is written back only after all cells are recoded, so an error in the loops
@@ -534,15 +536,15 @@ ERR1:
 
         If eFType = esriGeometryType.esriGeometryPoint Then
             pPnt = New PointClass
-            pPnt = pTopo.Buffer(dblBufferValue)
-            pFeature.Shape = pPnt
+            pPoly = pTopo.Buffer(dblBufferValue)
+            pFeature.Shape = pPoly
         ElseIf eFType = esriGeometryType.esriGeometryPolygon Then
             pPoly = New PolygonClass
             pPoly = pTopo.Buffer(dblBufferValue)
             pFeature.Shape = pPoly
         ElseIf eFType = esriGeometryType.esriGeometryPolyline Then
             pPly = New PolylineClass()
-            pPly = pTopo.Buffer(dblBufferValue)
+            pPly = CType(pTopo.Buffer(dblBufferValue), ITopologicalOperator).Boundary
             pFeature.Shape = pPly
         End If
 
