@@ -324,9 +324,9 @@ ErrHandler:
         pQrySelSet.Search(Nothing, False, pQryFeatCur)
         pQryFeat = pQryFeatCur.NextFeature
 
-        ' The field index is read from the first feature before the loop, so pQrySelSet must hold
-        ' at least one feature. The same index is then used for every feature in the set.
-        i = pQryFeat.Fields.FindField(sQryFieldName)
+        ' The field index is read from the first feature before the loop; an empty pQrySelSet
+        ' gives an empty result. The same index is then used for every feature in the set.
+        If Not pQryFeat Is Nothing Then i = pQryFeat.Fields.FindField(sQryFieldName)
         While Not pQryFeat Is Nothing
             ' Str adds a leading space to non-negative numbers here too, and the value is not
             ' quoted, so both fields are expected to be numeric.

@@ -124,9 +124,9 @@ Partial Module mUtil
         pQrySet = pFeatSel.SelectionSet
         pQrySelSet.Search(Nothing, False, pQryCursor)
         pFeature = pQryCursor.NextFeature
-        ' The field index is read from the first feature before the loop, so pQrySelSet must hold
-        ' at least one feature.
-        ilngFldIdx = pFeature.Fields.FindField(sQryFieldName)
+        ' The field index is read from the first feature before the loop; an empty pQrySelSet
+        ' gives an empty result.
+        If Not pFeature Is Nothing Then ilngFldIdx = pFeature.Fields.FindField(sQryFieldName)
 
         Do Until pFeature Is Nothing
             pQFlt.WhereClause = sTargetFieldName & "=" & Str(pFeature.Value(ilngFldIdx))
@@ -421,9 +421,10 @@ eh:
             pFLayer = pLayer
             pFeatCursor = pFLayer.Search(Nothing, False)
             pFeature = pFeatCursor.NextFeature
-            ' The existence check reads the fields of the first feature, so the layer must hold at
-            ' least one feature. Raster layers get no such check.
-            If (pFeature.Fields.FindField(sFieldName) <> -1) Then
+            If System.Runtime.InteropServices.Marshal.IsComObject(pFeatCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFeatCursor)
+            ' The existence check reads the fields of the feature class. Raster layers get no such
+            ' check.
+            If (pFLayer.FeatureClass.Fields.FindField(sFieldName) <> -1) Then
                 MsgBox(sFieldName & " table arleady exists")
                 Exit Sub
             End If
@@ -519,7 +520,7 @@ eh:
         pName = pDs.FullName   'This is for input tbl
 
 
-        Dim idx As Short, ic As Integer, i As Short, ibgn As Integer, iend As Integer
+        Dim idx As Short, ic As Integer, i As Integer, ibgn As Integer, iend As Integer
         Dim pqf As IQueryFilter, fname, tname As String
         Dim pDSEnum As IEnumDataset, pFeatureClass As IFeatureClass, pFeature As IFeature
         Dim pFields As IFields, qrypFields As IFields, pNewFields As IFields
@@ -598,6 +599,9 @@ eh:
                 pCursor.InsertRow(pRowBuff)    'One row 's all field values are set thru this;   pRowBuff.Value(idx) = pRow.Value(idx)
             End If
         Next
+        pCursor.Flush()
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
+        pCursor = Nothing
 
         If bShowTOC = True Then     'Without this the output standalone table is not visible in TOC
 
@@ -612,7 +616,7 @@ eh:
 
             pMxDoc.UpdateContents()
         End If
-        Return pFeatureWorkspace.OpenFeatureClass(pTableName.Name)
+        Return pFeatureWorkspace.OpenTable(pTableName.Name)
 ' Any error shows a message and the function returns Nothing.
 err:
         MsgBox(Err.Description, MsgBoxStyle.Information, "CreateTable")
