@@ -314,6 +314,7 @@ Partial Module mUtil
             Case mshGEO_UNIT.eINCHES_mshGEO_UNIT
                 Unit_ZFactor = 0.0254
             Case mshGEO_UNIT.eYARDS_mshGEO_UNIT
+                Unit_ZFactor = 0.9144
         End Select
     End Function
 
@@ -442,7 +443,7 @@ Partial Module mUtil
         Do Until i > cnt
             ' UPGRADE_WARNING: Couldn't resolve default property of object vSearchVal. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             ' UPGRADE_WARNING: Couldn't resolve default property of object IDArry(i). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-            If vSearchVal = IDArry(i) Then
+            If vSearchVal = IDArry(LBound(IDArry) + i - 1) Then
                 FindValue = i
                 Exit Do
             End If
