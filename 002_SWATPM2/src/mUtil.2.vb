@@ -493,9 +493,8 @@ eh:
     Function LocationSupportsAccess(ByRef sContainer As String) As Boolean
 
         On Error GoTo eh
-        ' InStr compares case-sensitively here, so only the lower-case ".mdb" found anywhere in
-        ' the path counts.
-        LocationSupportsAccess = InStr(sContainer, ".mdb") > 0
+        ' InStr ignores case here, so ".mdb" or ".MDB" found anywhere in the path counts.
+        LocationSupportsAccess = InStr(1, sContainer, ".mdb", Microsoft.VisualBasic.CompareMethod.Text) > 0
 
         Exit Function
 eh:
@@ -645,8 +644,8 @@ eh:
     ''' <summary>
     ''' Deletes the dataset sName in sDir, removing pSrcL from the map first so no layer is left
     ''' over deleted data. If the dataset cannot be opened or sDir is empty, the first feature class
-    ''' named sName in pSrcL's workspace is deleted instead. Errors are skipped, and the result is
-    ''' True on every path.
+    ''' named sName in pSrcL's workspace is deleted instead. Errors are skipped. The result is False
+    ''' when nothing named sName is found or that feature class in pSrcL's workspace is not deleted.
     ''' </summary>
     Function WS_DeleteFile(ByRef pApp As ESRI.ArcGIS.Framework.IApplication, _
                            ByRef sDir As String, _
@@ -705,7 +704,12 @@ eh:
             Do While Not pChWkDS Is Nothing
                 ' BrowseName must equal sName exactly. Only the first match is deleted.
                 If pChWkDS.BrowseName = sName Then
+                    Err.Clear()
                     pChWkDS.Delete()
+                    If Err.Number = 0 Then
+                        WS_DeleteFile = True
+                        Exit Function
+                    End If
                     Exit Do
                 End If
                 pChWkDS = pEnumDS.Next
@@ -730,7 +734,7 @@ eh:
         pMap = Nothing
         pLayer = Nothing
 
-        WS_DeleteFile = True
+        WS_DeleteFile = False
     End Function
 
 

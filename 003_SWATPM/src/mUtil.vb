@@ -131,6 +131,7 @@ Partial Module mUtil
         ' features, nothing is edited and the function returns Nothing.
         Call pFeatureSelection.SelectFeatures(pPntQFlt, esriSelectionResultEnum.esriSelectionResultNew, False)
         If pEdtr.SelectionCount = 0 Then
+            pEdtr.StopEditing(False)
         Else
             ' The edit-selection cursor is fetched and the first feature read before the layer
             ' selection is cleared at the next step. Moving the clear above these lines would
@@ -725,9 +726,9 @@ error_handler:
         Dim n As Short
         Dim InactiveFlag As Object
 
-        ' n stops one short of the upper bound. For bounds 0 to 9, n = 9 - 0 - 1 = 8, so indices 0
-        ' to 8 are scanned.
-        n = UBound(inputArray) - LBound(inputArray) - 1     'Automatically knows lowbound
+        ' n reaches the upper bound. For bounds 0 to 9, n = 9 - 0 = 9, so indices 0
+        ' to 9 are scanned.
+        n = UBound(inputArray) - LBound(inputArray)     'Automatically knows lowbound
         For i = 0 To n
             If IsNothing(inputArray(i)) Then
                 Exit For
@@ -770,9 +771,9 @@ error_handler:
         '***************************************************************************
         On Error GoTo fin
 
-        ' Matches ".mdb" anywhere in the path and is case-sensitive. "C:\a.mdb\fc" gives True,
-        ' while "C:\A.MDB" gives False.
-        LocationSupportsAccess = (InStr(sContainer, ".mdb") > 0)
+        ' Matches ".mdb" anywhere in the path, ignoring case. "C:\a.mdb\fc" and "C:\A.MDB" both
+        ' give True.
+        LocationSupportsAccess = (InStr(1, sContainer, ".mdb", CompareMethod.Text) > 0)
         Exit Function
 fin:
         LocationSupportsAccess = False  'Default to Failure
@@ -1137,7 +1138,12 @@ fin:
             pTDS = pEnumDS.Next
             Do Until pTDS Is Nothing
                 If pTDS.BrowseName = sName Then
+                    Err.Clear()
                     pTDS.Delete()
+                    If Err.Number = 0 Then
+                        WS_DeleteFile = True
+                        Exit Function
+                    End If
                     Exit Do
                 End If
                 pTDS = pEnumDS.Next
@@ -1152,7 +1158,11 @@ fin:
         ' Matching a file here requires sName to include any extension, because the path is just
         ' sDir, a backslash and sName.
         If pFSO.FolderExists(sDir & "\" & sName) Or pFSO.FileExists(sDir & "\" & sName) Then
-            pFSO.DeleteFile(sDir & "\" & sName)
+            If pFSO.FolderExists(sDir & "\" & sName) Then
+                pFSO.DeleteFolder(sDir & "\" & sName)
+            Else
+                pFSO.DeleteFile(sDir & "\" & sName)
+            End If
             WS_DeleteFile = True
             Exit Function
         End If
@@ -1162,9 +1172,9 @@ fin:
         pMap = Nothing
         pL = Nothing
 
-        ' Every path through this function returns True, including the case where nothing matched
-        ' sName.
-        WS_DeleteFile = True
+        ' Reaching this point means nothing matched sName or the delete failed, so False is
+        ' returned.
+        WS_DeleteFile = False
         Exit Function
 
     End Function
@@ -1261,6 +1271,8 @@ errHandler:
 
         pDS = Nothing
         pEnumDS = Nothing
+        WS_DeleteClass = True
+        Exit Function
 errHandler:
 
     End Function
