@@ -146,11 +146,13 @@ Namespace SWAT_InputFileEdit
             ProcessInfo.UseShellExecute = False
             Process = System.Diagnostics.Process.Start(ProcessInfo)
             ' If the tool is still running after Timeout, reading ExitCode throws, and the handler
-            ' shows that message. Close is then skipped.
-            Process.WaitForExit(Timeout)
-            ExitCode = Process.ExitCode
-
-            Process.Close()
+            ' shows that message. Close still runs.
+            Try
+                Process.WaitForExit(Timeout)
+                ExitCode = Process.ExitCode
+            Finally
+                Process.Close()
+            End Try
             ExecuteCommand = ExitCode
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information)
