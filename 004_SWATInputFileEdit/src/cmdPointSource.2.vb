@@ -134,9 +134,10 @@ Public Class cmdPointSource
 
             End If
 
-            ' The COM references are dropped and a collection is forced so their runtime wrappers
-            ' release the database now. The framework polls Enabled often, so this whole read
-            ' repeats on each poll.
+            ' The cursor and row are released, the other COM references dropped and a collection
+            ' forced. The framework polls Enabled often, so this whole read repeats on each poll.
+            If Marshal.IsComObject(pRow) Then Marshal.ReleaseComObject(pRow)
+            If Marshal.IsComObject(pCursor) Then Marshal.ReleaseComObject(pCursor)
             pCursor = Nothing
 
             pRow = Nothing

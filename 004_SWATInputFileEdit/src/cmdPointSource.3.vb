@@ -128,8 +128,10 @@ Public Class cmdPointSource
                 bSetup = False
             End If
 
-            ' Drops the references to the cursor, row, table and workspace so the collection below
-            ' can release their COM objects.
+            ' Releases the row and cursor and drops the references to the table and workspace so
+            ' the collection below can release their COM objects.
+            Marshal.ReleaseComObject(pRow)
+            Marshal.ReleaseComObject(pCursor)
             pCursor = Nothing
             pRow = Nothing
             pTable = Nothing

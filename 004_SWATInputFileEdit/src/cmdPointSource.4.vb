@@ -128,8 +128,9 @@ Public Class cmdPointSource
             ' Any DoneModelSetup value other than 1 leaves setup incomplete.
             If rowProject.Value(rowProject.Fields.FindField("DoneModelSetup")) = 1 Then bSetup = True Else bSetup = False
 
-            ' References are cleared and a collection is forced so the cursor, table and workspace
-            ' wrappers can be released rather than held until a later collection.
+            ' The row and cursor are released, the other references cleared and a collection forced
+            ' so the table and workspace wrappers can be released rather than held until later.
+            Marshal.ReleaseComObject(rowProject) : Marshal.ReleaseComObject(enumRows)
             enumRows = Nothing : rowProject = Nothing : pTable = Nothing : pWs = Nothing : GC.Collect()
 
             If bSetup = True Then

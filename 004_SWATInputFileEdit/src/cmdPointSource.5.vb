@@ -126,13 +126,15 @@ End Sub
                 bSetup = False
             End If
 
+            Marshal.ReleaseComObject(pRow1)
+            Marshal.ReleaseComObject(pCur)
             pCur = Nothing
             pRow1 = Nothing
             pTab = Nothing
             pFWS = Nothing
 
-            ' Drops the cursor, table and workspace references and forces a collection, so their
-            ' COM wrappers can be released before the next refresh.
+            ' The row and cursor are released above. Dropping the table and workspace references
+            ' and forcing a collection lets their COM wrappers be released before the next refresh.
             GC.Collect()
 
             'Changes to prevent from the command enabled when the database is not swat 2005 version.

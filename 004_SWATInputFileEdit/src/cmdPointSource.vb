@@ -106,6 +106,8 @@ Public Class cmdPointSource
                 bSetup = False
 
             End If
+            Marshal.ReleaseComObject(pRowProg)
+            Marshal.ReleaseComObject(pCur)
             pCur = Nothing
             pRowProg = Nothing
             pTblProg = Nothing
