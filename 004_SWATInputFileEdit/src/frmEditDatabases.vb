@@ -64,7 +64,7 @@ Public Class frmEditDatabases
     End Sub
 
     ''' <summary>
-    ''' Shares the OK button's dispatch strings, but only for the first five branches.
+    ''' Shares the OK button's dispatch strings, without its message for an empty selection.
     ''' </summary>
     Private Sub lstTables_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstTables.DoubleClick
 
@@ -92,6 +92,21 @@ Public Class frmEditDatabases
 
             frmCropEditForm = New frmCropEdit
             frmCropEditForm.ShowDialog()
+
+        ElseIf lstTables.SelectedItem = "User Soils" Then
+
+            frmUsrSoilEditForm = New frmUsrSoilEdit
+            frmUsrSoilEditForm.ShowDialog()
+
+        ElseIf lstTables.SelectedItem = "User Weather Stations" Then
+            frmUserWgnEditForm = New frmUserWgnEdit
+            frmUserWgnEditForm.ShowDialog()
+        ElseIf lstTables.SelectedItem = "Septic WQ" Then
+            frmSeptWqEditForm = New frmSeptWqEdit
+            frmSeptWqEditForm.ShowDialog()
+        ElseIf lstTables.SelectedItem = "Low Impact Development (LID)" Then
+            frmLIDEditForm = New frmLIDEdit
+            frmLIDEditForm.ShowDialog()
         End If
 
     End Sub

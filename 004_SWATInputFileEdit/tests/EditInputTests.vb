@@ -130,6 +130,24 @@ Partial Public Class EditInputTests
     End Sub
 
     <Fact>
+    Public Sub DatabasesOpensTheUserWeatherStationsEditorOnADoubleClick()
+        SetUpProject()
+        Dim bOpened As Boolean = False
+        m_User.On("Edit SWAT Databases", Sub(f)
+                                             Dim lst As ListBox = CType(Ctl(f, "lstTables"), ListBox)
+                                             lst.SelectedItem = "User Weather Stations"
+                                             GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lst, {EventArgs.Empty})
+                                             f.Close()
+                                         End Sub)
+        m_User.On("Edit User Weather Stations Database", Sub(f)
+                                                             bOpened = True
+                                                             f.Close()
+                                                         End Sub)
+        Command("SWAT_InputFileEdit.cmdDatabases").OnClick()
+        Assert.True(bOpened)
+    End Sub
+
+    <Fact>
     Public Sub PointSourceEditsTheDataTypeAndConstantFlowOfItsSubbasin()
         SetUpProject()
         Dim sTxt As String = TxtInOut()
