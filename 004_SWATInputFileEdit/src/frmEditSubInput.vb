@@ -211,7 +211,7 @@ Namespace SWAT_InputFileEdit
 
         Private Sub cmdCancel_Click(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
             ' Both connections close before the form, and the Closing handler only closes
-            ' cnSwatParam when it is still open.
+            ' each connection when it is still open.
             cnSwatInput.Close()
             cnSwatParam.Close()
             Me.Close()
@@ -289,6 +289,10 @@ Namespace SWAT_InputFileEdit
         Private Sub frmEditSubInput_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
             If cnSwatParam.State = ConnectionState.Open Then
                 cnSwatParam.Close()
+            End If
+
+            If cnSwatInput.State = ConnectionState.Open Then
+                cnSwatInput.Close()
             End If
 
             If Not helpwin Is Nothing Then
