@@ -79,6 +79,7 @@ Public Class frmWriteInputFiles
 
         ' The parameter tables below are read through this new connection to m_wsnSwatGDB,
         ' replacing the one opened in Load or reopened above.
+        cnSwatParam.Close()
         cnSwatParam = New OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & m_wsnSwatGDB)
         cnSwatParam.Open()
 
