@@ -42,6 +42,7 @@ Public Class ComHruReports
 
         ' A new form is built on every click, so no state carries over from an earlier report
         ' window.
+        If frmReportForm IsNot Nothing Then frmReportForm.Dispose()
         frmReportForm = New frmHruReports
         frmReportForm.init(m_App)
         ' This call is modal and blocks until the user closes the form.

@@ -81,6 +81,7 @@ Public Class ComHruReports
         '
         'Create new HRU Reports form and split out analysis tables
         '
+        If frmReportForm IsNot Nothing Then frmReportForm.Dispose()
         frmReportForm = New frmHruReports()
         frmReportForm.init(m_App)
         ' ShowDialog blocks until the report form closes. frmReportForm is replaced with a new
