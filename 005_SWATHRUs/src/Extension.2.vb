@@ -11,7 +11,7 @@ Imports ESRI.ArcGIS.ArcMapUI
 Guid("1FC27342-758E-4EEA-835E-3DF27186AB18"), _
 ClassInterface(ClassInterfaceType.None), _
 ProgId("SWAT_HRUs.Extension")> _
-Public Class Extension
+Partial Public Class Extension
     Implements IExtension
     Implements IExtensionConfig
     Implements IPersistVariant
@@ -61,13 +61,13 @@ Public Class Extension
         End Get
     End Property
 
-    Public ReadOnly Property Description() As String Implements IExtension.Description
+    Public ReadOnly Property Description() As String Implements IExtensionConfig.Description
         Get
             Return "This extension prepaes HRU data for the SWAT model."
         End Get
     End Property
 
-    Public ReadOnly Property ProductName() As String Implements IExtension.ProductName
+    Public ReadOnly Property ProductName() As String Implements IExtensionConfig.ProductName
         Get
             Return "SWAT HRU Delineator"
         End Get
@@ -77,7 +77,7 @@ Public Class Extension
     ''' The state is only stored. Enabling or disabling the extension does not change what the
     ''' commands do.
     ''' </summary>
-    Public Property State() As esriExtensionState Implements IExtension.State
+    Public Property State() As esriExtensionState Implements IExtensionConfig.State
         Get
             Return m_state
         End Get
