@@ -86,6 +86,7 @@ Imports ESRI.ArcGIS.ADF.CATIDs
             ' without querying the database.
             lNumberOfLUClasses = pRow.Value(pRow.Fields.FindField("NumLuClasses"))
 
+            If Marshal.IsComObject(pCursor) Then Marshal.ReleaseComObject(pCursor)
             pCursor = Nothing
             pRow = Nothing
             pTable = Nothing
