@@ -121,7 +121,7 @@ ERR_HANDLER:
                             pFeaClass = pFeaLayer.FeatureClass
                             ' Only polygon layers are offered, because only polygon land use is
                             ' converted into a grid.
-                            If pFeaClass.ShapeType = esriGeometryType.esriGeometryPolygon Then
+                            If Not pFeaClass Is Nothing AndAlso pFeaClass.ShapeType = esriGeometryType.esriGeometryPolygon Then
                                 lstBox.Items.Add(pLayer.Name)
                             Else
                             End If
@@ -479,6 +479,7 @@ ERR_HANDLER:
         Exit Function
 ERR_HANDLER:
         MsgBox(Err.Description)
+        CheckVAT = False
     End Function
 
     ''' <summary>
@@ -541,6 +542,7 @@ ERR_HANDLER:
         Dim pTable As ITable
         Dim ipRasterConvert As IRasterConvertHelper
         Dim ipRasterAnalysisEnv As IRasterAnalysisEnvironment
+        Dim bDefaultEnvSet As Boolean
 
         On Error GoTo ERR_HANDLER
         System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
@@ -575,8 +577,10 @@ ERR_HANDLER:
         ' RestoreToPreviousDefaultEnvironment below, so the two calls must stay paired around the
         ' conversion.
         ipRasterAnalysisEnv.SetAsNewDefaultEnvironment()
+        bDefaultEnvSet = True
 
         FeatureToGrid = ipRasterConvert.ToRaster1(pGeoDS, "GRID", ipRasterAnalysisEnv)   ' As IRaster
+        bDefaultEnvSet = False
         ipRasterAnalysisEnv.RestoreToPreviousDefaultEnvironment()
 
         pRasterLayer = New RasterLayer
@@ -592,6 +596,7 @@ ERR_HANDLER:
 
         Exit Function
 ERR_HANDLER:
+        If bDefaultEnvSet Then ipRasterAnalysisEnv.RestoreToPreviousDefaultEnvironment()
         MsgBox(Err.Description)
     End Function
 
