@@ -535,10 +535,12 @@ Partial Module LUGridShp
                     pFilterD.WhereClause = "VALUE = " & iSeqn
 
                     ' Only the first row with VALUE equal to the sequence value is used. If no row
-                    ' matches, pTRowsD is Nothing, the field loop raises an error, and control
-                    ' passes to ErrHandler with the rows written so far left in the table.
+                    ' matches, no output row is written for this histogram row.
                     pFCursorD = pRelTab.Search(pFilterD, False)
                     pTRowsD = pFCursorD.NextRow
+                    If System.Runtime.InteropServices.Marshal.IsComObject(pFCursorD) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFCursorD)
+                    pFCursorD = Nothing
+                    If pTRowsD Is Nothing Then Continue For
 
                     ' The To bound is evaluated once before the loop starts, so reusing
                     ' iFieldDCount as the counter still visits every field of the matched row.
@@ -750,10 +752,10 @@ Partial Module LUGridShp
                         End If
 
                         If iMuidFieldPosition > 0 Then
-                            ' A MUID of another length does not change sTableStmuid here, so the
-                            ' previous row's derived value is stored under this key.
-                            sTableMuidString = pTRows.Value(iMuidFieldPosition)
+                            ' A MUID of another length gives an empty state code for this key.
+                            sTableMuidString = pTRows.Value(iMuidFieldPosition) & ""
                             htGridMuid.Add(pTRows.Value(iValueField), sTableMuidString)
+                            sTableStmuid = ""
 
                             If Len(sTableMuidString) = 5 Then
                                 sTableStmuid = StateDictionary(Microsoft.VisualBasic.Left(sTableMuidString, 2), "1") & Microsoft.VisualBasic.Right(sTableMuidString, 3) & ""
@@ -762,10 +764,13 @@ Partial Module LUGridShp
                                     sTableStmuid = StateDictionary(Microsoft.VisualBasic.Left(sTableMuidString, 2), "1") & "000"
                                 End If
                             End If
-                            ' The state-coded MUID is stored under the same key as the MUID.
+                            ' Without an STMUID field, the state-coded MUID is stored under the
+                            ' same key as the MUID.
                             ' Lookups below then read it from htGridStmuid whether it came from an
                             ' STMUID field or was derived from MUID.
-                            htGridStmuid.Add(pTRows.Value(iValueField), sTableStmuid)
+                            If iStmuidFieldPosition = 0 Then
+                                htGridStmuid.Add(pTRows.Value(iValueField), sTableStmuid)
+                            End If
 
                         End If
 
