@@ -17,6 +17,8 @@ Module LUGridShp
         Dim iColIndex As Integer
         Dim iRowCnt As Integer
         Dim val As Object
+        Dim pCursor As ICursor
+        Dim pRow As IRow
 
         'add a new column
 
@@ -44,13 +46,15 @@ Module LUGridShp
         iRowCnt = pJoinedVat.RowCount(Nothing)
 
         ' Grid row 0 holds the headers, so table row i is written to grid row i + 1.
+        pCursor = pJoinedVat.Search(Nothing, False)
         For i = 0 To iRowCnt - 1
-            val = pJoinedVat.GetRow(i).Value(iColIndex)
+            pRow = pCursor.NextRow()
+            val = pRow.Value(iColIndex)
             ' Null values show as empty cells.
             If IsDBNull(val) Then
                 frmLuSoils.FlexGridSoils.TextMatrix(i + 1, iColCnt - 1) = ""
             Else
-                frmLuSoils.FlexGridSoils.TextMatrix(i + 1, iColCnt - 1) = CStr(pJoinedVat.GetRow(i).Value(iColIndex) & "")
+                frmLuSoils.FlexGridSoils.TextMatrix(i + 1, iColCnt - 1) = CStr(val & "")
             End If
 
         Next
@@ -87,7 +91,7 @@ ErrHandler:
             pDatasetName = pDatasetNames.Next()
         Loop
 
-        If pDatasetName.Name = "" Then Exit Sub
+        If pDatasetName Is Nothing OrElse pDatasetName.Name = "" Then Exit Sub
 
         'create an output feature class name
         pFcName = New FeatureClassName
