@@ -432,6 +432,8 @@ Partial Module LUGridShp
             End If
             pRow = pCursor.NextRow
         Loop
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
+        pCursor = Nothing
 
         '----------------------------------------------------------------------
 
