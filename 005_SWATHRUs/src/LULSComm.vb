@@ -111,6 +111,8 @@ Imports ESRI.ArcGIS.ADF.CATIDs
             ' Only a DoneWSDDel value of 1 enables the command; every other value disables it, and
             ' bWsdDel mirrors the result. The shared paths above are set either way.
             If pRow.Value(pRow.Fields.FindField("DoneWSDDel")) = 1 Then
+                If Marshal.IsComObject(pRow) Then Marshal.ReleaseComObject(pRow)
+                If Marshal.IsComObject(pCursor) Then Marshal.ReleaseComObject(pCursor)
                 pCursor = Nothing
                 pRow = Nothing
                 pTable = Nothing
@@ -119,6 +121,8 @@ Imports ESRI.ArcGIS.ADF.CATIDs
                 bWsdDel = True
                 Return True
             Else
+                If Marshal.IsComObject(pRow) Then Marshal.ReleaseComObject(pRow)
+                If Marshal.IsComObject(pCursor) Then Marshal.ReleaseComObject(pCursor)
                 pCursor = Nothing
                 pRow = Nothing
                 pTable = Nothing
