@@ -127,6 +127,7 @@ Partial Public Class LUSoils
             ' Only a DoneWSDDel value of 1 enables land use and soil definition. bWsdDel records
             ' that result for other code.
             If pRow.Value(pRow.Fields.FindField("DoneWSDDel")) = 1 Then
+                Marshal.ReleaseComObject(pCursor)
                 pCursor = Nothing
                 pRow = Nothing
                 pTable = Nothing
@@ -136,6 +137,7 @@ Partial Public Class LUSoils
                 Return True
             End If
 
+            Marshal.ReleaseComObject(pCursor)
             pCursor = Nothing
             pRow = Nothing
             pTable = Nothing
