@@ -87,6 +87,7 @@ Partial Public Class LUSoils_CL
                 ' Only a value of 1 returns True. Any other value reaches the cleanup below and
                 ' returns False.
                 If rowProgress.Value(rowProgress.Fields.FindField("DoneWSDDel")) = 1 Then
+                    If System.Runtime.InteropServices.Marshal.IsComObject(aProgressCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(aProgressCur)
                     aProgressCur = Nothing
                     rowProgress = Nothing
                     tabLstProg = Nothing
@@ -94,6 +95,7 @@ Partial Public Class LUSoils_CL
                     bWsdDel = True
                     Return True
                 End If
+                If System.Runtime.InteropServices.Marshal.IsComObject(aProgressCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(aProgressCur)
                 aProgressCur = Nothing
                 rowProgress = Nothing
                 tabLstProg = Nothing
