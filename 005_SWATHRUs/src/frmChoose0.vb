@@ -303,7 +303,7 @@ Public Class frmChoose0
 158:                    pPolygonFeatClass = pFeatureCls
 159:                    pMergeFClass = pPolygonFeatClass
 160:                    arrayFields = mSwatUtil.CheckAndAddFieldsToArray(inputArray)
-161:                    If arrayFields Is Nothing Or arrayFields.Count = 0 Then Exit Sub
+161:                    If arrayFields Is Nothing OrElse arrayFields.Count = 0 Then Exit Sub
 162:
 163:                    If sCaseType = "landsoil" Then
 164:                        AttTablesArray = inputArray
@@ -349,7 +349,7 @@ Public Class frmChoose0
 195:
 196:                LUGridShp.CovDisk(CoverageName, strArray, i)
 197:                arrayFields = mSwatUtil.CheckAndAddFieldsToArray(inputArray)
-198:                If arrayFields Is Nothing Or arrayFields.Count = 0 Then Exit Sub
+198:                If arrayFields Is Nothing OrElse arrayFields.Count = 0 Then Exit Sub
 199:
 200:
 201:                If sCaseType = "landsoil" Then
@@ -386,7 +386,7 @@ Public Class frmChoose0
 226:
 227:                LUGridShp.Shpdisk(CoverageName, strArray, i)
 228:                arrayFields = mSwatUtil.CheckAndAddFieldsToArray(inputArray)
-229:                If arrayFields Is Nothing Or arrayFields.Count = 0 Then Exit Sub
+229:                If arrayFields Is Nothing OrElse arrayFields.Count = 0 Then Exit Sub
 230:
 231:
 232:                If sCaseType = "landsoil" Then
@@ -712,15 +712,15 @@ Public Class frmChoose0
 445:
 446:
 447:    Select Case sCaseType
-            ' The comparison with "count" is case-sensitive under the default Option Compare
-            ' Binary, so a field aliased "Count" is still listed. With no fields, pCount is -1 and
+            ' The comparison with "count" ignores case, so a field aliased "Count" is not
+            ' listed. With no fields, pCount is -1 and
             ' the loop does not run.
             Case "landuse"
 449:            LULSvariables.frmLuSoils.cmbGFields.Items.Clear()
 450:            For k = 0 To pCount
 451:                pField = arrayFields.Element(k)
 452:                pFieldName = pField.AliasName
-453:                If pFieldName <> "count" Then
+453:                If LCase(pFieldName) <> "count" Then
 454:                    LULSvariables.frmLuSoils.cmbGFields.Items.Add(CStr(pFieldName))
 455:
                     End If
@@ -732,7 +732,7 @@ Public Class frmChoose0
 459:            For k = 0 To pCount
 460:                pField = arrayFields.Element(k)
 461:                pFieldName = pField.AliasName
-462:                If pFieldName <> "count" Then
+462:                If LCase(pFieldName) <> "count" Then
 463:                    LULSvariables.frmLuSoils.cmbGFields2.Items.Add(CStr(pFieldName))
 464:
                     End If
@@ -848,11 +848,11 @@ Public Class frmChoose0
             Dim intIndexStmuid As Integer = pSWTable.FindField("STMUID")
             Dim intIndexValue As Integer = -1
 
-            ' On Error GoTo 0 below turns off the handler set at the top, so an error raised after
-            ' that point in the method goes to the caller instead of PROC_ERR.
+            ' On Error GoTo PROC_ERR below restores the handler set at the top, so an error raised
+            ' after that point in the method is reported by PROC_ERR.
             On Error Resume Next
             intIndexValue = pSWTable.FindField("VALUE")
-            On Error GoTo 0
+            On Error GoTo PROC_ERR
             ' FindField returns -1 for a missing field, so "VALUE_" is tried only when "VALUE" is
             ' absent. If neither exists, intIndexValue stays -1.
             If intIndexValue = -1 Then
