@@ -65,8 +65,8 @@ Public Class frmChoose0_a
 
             For i = 0 To ListBox1.SelectedItems.Count - 1
 
-                ' j counts selected names and k counts matching map layers. Every layer with that
-                ' name matches, so duplicate layer names make k run ahead of j.
+                ' j counts selected names and k counts matching map layers. Only the first layer
+                ' with that name is used, so duplicate layer names do not make k run ahead of j.
                 j = j + 1
                 sView(j) = ListBox1.SelectedItems.Item(i)
 
@@ -104,6 +104,8 @@ Public Class frmChoose0_a
                             ' Replaces the display name at index k with the file name read after
                             ' strWorkspacePath.
                             sView(k) = StrFileName
+
+                            Exit For
 
                         End If
 
