@@ -88,6 +88,8 @@ ErrorHandler:
         ' the dialog stays open.
         If Counter2 <> inputArray.Count Then
             MsgBox("The selected field doesn't exist in all of the tables", vbCritical, "ERROR")
+            mSDEStatusBar.Message(0) = ""
+            System.Windows.Forms.Cursor.Current = Cursors.Default
             Exit Sub
         End If
 
@@ -100,10 +102,18 @@ ErrorHandler:
         inFeatureClass_GeoDS = RasterPBoundaryFC
         RasterPBoundary_GeoDS = fieldRaster
 
-        If Not bCheckOverlap(RasterPBoundary_GeoDS, inFeatureClass_GeoDS) Then Exit Sub
+        If Not bCheckOverlap(RasterPBoundary_GeoDS, inFeatureClass_GeoDS) Then
+            mSDEStatusBar.Message(0) = ""
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            Exit Sub
+        End If
 
         outraster = ClipRaster(fieldRaster, inFeatureClass_GeoDS)
-        If outraster Is Nothing Then Exit Sub
+        If outraster Is Nothing Then
+            mSDEStatusBar.Message(0) = ""
+            System.Windows.Forms.Cursor.Current = Cursors.Default
+            Exit Sub
+        End If
 
         '''''''''''''''''''''''''''''''''
         Dim path As String = sTablesLocation
@@ -139,7 +149,7 @@ ErrorHandler:
         Me.Hide()
         Me.Close()
 
-        ' The status text is only cleared on this path. The error path leaves it showing.
+        ' The error path leaves the status text showing.
         mSDEStatusBar.Message(0) = ""
 
         pGeneralRaster = Nothing
