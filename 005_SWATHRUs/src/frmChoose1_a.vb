@@ -72,8 +72,10 @@ ErrorHandler:
             lstItems.Items.Add(sTempstr)
             pRow = pCursor.NextRow
         Loop
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
         Exit Sub
 ErrorHandler:
+        If Not pCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
         MsgBox(Err.Description)
     End Sub
 
