@@ -78,8 +78,10 @@ errHand:
             lstItems2.Items.Add(pRow.Value(usIndex))
             pRow = pCursor.NextRow
         Loop
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
         Exit Sub
 errHand:
+        If Not pCursor Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
         MsgBox(Err.Description)
     End Sub
 
