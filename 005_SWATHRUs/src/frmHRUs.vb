@@ -321,6 +321,7 @@ L0:
         ' otherwise be read as SplitHrus being present.
         pDS = Nothing
         pDS = pFWS.OpenTable("SplitHrus")
+        On Error GoTo L0
 
         If pDS Is Nothing Then
             ' define the fields of SplitHrus
@@ -387,6 +388,7 @@ L0:
         On Error Resume Next
         pDS = Nothing
         pDS = pFWS.OpenTable("LuExempt")
+        On Error GoTo L0
 
         If pDS Is Nothing Then
             ' define the fields of LuExempt
@@ -507,6 +509,9 @@ L0:
         ' References are dropped and a collection forced so the ArcObjects COM objects held by the
         ' cursor, row and workspace can be released.
         System.GC.Collect()
+        Exit Sub
+L0:
+        MsgBox(Err.Description, MsgBoxStyle.Information, "ArcSWAT")
     End Sub
 
 
@@ -587,7 +592,7 @@ L0:
                 pSQLcommand.Parameters.Clear()
                 pSQLcommand.Parameters.AddWithValue("@LANDUSE", dgLuSplit.Item(i, 0))
                 pSQLcommand.Parameters.AddWithValue("@SUBLU", dgLuSplit.Item(i, 1))
-                pSQLcommand.Parameters.AddWithValue("@PERCENT", dgLuSplit.Item(i, 2))
+                pSQLcommand.Parameters.AddWithValue("@PERCENT", dsSwat.Tables("tblSplitLu").Rows(i).Item("PERCENT", DataRowVersion.Original))
             End If
         Next i
 
@@ -598,7 +603,7 @@ L0:
         ' Refilling the grid from SplitHrus_edit would lose percent edits that are typed but not
         ' saved, so they are copied here first, skipping the deleted row. The array holds at most
         ' 21 values (indices 0 to 20).
-        Dim percs(20) As Integer
+        Dim percs(20) As Double
         Dim j As Integer
         'get percentages to refill datagrid
         j = 0

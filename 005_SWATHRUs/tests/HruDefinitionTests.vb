@@ -113,6 +113,39 @@ Partial Public Class HruAnalysisMenuTests
     End Sub
 
     <Fact>
+    Public Sub ASubLandUseWhosePercentWasEditedIsDeleted()
+        WithUncomb()
+        m_User.On("Sub-Landuse", Sub(f) PickCrop(f, "CORN"))
+        Dim nRows As Integer = -1
+        DefineHrus(Sub(f)
+                       Dim dg As DataGrid = SplitAgrl(f)
+                       dg(1, 2) = 30
+                       dg.CurrentRowIndex = 1
+                       CType(Ctl(f, "cmdDelSubLu"), Button).PerformClick()
+                       nRows = CType(dg.DataSource, System.Data.DataSet).Tables("tblSplitLu").Rows.Count
+                       CType(Ctl(f, "optDominant"), RadioButton).PerformClick()
+                   End Sub)
+        Assert.Equal(1, nRows)
+    End Sub
+
+    ''' <summary>Chooses AGRL to split and adds its first sub-land-use; gives the split's grid.</summary>
+    Private Shared Function SplitAgrl(ByVal f As Form) As DataGrid
+        CType(Ctl(f, "TabControl1"), TabControl).SelectedIndex = 1
+        CType(Ctl(f, "cboNewLu"), ComboBox).SelectedItem = "AGRL"
+        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Ctl(f, "cboNewLu"), {EventArgs.Empty})
+        CType(Ctl(f, "cmdAddSubLu"), Button).PerformClick()
+        Dim dg As DataGrid = CType(Ctl(f, "dgLuSplit"), DataGrid)
+        WaitFor(Function() dg.VisibleRowCount = 3)
+        Return dg
+    End Function
+
+    Private Shared Sub PickCrop(ByVal f As Form, ByVal sCrop As String)
+        Dim lst As ListBox = CType(Ctl(f, "lstCrops"), ListBox)
+        lst.SelectedItem = lst.Items.Cast(Of Object)().First(Function(o) CStr(o).StartsWith(sCrop))
+        CType(Ctl(f, "cmdOkOp"), Button).PerformClick()
+    End Sub
+
+    <Fact>
     Public Sub HruAnalysisReportsListsBothReportsAndShowsTheChosenOne()
         Dim sWork As String = WithUncomb()
         DefineHrus(Sub(f) CType(Ctl(f, "optDominant"), RadioButton).PerformClick())
