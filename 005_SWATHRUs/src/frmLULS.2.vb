@@ -203,6 +203,7 @@ GoodExit1:
             Next
         Catch ex As Exception
         End Try
+        If pJoinTable Is Nothing Then Exit Sub
         pJoinCVAT2 = pJoinTable.DisplayTable
         iColC = pJoinCVAT2.Fields.FieldCount
         iRowC = pJoinCVAT2.RowCount(Nothing)
