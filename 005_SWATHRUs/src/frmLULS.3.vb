@@ -338,6 +338,7 @@ Partial Friend Class frmLULS
                                 Do
                                     SLTextLine = pStrm.ReadLine()
                                     If SLTextLine Is Nothing Then Exit Do
+                                    If Strings.Trim(SLTextLine) = "" Then Continue Do
                                     fldName = (Strings.Left(SLTextLine, InStr(SLTextLine, ",") - 1))
                                     fldName = Strings.Trim(fldName)
                                     sThirdVal = Mid(SLTextLine, InStr(SLTextLine, ",") + 1)
@@ -408,6 +409,7 @@ Partial Friend Class frmLULS
                                 Do
                                     SLTextLine = pStrm.ReadLine()
                                     If SLTextLine Is Nothing Then Exit Do
+                                    If Strings.Trim(SLTextLine) = "" Then Continue Do
                                     fldName = Strings.Left(SLTextLine, InStr(SLTextLine, ",") - 1)
                                     fldName = Strings.Replace(Strings.Trim(fldName), """", "")
                                     sThirdVal = Mid(SLTextLine, InStr(SLTextLine, ",") + 1, InStrRev(SLTextLine, ",") - InStr(SLTextLine, ",") - 1)
@@ -510,7 +512,7 @@ Partial Friend Class frmLULS
                     iValue = -1
                     On Error Resume Next
                     iValue = pSWTable.FindField("VALUE")
-                    On Error GoTo 0
+                    On Error GoTo ERR1
                     'Handles if the user accidentally truncated the "VALUE" to "VALUE_" in the pws table.
                     If iValue = -1 Then
                         iValue = pSWTable.FindField("VALUE_")
@@ -669,7 +671,7 @@ Partial Friend Class frmLULS
                     ' The key is column 2 alone for SSURGO, user soils and single-code STATSGO,
                     ' and column 2 joined to column 3 for the combined STATSGO choices; for
                     ' example Stmuid 12345 and Seqn 3 give "123453".
-                    If optSSURGO.Checked = True Or optUserSoil.Checked = True Or (optStatsgo.Checked = True And (cboSTATSGO.Text = "Stmuid" Or cboSTATSGO.Text = "s5id")) Then
+                    If optSSURGO.Checked = True Or optUserSoil.Checked = True Or (optStatsgo.Checked = True And (cboSTATSGO.Text = "Stmuid" Or UCase(cboSTATSGO.Text) = "S5ID")) Then
                         SoilID = frmLuSoils.FlexGridSoils.get_TextMatrix(l, 2)
                         For sl = 1 To j
                             If SoilID = frmLuSoils.FlexGridSoils.get_TextMatrix(sl, 2) Then
@@ -702,10 +704,11 @@ Partial Friend Class frmLULS
                 ' receives the grid values in ascending order.
                 pHashList1 = New SortedList(100000)
                 ' Builds the remap: every grid value in column 0 maps to the grid value of the
-                ' first row that has the same soil code in column 2. Example: rows 10→A, 20→B,
+                ' first row that has the same soil code in column 2 (joined to column 3 for the
+                ' combined STATSGO choices). Example: rows 10→A, 20→B,
                 ' 30→A give 10→10, 20→20 and 30→10, so cells 10 and 30 fall into one class.
                 For l = 1 To j
-                    SoilID = frmLuSoils.FlexGridSoils.get_TextMatrix(l, 2)
+                    SoilID = sSoilKey(l)
                     ' Writing X into column 2 marks a row as already mapped, so each soil code is
                     ' handled once, by its first row. It also erases the soil codes from the grid;
                     ' the next pass of the loop reads them from the table again.
@@ -717,7 +720,7 @@ Partial Friend Class frmLULS
                         pHashList1.Add(dOldValueMin, iNewValue)
                         frmLuSoils.FlexGridSoils.set_TextMatrix(l, 2, "X")
                         For sl = 1 To j
-                            If SoilID = frmLuSoils.FlexGridSoils.get_TextMatrix(sl, 2) And frmLuSoils.FlexGridSoils.get_TextMatrix(sl, 2) <> "X" Then
+                            If SoilID = sSoilKey(sl) And frmLuSoils.FlexGridSoils.get_TextMatrix(sl, 2) <> "X" Then
                                 dOldValueMin = frmLuSoils.FlexGridSoils.get_TextMatrix(sl, 0)
                                 iNewValue = frmLuSoils.FlexGridSoils.get_TextMatrix(l, 0)
                                 pHashList1.Add(dOldValueMin, iNewValue)
@@ -866,7 +869,7 @@ Partial Friend Class frmLULS
                     sSoilTable = "stmuid+seqn"
                 Case "Stmuid+Name"
                     sSoilTable = "stmuid+name"
-                Case "S5ID"
+                Case "S5id"
                     sSoilTable = "s5id"
             End Select
         ElseIf optSSURGO.Checked Then
@@ -892,5 +895,13 @@ Partial Friend Class frmLULS
 ERR1:
         MsgBox(Err.Description)
     End Sub
+
+    ' Soil key of a grid row: column 2, joined to column 3 for the combined STATSGO choices.
+    Private Function sSoilKey(ByVal iRow As Integer) As String
+        sSoilKey = frmLuSoils.FlexGridSoils.get_TextMatrix(iRow, 2)
+        If optStatsgo.Checked = True And (cboSTATSGO.Text = "Stmuid+Seq" Or cboSTATSGO.Text = "Stmuid+Name") Then
+            sSoilKey = sSoilKey + frmLuSoils.FlexGridSoils.get_TextMatrix(iRow, 3)
+        End If
+    End Function
 
 End Class
