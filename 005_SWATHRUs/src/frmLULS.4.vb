@@ -4,8 +4,8 @@ Partial Friend Class frmLULS
 #Region "Soils Checks Code"
     ''' <summary>
     ''' Checks the soil codes in rows 1 to numRows of column 2 of frmLuSoils.FlexGridSoils against
-    ''' the database chosen by sSoilOption. It returns False only after reporting the first missing
-    ''' code, closing the connection first.
+    ''' the database chosen by sSoilOption. It returns False after reporting the first missing
+    ''' code or an error, closing the connection first.
     ''' </summary>
     Private Function CheckSoilCodes(ByVal sSoilOption As String, ByVal numRows As Integer) As Boolean
         'checks the selected soil database to make sure the current soil codes are there
@@ -275,6 +275,8 @@ Partial Friend Class frmLULS
             pStatusBar.Message(0) = ""
         Catch ex As Exception
             MsgBox("Error: " & ex.Message & " : " & sSoil)
+            cnSwatInput.Close()
+            Return False
         End Try
         cnSwatInput.Close()
         Return True
