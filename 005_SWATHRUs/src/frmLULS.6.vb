@@ -236,12 +236,12 @@ Partial Friend Class frmLULS
                 MsgBox("The upper slope limit entered is less than the upper limit for the previous class ... please correct.", MsgBoxStyle.Information, "ArcSWAT")
                 Exit Sub
             End If
-            ' The next-class check only runs below the second-to-last class. The last class is
-            ' open-ended, with a default upper limit of 9999.
-            If Val(cboClass.Text) < Val(cboClasses.Text) - 1 And Val(txtUpLimit.Text) > Val(FlexGridSlope.TextMatrix(Val(cboClass.Text) + 1, 2)) Then
-                MsgBox("The upper slope limit entered is higher than the upper limit for the next class ... please correct.", MsgBoxStyle.Information, "ArcSWAT")
-                Exit Sub
-            End If
+        End If
+        ' The next-class check only runs below the second-to-last class. The last class is
+        ' open-ended, with a default upper limit of 9999.
+        If Val(cboClass.Text) < Val(cboClasses.Text) - 1 AndAlso Val(txtUpLimit.Text) > Val(FlexGridSlope.TextMatrix(Val(cboClass.Text) + 1, 2)) Then
+            MsgBox("The upper slope limit entered is higher than the upper limit for the next class ... please correct.", MsgBoxStyle.Information, "ArcSWAT")
+            Exit Sub
         End If
         ' A class number equal to the class count has no next row, so only its own upper limit
         ' changes.
