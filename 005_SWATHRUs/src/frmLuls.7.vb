@@ -73,17 +73,21 @@ ErrHandler:
             If Trim(pcrow.Value(iField) & "") = "" Then
                 pcrow = Nothing
                 pValueCurs = ptable.Update(Nothing, False)
-                pcrow = pValueCurs.NextRow
-                Do Until pcrow Is Nothing
-                    ' Field 0 of each row is used as the row ID in pJoinCVAT2, and that row's
-                    ' VALUE is written into Mukey as text.
-                    i = pcrow.Value(0)
-                    pvRow = LULSvariables.pJoinCVAT2.GetRow(i)
-                    pcrow.Value(iField) = CStr(pvRow.Value(iValue))
-                    pValueCurs.UpdateRow(pcrow)
+                Try
                     pcrow = pValueCurs.NextRow
-                Loop
-                pValueCurs = Nothing
+                    Do Until pcrow Is Nothing
+                        ' Field 0 of each row is used as the row ID in pJoinCVAT2, and that row's
+                        ' VALUE is written into Mukey as text.
+                        i = pcrow.Value(0)
+                        pvRow = LULSvariables.pJoinCVAT2.GetRow(i)
+                        pcrow.Value(iField) = CStr(pvRow.Value(iValue))
+                        pValueCurs.UpdateRow(pcrow)
+                        pcrow = pValueCurs.NextRow
+                    Loop
+                Finally
+                    If System.Runtime.InteropServices.Marshal.IsComObject(pValueCurs) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pValueCurs)
+                    pValueCurs = Nothing
+                End Try
                 pcrow = Nothing
                 ptable = Nothing
                 pvRow = Nothing
