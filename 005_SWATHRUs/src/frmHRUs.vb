@@ -579,11 +579,9 @@ L0:
         End If
 
         Dim nRows As Integer
-        nRows = dgLuSplit.VisibleRowCount
-        ' The last visible row is the grid's blank new-row line, so the loop stops at
-        ' VisibleRowCount - 2 and scans only data rows. Only the row at CurrentRowIndex supplies
-        ' the delete parameters.
-        For i = 0 To nRows - 2
+        nRows = tbSplitLu.Rows.Count
+        ' Only the row at CurrentRowIndex supplies the delete parameters.
+        For i = 0 To nRows - 1
             If dgLuSplit.CurrentRowIndex = i Then
                 ' The delete matches all three columns, so only the selected sub-land-use row
                 ' goes, even when other rows share its land use. OleDb fills ? placeholders by
@@ -601,13 +599,12 @@ L0:
         pSQLcommand.ExecuteNonQuery()
 
         ' Refilling the grid from SplitHrus_edit would lose percent edits that are typed but not
-        ' saved, so they are copied here first, skipping the deleted row. The array holds at most
-        ' 21 values (indices 0 to 20).
-        Dim percs(20) As Double
+        ' saved, so they are copied here first, skipping the deleted row.
+        Dim percs(nRows) As Double
         Dim j As Integer
         'get percentages to refill datagrid
         j = 0
-        For i = 0 To LULSvariables.frmHRUsForm.dgLuSplit.VisibleRowCount - 2
+        For i = 0 To nRows - 1
             If dgLuSplit.CurrentRowIndex <> i Then
                 percs(j) = LULSvariables.frmHRUsForm.dgLuSplit.Item(i, 2)
                 j = j + 1

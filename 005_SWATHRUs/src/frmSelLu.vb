@@ -35,7 +35,8 @@ Public Class frmSelLu
         Dim cmd As OleDb.OleDbCommand
         Dim iCnt, i As Integer
         Dim sLuse As String
-        Dim iHold(20) As Integer
+        Dim iHold() As Object
+        Dim cmSplit As System.Windows.Forms.CurrencyManager
 
         ' A new land-use name takes precedence over the edited one. If both are blank, the row is
         ' inserted with an empty LANDUSE.
@@ -56,9 +57,11 @@ Public Class frmSelLu
         cmd.ExecuteNonQuery()
 
         'save existing hru percents
-        For i = 0 To LULSvariables.frmHRUsForm.dgLuSplit.VisibleRowCount - 2
+        cmSplit = CType(LULSvariables.frmHRUsForm.dgLuSplit.BindingContext(LULSvariables.frmHRUsForm.dgLuSplit.DataSource, LULSvariables.frmHRUsForm.dgLuSplit.DataMember), System.Windows.Forms.CurrencyManager)
+        ReDim iHold(cmSplit.Count - 1)
+        For i = 0 To cmSplit.Count - 1
             ' Percents are copied from column 2 before the refill, because reloading from the
-            ' table would drop edits not yet saved. iHold covers indexes 0 to 20.
+            ' table would drop edits not yet saved. iHold covers every row of the grid.
             iHold(i) = LULSvariables.frmHRUsForm.dgLuSplit(i, 2)
             iCnt = iCnt + 1
         Next

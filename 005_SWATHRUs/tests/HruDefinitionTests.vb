@@ -128,6 +128,24 @@ Partial Public Class HruAnalysisMenuTests
         Assert.Equal(1, nRows)
     End Sub
 
+    <Fact>
+    Public Sub AddingASubLandUseKeepsTheFractionalPercentsTyped()
+        WithUncomb()
+        Dim crops As New Queue(Of String)({"CORN", "SOYB"})
+        m_User.On("Sub-Landuse", Sub(f) PickCrop(f, crops.Dequeue()))
+        Dim percents As Object() = Nothing
+        DefineHrus(Sub(f)
+                       Dim dg As DataGrid = SplitAgrl(f)
+                       dg(0, 2) = 70.5
+                       dg(1, 2) = 29.5
+                       CType(Ctl(f, "cmdAddSubLu"), Button).PerformClick()
+                       WaitFor(Function() dg.VisibleRowCount = 4)
+                       percents = {dg(0, 2), dg(1, 2)}
+                       CType(Ctl(f, "optDominant"), RadioButton).PerformClick()
+                   End Sub)
+        Assert.Equal({70.5, 29.5}, percents.Select(Function(o) CDbl(o)).ToArray())
+    End Sub
+
     ''' <summary>Chooses AGRL to split and adds its first sub-land-use; gives the split's grid.</summary>
     Private Shared Function SplitAgrl(ByVal f As Form) As DataGrid
         CType(Ctl(f, "TabControl1"), TabControl).SelectedIndex = 1
