@@ -16,6 +16,7 @@ Public Class frmSelMissingLu
         ' end of Load, so LULSvariables.cnSwatInput is closed afterwards.
         LULSvariables.cnSwatInput = New OleDb.OleDbConnection("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & LULSvariables.m_wsnOutGDB)
         LULSvariables.cnSwatInput.Open()
+        Try
         ' Every crop is listed here, because any code may stand in for an unmatched one.
         cmdCrops = New OleDb.OleDbCommand("SELECT crop.CPNM, crop.CROPNAME FROM crop;", LULSvariables.cnSwatInput)
         cmdCrops.CommandTimeout = 30
@@ -28,7 +29,9 @@ Public Class frmSelMissingLu
         For i = 0 To tbCrops.Rows.Count - 1
             lstCrops.Items.Add(tbCrops.Rows(i).Item("CPNM") & " (" & tbCrops.Rows(i).Item("CROPNAME") & " )")
         Next i
-        LULSvariables.cnSwatInput.Close()
+        Finally
+            LULSvariables.cnSwatInput.Close()
+        End Try
     End Sub
     Private Sub lstCrops_SelectedValueChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstCrops.SelectedValueChanged
         If lstCrops.SelectedItems.Count > 0 Then
