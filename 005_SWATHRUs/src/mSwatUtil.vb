@@ -468,7 +468,7 @@ Public Function Dissolve( _
     Dim idx As Integer
     idx = pITable.FindField(sFieldName)
     If idx = -1 Then
-        MsgBox("There must be a field named + sFieldName")
+        MsgBox("There must be a field named " + sFieldName)
         Return Nothing
     End If
     
@@ -588,7 +588,7 @@ Public Sub DissolveGP( _
     Dim idx As Integer
     idx = pITable.FindField(sFieldName)
     If idx = -1 Then
-        MsgBox("There must be a field named + sFieldName")
+        MsgBox("There must be a field named " + sFieldName)
         Return
     End If
 
@@ -604,7 +604,7 @@ Public Sub DissolveGP( _
     vVariant = CreateObject("esriGeoprocessing.GPDispatch.1")
 
     With vVariant
-        .Dissolve_management(pInPutFeatCls, sOutPath & "\" & sOutName, sFieldName)
+        .Dissolve_management(IIf(bUseSelected, pInputFL, pInPutFeatCls), sOutPath & "\" & sOutName, sFieldName)
     End With
 
     Exit Sub '// For Safety
@@ -812,7 +812,7 @@ Public Function ExportToArcHydroFeatureDataset(ByVal pSrceDS As ESRI.ArcGIS.Geod
         Table_AddField(pTDSdest, "HydroID", True, esriFieldType.esriFieldTypeInteger, 10)
         pFCurs = pTDSdest.Search(Nothing, False)
         pFeat = pFCurs.NextFeature
-        iFldIndx = pFeat.Fields.FindField("HydroID")
+        iFldIndx = pTDSdest.FindField("HydroID")
         Do Until pFeat Is Nothing
             pFeat.Value(iFldIndx) = dblValueAdded + pFeat.Value(0)
             pFeat.Store()
@@ -858,7 +858,8 @@ Public Function Feature_CreateFeatureClassFromSelectedFeature(ByVal pSrceFL As E
     Dim pFCurs As ESRI.ArcGIS.Geodatabase.IFeatureCursor
     Dim pFeat As ESRI.ArcGIS.Geodatabase.IFeature
     Dim pEnumDS As ESRI.ArcGIS.Geodatabase.IEnumDataset
-    Dim i As Object
+    Dim i As Integer
+    Dim sBaseName As String
 
     pSrceFC = pSrceFL.FeatureClass
     pDS = pSrceFL
@@ -873,7 +874,7 @@ Public Function Feature_CreateFeatureClassFromSelectedFeature(ByVal pSrceFL As E
     If pTargetFDS Is Nothing Then
         If pSrceFC.FeatureDataset Is Nothing Then
             If Not bNewOutName Then
-                pEnumDS = pTargetFDS.Subsets
+                pEnumDS = pDS.Workspace.Datasets(esriDatasetType.esriDTFeatureClass)
                 pDS2 = pEnumDS.Next
                 Do Until pDS2 Is Nothing
                     If pDS2.BrowseName = sOutName Then
@@ -883,12 +884,13 @@ Public Function Feature_CreateFeatureClassFromSelectedFeature(ByVal pSrceFL As E
                     pDS2 = pEnumDS.Next
                 Loop
             Else
+                sBaseName = sOutName
                 Do
-                    pEnumDS = pTargetFDS.Subsets
+                    pEnumDS = pDS.Workspace.Datasets(esriDatasetType.esriDTFeatureClass)
                     pDS2 = pEnumDS.Next
                     Do Until pDS2 Is Nothing
                         If pDS2.BrowseName = sOutName Then
-                            sOutName = sOutName & Str(i)
+                            sOutName = sBaseName & CStr(i)
                             i = i + 1
                             GoTo Label1
                         End If
@@ -930,12 +932,13 @@ Label1:
                 pDS2 = pEnumDS.Next
             Loop
         Else
+            sBaseName = sOutName
             Do
                 pEnumDS = pTargetFDS.Subsets
                 pDS2 = pEnumDS.Next
                 Do Until pDS2 Is Nothing
                     If pDS2.BrowseName = sOutName Then
-                        sOutName = sOutName & Str(i)
+                        sOutName = sBaseName & CStr(i)
                         i = i + 1
                         GoTo Label
                     End If
