@@ -56,6 +56,7 @@ Public Class frmReports
 
         ' Cleared first so reports from the previously selected scenario never remain listed.
         lstReport.Items.Clear()
+        cmdOk.Enabled = False
 
         cboAnalysis.Items.Clear()
         cboAnalysis.Text = ""
@@ -82,6 +83,7 @@ Public Class frmReports
         Dim fso As New Scripting.FileSystemObject
 
         lstReport.Items.Clear()
+        cmdOk.Enabled = False
 
         If cboAnalysis.SelectedItem = "Auto-calibration" Then
             If fso.FileExists(m_wsnProject & "\Scenarios\" & lstSims.SelectedItem & "\TxtInOut\AutoCal\sceobjf.out") Then
@@ -195,7 +197,7 @@ Public Class frmReports
 
     Private Sub lstReport_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstReport.SelectedValueChanged
         ' cmdOk starts disabled in the designer and is enabled once a report is selected.
-        If lstReport.SelectedItem <> "" Then cmdOk.Enabled = True
+        cmdOk.Enabled = (lstReport.SelectedItem IsNot Nothing)
     End Sub
     Private Sub m_HelpItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' An existing help window is reused while noclose is True. Otherwise a new one is created.

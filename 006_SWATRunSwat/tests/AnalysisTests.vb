@@ -156,6 +156,28 @@ Partial Public Class SimulationTests
         viewer.Kill()
     End Sub
 
+    <Fact>
+    Public Sub ReportsOkWaitsForAReportOfTheAnalysisChosenLast()
+        NewProject()
+        Assert.True(Command("SWAT_RunSWAT.cmdRunSwat").Enabled)
+        For Each sFile As String In {"AutoCal\bestpar.out", "Sensitivity\sensresult.out"}
+            Directory.CreateDirectory(Path.GetDirectoryName(InWork("Scenarios\Sim1\TxtInOut\" & sFile)))
+            File.WriteAllText(InWork("Scenarios\Sim1\TxtInOut\" & sFile), sFile)
+        Next
+        Dim okEnabled As New List(Of Boolean)
+        m_User.On("SWAT Run Reports", Sub(f)
+                                          CType(Ctl(f, "lstSims"), ListBox).SelectedItem = "Sim1"
+                                          CType(Ctl(f, "cboAnalysis"), ComboBox).SelectedItem = "Auto-calibration"
+                                          CType(Ctl(f, "lstReport"), ListBox).SelectedItem = "The best parameter values"
+                                          okEnabled.Add(Ctl(f, "cmdOk").Enabled)
+                                          CType(Ctl(f, "cboAnalysis"), ComboBox).SelectedItem = "Sensitivity Analysis"
+                                          okEnabled.Add(Ctl(f, "cmdOk").Enabled)
+                                          Click(f, "cmdCancel")
+                                      End Sub)
+        Customize("Sensitivity/Calibration Reports").PerformClick()
+        Assert.Equal({True, False}, okEnabled)
+    End Sub
+
     <Theory>
     <InlineData("optBest", 4)>
     <InlineData("optGood", 5)>
