@@ -81,9 +81,10 @@ Namespace SWAT_InputFileGen
     Public Sub OnClick() Implements ESRI.ArcGIS.SystemUI.ICommand.OnClick
         ' The parentheses pass m_pApp by value, so init cannot reassign it.
         mWriteInputFiles.init((m_pApp))
-        mWriteInputFiles.mgt()
-        ' Reached only when mgt returns; if mgt throws, no message is shown.
-        MsgBox("Finished writing MGT table.", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information, "ArcSWAT")
+        ' Shown only when mgt returns True; if mgt fails or throws, no message is shown.
+        If mWriteInputFiles.mgt() Then
+            MsgBox("Finished writing MGT table.", MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information, "ArcSWAT")
+        End If
     End Sub
     Public Sub OnCreate(ByVal hook As Object) Implements ESRI.ArcGIS.SystemUI.ICommand.OnCreate
         m_pApp = hook
