@@ -115,12 +115,14 @@ Public Class cmdWeather : Implements ICommand
             ' This command needs only DoneSoilLand. Both branches drop the same references before
             ' returning.
             If pRow.Value(pRow.Fields.FindField("DoneSoilLand")) = 1 Then
+                ReleaseComObject(pCursor)
                 pCursor = Nothing
                 pRow = Nothing
                 pTable = Nothing
                 pWSF = Nothing
                 Return True
             Else
+                ReleaseComObject(pCursor)
                 pCursor = Nothing
                 pRow = Nothing
                 pTable = Nothing
