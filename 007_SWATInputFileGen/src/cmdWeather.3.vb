@@ -132,6 +132,7 @@ Namespace SWAT_InputFileGen
             End If
             '''''''''''''''''
             If pRow.Value(pRow.Fields.FindField("DoneSoilLand")) = 1 Then
+                Marshal.ReleaseComObject(pCursor)
                 pCursor = Nothing
                 pRow = Nothing
                 pNewTable = Nothing
@@ -139,6 +140,7 @@ Namespace SWAT_InputFileGen
 
                 Return True
             Else
+                Marshal.ReleaseComObject(pCursor)
                 pCursor = Nothing
                 pRow = Nothing
                 pNewTable = Nothing
