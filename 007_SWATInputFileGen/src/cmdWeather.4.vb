@@ -134,6 +134,7 @@ Public Class cmdWeather
             ' The button is enabled only after the soil and land use step is recorded as done.
             ' Both branches release the COM references first.
             If prowMasProg.Value(prowMasProg.Fields.FindField("DoneSoilLand")) = 1 Then
+                Marshal.ReleaseComObject(pcurMasProg)
                 pcurMasProg = Nothing
                 prowMasProg = Nothing
                 pTable = Nothing
@@ -142,6 +143,7 @@ Public Class cmdWeather
 
                 Enabled = True
             Else
+                Marshal.ReleaseComObject(pcurMasProg)
                 pcurMasProg = Nothing
                 prowMasProg = Nothing
                 pTable = Nothing

@@ -160,6 +160,7 @@ namespace SWAT_InputFileGen
                 // object comparison. A null or any other value disables it.
                 if (Conversions.ToBoolean(Operators.ConditionalCompareObjectEqual(pWsnRow.get_Value(pWsnRow.Fields.FindField("DoneSoilLand")), (object)1, false)))
                 {
+                    Marshal.ReleaseComObject(pCursor);
                     pCursor = null;
                     pWsnRow = null;
                     pWsnTable = null;
@@ -168,6 +169,7 @@ namespace SWAT_InputFileGen
                 }
                 else
                 {
+                    Marshal.ReleaseComObject(pCursor);
                     pCursor = null;
                     pWsnRow = null;
                     pWsnTable = null;
