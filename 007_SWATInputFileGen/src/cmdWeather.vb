@@ -110,7 +110,10 @@ Public Class cmdWeather
             End If
             ' This command itself depends only on DoneSoilLand. Any value other than 1 disables
             ' it, whatever DoneModelSetup holds.
-            If pRow3.Value(pRow3.Fields.FindField("DoneSoilLand")) = 1 Then
+            Dim bDoneSoilLand As Boolean = (pRow3.Value(pRow3.Fields.FindField("DoneSoilLand")) = 1)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pRow3) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pRow3)
+            If System.Runtime.InteropServices.Marshal.IsComObject(pTableCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pTableCursor)
+            If bDoneSoilLand Then
                 pTableCursor = Nothing
                 pRow3 = Nothing
                 pTable3 = Nothing
