@@ -112,7 +112,7 @@ Public Class cmdWriteAll : Implements ICommand
 
     Public ReadOnly Property Name() As String Implements ICommand.Name
         Get
-            Name = "Weather Stations"
+            Name = "Write All"
         End Get
     End Property
 

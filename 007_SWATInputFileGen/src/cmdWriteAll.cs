@@ -196,9 +196,7 @@ namespace SWAT_InputFileGen
             get
             {
                 string functionReturnValue = null;
-                // This returns the same Name as cmdWeather. The menu locates items by ProgId
-                // rather than by this value.
-                functionReturnValue = "Weather Stations";
+                functionReturnValue = "Write All";
                 return functionReturnValue;
             }
         }

@@ -148,7 +148,7 @@ Public Class cmdWriteAll
     End Property
     Public ReadOnly Property Name() As String Implements ICommand.Name
         Get
-            Name = "Weather Stations"
+            Name = "Write All"
 
         End Get
     End Property
