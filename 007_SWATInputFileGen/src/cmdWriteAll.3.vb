@@ -173,7 +173,7 @@ Public Class cmdWriteAll
 
     Public ReadOnly Property Name() As String Implements ESRI.ArcGIS.SystemUI.ICommand.Name
         Get
-            Name = "Weather Stations"
+            Name = "Write All"
         End Get
     End Property
 
@@ -255,7 +255,10 @@ Public Class cmdWriteAll
         pProDial.Description = "MGT file. #9 of 14 files"
         pStepPro.Step()
         pStepPro.Show()
-        Call mgt()
+        If mgt() = False Then
+            pProDial.HideDialog()
+            Exit Sub
+        End If
 
         pProDial.Description = "CHM file. #10 of 14 files"
         pStepPro.Step()
