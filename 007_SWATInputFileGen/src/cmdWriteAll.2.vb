@@ -136,7 +136,7 @@ Public Class cmdWriteAll : Implements ICommand
         ' Nothing is passed as the cancel tracker and 0 as the parent window handle.
         pProg = pProgDlgFact.Create(Nothing, 0)
         pProg.MinRange = 0
-        pProg.MaxRange = 12
+        pProg.MaxRange = 15
         pProg.StepValue = 1
         pProgDlg = pProg
         pProgDlg.Title = "ArcSWAT - Write Input Files"

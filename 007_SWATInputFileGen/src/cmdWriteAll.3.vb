@@ -200,7 +200,7 @@ Public Class cmdWriteAll
         pFact = New ProgressDialogFactoryClass
         pStepPro = pFact.Create(Nothing, 0)
         pStepPro.MinRange = 0
-        pStepPro.MaxRange = 12
+        pStepPro.MaxRange = 15
         pStepPro.StepValue = 1
         pProDial = pStepPro
 

@@ -186,9 +186,9 @@ Public Class cmdWriteAll
         ' pTrackCan is never assigned, so the dialog is created without a cancel tracker.
         _pStepProg = pProgD.Create(pTrackCan, 0)
         _pStepProg.MinRange = 0
-        ' The range is 0 to 16 with a step of 1. Each file below advances the bar by one step
+        ' The range is 0 to 17 with a step of 1. Each file below advances the bar by one step
         ' before it is written.
-        _pStepProg.MaxRange = 16
+        _pStepProg.MaxRange = 17
         _pStepProg.StepValue = 1
         _pProgDlg = _pStepProg
         _pProgDlg.Title = "ArcSWAT - Write Input Files"
