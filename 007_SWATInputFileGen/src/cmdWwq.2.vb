@@ -35,11 +35,15 @@ Public Class cmdWwq
         ' A Nothing filter returns every row. Recycling is False so the row returned can be edited
         ' and stored.
         pCursor = pTable.Search(Nothing, False)
+        Try
         ' Only the first row returned is updated.
         pRow = pCursor.NextRow
         'there should only be 1 record in this 1-record table, so no need to check ID number
         pRow.Value(pTable.FindField("DoneModelSetup")) = 1        '1 indicates TRUE; in Access database this is considered 'yes'
         pRow.Store()
+        Finally
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
+        End Try
 
         pRow = Nothing
         pCursor = Nothing

@@ -107,10 +107,14 @@ Public Class cmdWwq
         Dim pcursor As ICursor
         pcursor = pITable.Search(Nothing, False)
         Dim prow As IRow
-        prow = pcursor.NextRow
-        'update masterprogress
-        prow.Value(pITable.FindField("DoneModelSetup")) = 1
-        prow.Store()
+        Try
+            prow = pcursor.NextRow
+            'update masterprogress
+            prow.Value(pITable.FindField("DoneModelSetup")) = 1
+            prow.Store()
+        Finally
+            If IsComObject(pcursor) Then ReleaseComObject(pcursor)
+        End Try
         prow = Nothing
         pcursor = Nothing
         pITable = Nothing
