@@ -83,6 +83,7 @@ Public Class ComWdReports
                 ' Only a value of 1 counts as finished; any other value disables the button and
                 ' clears the flag.
                 If pRow.Value(pRow.Fields.FindField("DoneWSDDel")) = 1 Then
+                    If System.Runtime.InteropServices.Marshal.IsComObject(pCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCur)
                     pCur = Nothing
                     pRow = Nothing
                     pTable = Nothing
@@ -92,6 +93,7 @@ Public Class ComWdReports
                     pWS = Nothing
                     Enabled = True
                 Else
+                    If System.Runtime.InteropServices.Marshal.IsComObject(pCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCur)
                     pCur = Nothing
                     pRow = Nothing
                     pTable = Nothing
