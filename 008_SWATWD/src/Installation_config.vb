@@ -78,7 +78,12 @@ Public Class Installation_config
             Dim Command As String = """" & Executable & """" & Params
             ' Waits up to 10000 ms for the registration to finish.
             ExitCode = ExecuteCommand(ESRIRegAsm, Command, 10000)
+            If ExitCode <> 0 Then
+                Throw New System.Configuration.Install.InstallException("ESRIRegAsm failed with exit code " & ExitCode & ".")
+            End If
 
+        Catch Ex As System.Configuration.Install.InstallException
+            Throw
         Catch Ex As Exception
             MsgBox(Ex.Message, MsgBoxStyle.Information)
         End Try
@@ -122,7 +127,7 @@ Public Class Installation_config
 
     ''' <summary>
     ''' Command1 is the program and Command2 its argument string. On any exception the message is
-    ''' shown and 0 is returned.
+    ''' shown and -1 is returned.
     ''' </summary>
     Public Shared Function ExecuteCommand(Command1 As String, Command2 As String, Timeout As Integer) As Integer
 
@@ -137,16 +142,19 @@ Public Class Installation_config
 
             proc = Process.Start(ProcessInfo)
 
-            ' If the process is still running after Timeout, reading ExitCode throws, and the
-            ' Catch returns 0.
-            proc.WaitForExit(Timeout)
+            ' If the process is still running after Timeout, the handle is released and the
+            ' Catch returns -1.
+            If Not proc.WaitForExit(Timeout) Then
+                proc.Close()
+                Throw New TimeoutException("The process did not exit within the timeout.")
+            End If
 
             ExecuteCommand = proc.ExitCode
 
             proc.Close()
         Catch Ex As Exception
             MsgBox(Ex.Message, MsgBoxStyle.Information)
-            Return Nothing
+            Return -1
         End Try
     End Function
 End Class
