@@ -355,9 +355,9 @@ Partial Public Class SWEditor
                     lngTargetHydroIDFld = pTargetGeo2.Fields.FindField("HydroID")
 
                     pFeatSubDAT = obj
-                    ' Shifts the new reservoir so that it sits exactly on the subbasin's outlet
-                    ' point.
-                    MoveFeatures(pFeatSubDAT, pPnt2)  'move the monitoring point 
+                    ' When an outlet location was found, shifts the new reservoir so that it sits
+                    ' exactly on the subbasin's outlet point.
+                    If Not pPnt2 Is Nothing Then MoveFeatures(pFeatSubDAT, pPnt2) 'move the monitoring point 
                     pFeatSubDAT.Value(pFeatSubDAT.Fields.FindField("POINTID")) = pFeatSubDAT.Value(0)
                     ' These columns are set by position, not by name, so they rely on the
                     ' MonitoringPoint field order. Column 10 gets the type code "R", and column 12
