@@ -88,6 +88,7 @@ Friend Class SWTxtFileHandler
             ' If it is write then delete any file with this name and
             ' Create the file
             Case FileOpen_Renamed.vbWrite
+                OpenTextFile = True
                 If FileExist(m_strFilePath & m_strFileName) Then
                     Kill(m_strFilePath & m_strFileName)
                 End If
@@ -95,6 +96,7 @@ Friend Class SWTxtFileHandler
                 FileOpen(m_iFileID, m_strFilePath & m_strFileName, OpenMode.Output)
 
             Case FileOpen_Renamed.vbRead
+                OpenTextFile = True
                 FileOpen(m_iFileID, m_strFilePath & m_strFileName, OpenMode.Input)
                 SetRowCount()
 
@@ -106,6 +108,7 @@ Friend Class SWTxtFileHandler
 ' caller.
 ErrorHandler:
         MsgBox("OpenTextFile:" & Err.Description)
+        OpenTextFile = False
         Resume Next
     End Function
 
@@ -367,8 +370,8 @@ ErrorHandler:
             PrintLine(iFN, strData1)
         Loop
 
-        ' Close all the files
-        FileClose()
+        ' Close the temp file and the original
+        FileClose(iFN, m_iFileID)
 
         ' The original must be gone before the temp copy can take its name.
         Kill(m_strFilePath & m_strFileName)
