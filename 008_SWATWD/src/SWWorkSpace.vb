@@ -353,14 +353,14 @@ L0:
         pDS = pEDS.Next
         While Not pDS Is Nothing
             pSL = pDS
-            ' The exclusive schema lock is taken first, and the map layer is removed before
+            ' The map layer is removed first, and the exclusive schema lock is taken before
             ' Delete, so neither the lock nor the map holds on to the dataset. The lock is then
             ' set back to shared.
-            pSL.ChangeSchemaLock(esriSchemaLock.esriExclusiveSchemaLock)
             pLyr = mAGUtil.lyr_findbyDataset(Me.m_pApp, pDS, exist)
             If exist Then
                 pMap.DeleteLayer(pLyr)
             End If
+            pSL.ChangeSchemaLock(esriSchemaLock.esriExclusiveSchemaLock)
             pDS.Delete()
             pSL.ChangeSchemaLock(esriSchemaLock.esriSharedSchemaLock)
             pSL = Nothing
@@ -699,7 +699,7 @@ L0:
             '   adding the value to the first fields
             pFCur = pFC.Search(Nothing, False)
             pFeat = pFCur.NextFeature
-            fldIdx = pFeat.Fields.FindField("HydroID")
+            fldIdx = pFC.FindField("HydroID")
             While Not pFeat Is Nothing
                 pFeat.Value(fldIdx) = dblValueAdded + pFeat.Value(0)
                 pFeat.Store()
@@ -748,7 +748,6 @@ L0:
     End Function
     Public Function createGeodatabase(ByRef sGDBName As String, ByRef eGDBType As mxeSWGDBType) As IFeatureWorkspace
         Dim FS As Scripting.FileSystemObject
-        Dim rslt As Object
         Dim clsType As System.Type = _
             System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
         FS = CreateObject("Scripting.FileSystemObject")
@@ -761,7 +760,7 @@ L0:
         ' file.
         If Not (FS.FileExists(Me.m_dir(Me.m_iDirIndex))) Then
             'Create new geodatabase
-            rslt = mAGUtil.ws_createmdb(Me.m_dir(mxeSWDir.mxeSWDirProject), sGDBName, True)
+            Me.m_pGDBWS(eGDBType) = mAGUtil.ws_createmdb(Me.m_dir(mxeSWDir.mxeSWDirProject), sGDBName, True)
         Else
             'Remove the existing geodatabase
             Dim respond As MsgBoxResult
@@ -917,6 +916,7 @@ L0:
 
             pInFeat = pInFCur.NextFeature
         End While
+        If System.Runtime.InteropServices.Marshal.IsComObject(pInFCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pInFCur)
         Return pOutFC
         '
 L0:
