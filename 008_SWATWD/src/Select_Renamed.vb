@@ -320,6 +320,7 @@ ErrorHandler:
 
                 pSel1.Search(Nothing, False, pFeatureCursor)
                 pRow = pFeatureCursor.NextFeature
+                If Marshal.IsComObject(pFeatureCursor) Then Marshal.ReleaseComObject(pFeatureCursor)
 
                 ' Type values are compared as strings. With Option Strict Off, the field value
                 ' converts implicitly.
@@ -338,7 +339,6 @@ ErrorHandler:
                         Else
                             outletType = "W"
                         End If
-                        pFeatureSelection.Clear()
 
                     ElseIf outletTypeAtThisLocation = "P" Or outletTypeAtThisLocation = "D" Or outletTypeAtThisLocation = "S" Then
 
@@ -381,6 +381,8 @@ ErrorHandler:
                         outletType = "T"
                     Else
                         pFeatureSelection.Clear()
+                        m_pFeedbackEnv = Nothing
+                        m_bIsMouseDown = False
                         mSWGlobal.frmMainForm.WindowState = System.Windows.Forms.FormWindowState.Normal
                         Exit Sub
                     End If
@@ -417,6 +419,7 @@ ErrorHandler:
                     End If
                     pRow = pFeatureCursor.NextFeature
                 End While
+                If Marshal.IsComObject(pFeatureCursor) Then Marshal.ReleaseComObject(pFeatureCursor)
 
                 If Not valid_redefine Then
                     MsgBox("At least one of the selected location was not redefined" & vbCr & "Permit Compliance System or Point source of discharge", MsgBoxStyle.Exclamation, "ArcSWAT")
@@ -449,12 +452,14 @@ ErrorHandler:
                         '"D" = DWC
                         '"I" = Inlet to watershed
                         MsgBox("At least one of the selected points is an inlet or point source. Please select again.", MsgBoxStyle.Information, "ArcSWAT")
+                        If Marshal.IsComObject(pFeatureCursor) Then Marshal.ReleaseComObject(pFeatureCursor)
                         pFeatureSelection.Clear()
                         pActiveView.Refresh()
                         Exit Sub
                     End If
                     pRow = pFeatureCursor.NextFeature
                 End While
+                If Marshal.IsComObject(pFeatureCursor) Then Marshal.ReleaseComObject(pFeatureCursor)
                 ' This is reached only when every selected row passed the check above.
                 mSWGlobal.frmMainForm.cmdDelineateWatershed.Enabled = True
                 mSWGlobal.frmMainForm.cmdUndo.Enabled = True

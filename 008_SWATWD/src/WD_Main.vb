@@ -336,6 +336,7 @@ L0:
                 'Check the type of first selected point
                 selSet.Search(Nothing, False, pFeatureCursor)
                 pFeature = pFeatureCursor.NextFeature()
+                If Marshal.IsComObject(pFeatureCursor) Then Marshal.ReleaseComObject(pFeatureCursor)
                 ' The field index is looked up once on the first row and reused for every row of
                 ' the selection below. This works because all rows come from the same monitoring
                 ' point layer.
@@ -393,6 +394,8 @@ L0:
                         newPtType = "T"
                     Else
                         pFeatSel.Clear()
+                        m_pFeedbackEnv = Nothing
+                        m_bIsMouseDown = False
                         frmMain.DefInstance.WindowState = FormWindowState.Normal
                         Exit Sub
                     End If
@@ -426,6 +429,7 @@ L0:
                     End If
                     pFeature = pFeatureCursor.NextFeature()
                 End While
+                If Marshal.IsComObject(pFeatureCursor) Then Marshal.ReleaseComObject(pFeatureCursor)
                 'Show warning message if at least one of the selected location was not redefined
                 If Not booAllLocationRedefined Then
                     MsgBox("At least one of the selected location was not redefined" + vbCr + "Permit Compliance System or Point source of discharge", _
@@ -447,12 +451,14 @@ L0:
                     ptType = pFeature.Value(intPtTypeN)
                     If ptType = "P" Or ptType = "D" Or ptType = "I" Or ptType = "W" Then
                         MsgBox("At least one of the selected points is an inlet or point source. Please select again.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "ArcSWAT")
+                        If Marshal.IsComObject(pFeatureCursor) Then Marshal.ReleaseComObject(pFeatureCursor)
                         pFeatSel.Clear()
                         pActiveView.Refresh()
                         Exit Sub
                     End If
                     pFeature = pFeatureCursor.NextFeature()
                 End While
+                If Marshal.IsComObject(pFeatureCursor) Then Marshal.ReleaseComObject(pFeatureCursor)
                 ' The count covers every selected row, all of which passed the type check above.
                 MsgBox(CStr(selSet.Count) & " outlets selected.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "ArcSWAT")
             End If
