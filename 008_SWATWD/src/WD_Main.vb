@@ -173,9 +173,13 @@ End Class
     Public ReadOnly Property ITool_Cursor() As Integer Implements ESRI.ArcGIS.SystemUI.ITool.Cursor
         Get
             Dim lRet As Integer
+            Static hCursor As Integer
             ' The cursor comes from image 2 of the main form's ImageList1, so that list must hold
             ' at least three images.
-            lRet = CInt(frmMain.DefInstance.ImageList1.Images(2))
+            If hCursor = 0 Then
+                hCursor = CType(frmMain.DefInstance.ImageList1.Images(2), System.Drawing.Bitmap).GetHicon().ToInt32()
+            End If
+            lRet = hCursor
 
             ITool_Cursor = lRet
         End Get
@@ -356,7 +360,6 @@ L0:
                             Exit Sub
                         Else
                             newPtType = "W"
-                            pFeatSel.Clear()
                         End If
                     ElseIf ptType = "P" Or ptType = "D" Or ptType = "S" Then
                         If ptType = "P" Or ptType = "D" Then
