@@ -251,6 +251,8 @@ Partial Friend Class frmMain
 123:            pRow.Value(m_pTable.FindField("WshdGrid")) = m_dsn(SWWorkspace.mxeSWDSN.mxeSWDSN_RWSD)
 124:            pRow.Value(m_pTable.FindField("ClipDemGrid")) = m_dsn(SWWorkspace.mxeSWDSN.mxeSWDSN_RCLIPDEM)
 125:            pRow.Store()
+            If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
+            pCursor = Nothing
 126:
 127:
         End If
@@ -325,10 +327,9 @@ Partial Friend Class frmMain
 195:        'format MonitoringPoint.lyr
 196:        Rend_ApplyLyrFile(m_pApp, m_pMPFL, "Type", strAppPath & "LayerFiles\MonitoringPoint.lyr")
 197:        m_pMxDoc.UpdateContents()
-        ' From here on, errors no longer go to errhand. They leave the method without reaching
-        ' ExitSub, so selections stay set and DatasetCleanUp is not called. Only the renderer
-        ' steps above are best-effort.
-        On Error GoTo 0
+        ' From here on, errors go to errhand again. Only the renderer steps above are
+        ' best-effort.
+        On Error GoTo errhand
 198:
 199:
 200:        m_pApp.StatusBar.Message(0) = "Updating featureclasses"
@@ -448,6 +449,8 @@ Partial Friend Class frmMain
 308:        pRow = pCursor.NextRow
 309:        pRow.Value(m_pTable.FindField("DoneWSDDel")) = 1
 310:        pRow.Store()
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
+        pCursor = Nothing
 311:
 312:        bWshdDone = True
         ' Both completion flags are set only on the full success path, after DoneWSDDel is
