@@ -51,6 +51,7 @@ Partial Friend Class frmMain
         ' that stored value is always converted.
         If CancelEdit Or numarea > CInt(gxdic.Item(mxePST.ePST_propTotalAccArea)) Then
             MsgBox(("Input correct value!"), MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "ArcSWAT")
+            e.Cancel = True
         Else
 
             If Val(txtThresholdArea.Text) > 0 Then
@@ -139,7 +140,7 @@ errHand:
         gxStep = gxStep + 1
 
         pSAOp = New RasterMathOps
-        If chkMask.CheckState = CheckState.Checked Then
+        If chkMask.CheckState = CheckState.Checked AndAlso txtMask.Text <> "" Then
             If txtMask.Text <> "" Then
                 'If check mask checkbox is checked, the extraction is based on the mask layer
                 If m_maskrl Is Nothing Then
