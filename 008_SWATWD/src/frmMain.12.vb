@@ -97,6 +97,7 @@ Partial Friend Class frmMain
 ErrHandler:
         ' Any failure above ends here, so bolResAdded stays False.
         MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Add points")
+        mSWGlobal.frmMainForm.Show()
         Exit Sub
     End Sub
     Private Sub cmdResvAdd_ClickOLD(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
@@ -213,6 +214,7 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Error Number: " & Err.Number)
+        Me.Show()
         Exit Sub
     End Sub
     ''' <summary>

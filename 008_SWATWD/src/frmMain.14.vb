@@ -341,6 +341,7 @@ ErrHandler:
         ' Any runtime error in the handler above lands here through On Error GoTo and is passed to
         ' the shared error handler.
         mErrorHandler.ErrHandler(Err.Number, Err.Description, "WatershedDelineation", "cmdOpenWS", gxerl)
+        frmMainForm.Show()
     End Sub
 
     Private Sub m_HelpItem_Click(ByVal sender As System.Object, _

@@ -256,6 +256,7 @@ Partial Friend Class frmMain
         Exit Sub
 ErrHandler:
         Call ErrHandler(Err.Number, Err.Description, "frmmain", "cmdOpenDem", gxerl)
+        Call frmMainForm.Show()
     End Sub
 
     Private Sub chkMask_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkMask.CheckStateChanged

@@ -211,6 +211,7 @@ closeHandler:
         Exit Sub
 errHanler:
         ErrHandler(Err.Number, Err.Description, "WatershedDelineation", "cmdOpenBurnIn_in", gxerl)
+        frmMainForm.Show()
     End Sub
 
     '' Choose mask to either open or create one
@@ -384,6 +385,7 @@ errHanler:
         Exit Sub
 errHanler:
         ErrHandler(Err.Number, Err.Description, "WatershedDelineation", "cmdOpenMask", gxerl)
+        frmMainForm.Show()
     End Sub
 
 #End Region

@@ -428,6 +428,7 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Remove points")
+        frmMainForm.Show()
         Exit Sub
     End Sub
 
@@ -491,6 +492,7 @@ ErrHandler:
         Exit Sub
 ErrHandler:
         MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Add points")
+        frmMainForm.Show()
         Exit Sub
     End Sub
 
