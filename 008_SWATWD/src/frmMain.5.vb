@@ -127,6 +127,8 @@ Partial Friend Class frmMain
         pRow = pCursor.NextRow
 
         strProjectName = pRow.Value(pRow.Fields.FindField("RasterGDB"))
+        If System.Runtime.InteropServices.Marshal.IsComObject(pCursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCursor)
+        pCursor = Nothing
 
         ' Holds the raster database path without an extension. ".mdb" is appended where dataset
         ' paths are built from it.
@@ -208,7 +210,7 @@ Partial Friend Class frmMain
             pDS = Nothing
 
             pDS = pEnumDS.Next
-            On Error GoTo 0
+            On Error GoTo ErrHandler
         Loop
 
         ' This pass must follow the grid pass. A raster found in both places keeps its grid path,
@@ -273,7 +275,7 @@ Partial Friend Class frmMain
                 pRasDS = m_pRGDBWS.OpenRasterDataset("TargetDem")
             End If
 
-            On Error GoTo 0
+            On Error GoTo ErrHandler
             If Not pRasDS Is Nothing Then
                 m_tdemgds = cvs_rds2r(pRasDS)
                 pConRas = m_tdemgds
@@ -529,12 +531,13 @@ Partial Friend Class frmMain
                 ' A missing Watershed or ClipDem raster is tolerated here. The matching member is
                 ' then left unassigned.
                 On Error Resume Next
+                pRasDS = Nothing
                 If bRasterInGrid.Item("Watershed") = 1 Then
                     pRasDS = pRasWS.OpenRasterDataset("Watershed")
                 Else
                     pRasDS = m_pRGDBWS.OpenRasterDataset("Watershed")
                 End If
-                On Error GoTo 0
+                On Error GoTo ErrHandler
 
                 If Not pRasDS Is Nothing Then
                     m_pWSDGDS = cvs_rds2r(pRasDS)
@@ -542,12 +545,13 @@ Partial Friend Class frmMain
 
                 gxerl = 7
                 On Error Resume Next
+                pRasDS = Nothing
                 If bRasterInGrid.Item("ClipDem") = 1 Then
                     pRasDS = pRasWS.OpenRasterDataset("ClipDem")
                 Else
                     pRasDS = m_pRGDBWS.OpenRasterDataset("ClipDem")
                 End If
-                On Error GoTo 0
+                On Error GoTo ErrHandler
 
                 If Not pRasDS Is Nothing Then
                     m_pClipDEMGDS = cvs_rds2r(pRasDS)
