@@ -49,7 +49,7 @@ Partial Friend Class frmMain
 
         ' The threshold may not exceed the total accumulated area; Or evaluates both sides, so
         ' that stored value is always converted.
-        If CancelEdit Or numarea > CInt(gxdic.Item(mxePST.ePST_propTotalAccArea)) Then
+        If CancelEdit Or numarea > CLng(gxdic.Item(mxePST.ePST_propTotalAccArea)) Then
             MsgBox(("Input correct value!"), MsgBoxStyle.OkOnly + MsgBoxStyle.Exclamation, "ArcSWAT")
             e.Cancel = True
         Else

@@ -656,7 +656,7 @@ Partial Friend Class frmMain
             End If
             ' Shows the allowed threshold range as 0.5% to 100% of the total accumulated area. For
             ' example, a total of 20000 shows "(100 - 20000)".
-            lblArea.Text = "Area: (" & CInt(gxdic.Item(mxePST.ePST_propTotalAccArea) * 0.005) & " - " & CInt(gxdic.Item(mxePST.ePST_propTotalAccArea)) & ")"
+            lblArea.Text = "Area: (" & CLng(gxdic.Item(mxePST.ePST_propTotalAccArea) * 0.005) & " - " & CLng(gxdic.Item(mxePST.ePST_propTotalAccArea)) & ")"
         End If
 
         If gxdic.Exists(mxePST.ePST_txtBurnInPath) Then

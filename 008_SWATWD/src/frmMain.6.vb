@@ -147,7 +147,7 @@ EventExitSub:
         onProcessing(gxPrg, gxStep, "Checking mask ....", 0.0001)
         gxStep = gxStep + 1
         pMO = New ESRI.ArcGIS.SpatialAnalyst.RasterMathOpsClass
-        If chkMask.CheckState = System.Windows.Forms.CheckState.Checked Then 'use mask to extract subarea and burn-in
+        If chkMask.CheckState = System.Windows.Forms.CheckState.Checked AndAlso txtMask.Text <> "" Then 'use mask to extract subarea and burn-in
             If txtMask.Text <> "" Then ' if mask has value 
                 If Not m_maskrl Is Nothing Then 'check the mask layer for existing?
                     m_pExtrOp = setRAOperator(mxeSAOp.mxeSAOpExtr, m_pRAEnv, m_sdemgds, m_pTempWS)
@@ -299,7 +299,7 @@ EventExitSub:
         m_lngThreshold = CInt(lblThresholdCellNum.Text)
         ' The allowed range shown runs from 0.5% to 100% of the total area, e.g. "Area: (4500000 -
         ' 900000000)".
-        lblArea.Text = "Area: (" & CInt(gxdic.Item(mxePST.ePST_propTotalAccArea) * 0.005) & " - " & CInt(gxdic.Item(mxePST.ePST_propTotalAccArea)) & ")"
+        lblArea.Text = "Area: (" & CLng(gxdic.Item(mxePST.ePST_propTotalAccArea) * 0.005) & " - " & CLng(gxdic.Item(mxePST.ePST_propTotalAccArea)) & ")"
         
         'update the disable state here
         Call persistvar(gxdic, mxePST.ePST_dirtyFlowDirAcc, True)
