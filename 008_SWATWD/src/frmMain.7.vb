@@ -65,15 +65,14 @@ Partial Friend Class frmMain
 
         On Error GoTo ErrorHandler
         m_pMxDoc = m_pApp.Document
-        RemoveLuLayers(m_pMxDoc, ws_openWorkspace(m_pWS.wsn(SWWorkspace.mxeSWDir.mxeSWDirGrid), mxeWSType.mxeWSTypeRaster), ws_openWorkspace(m_pWS.wsn(SWWorkspace.mxeSWDir.mxeSWDirFGDB), mxeWSType.mxeWSTypeFGDB))
 
-        ' Cancel exits here, but the layers already removed by RemoveLuLayers above are not put
-        ' back.
+        ' Cancel exits here, before RemoveLuLayers removes any layer.
         If gxdic.Item(mxePST.ePST_dirtyStrDef) And optStreamDef(0).Checked Then
             gxMsgRet = MsgBox("If you proceed, the previous watershed delineation will be removed." & vbCrLf & "Continue?", MsgBoxStyle.OkCancel, "ArcSWAT")
             If gxMsgRet = vbCancel Then
                 Exit Sub
             Else
+                RemoveLuLayers(m_pMxDoc, ws_openWorkspace(m_pWS.wsn(SWWorkspace.mxeSWDir.mxeSWDirGrid), mxeWSType.mxeWSTypeRaster), ws_openWorkspace(m_pWS.wsn(SWWorkspace.mxeSWDir.mxeSWDirFGDB), mxeWSType.mxeWSTypeFGDB))
                 ResetMasterProgress_NewReclass(m_wsnOutGDB)
                 'delete all the featureclasses within a featuredataset except the ModelSubbasins, HRUs and outlets(WDoutlet for inlet, observed sources and also HRU based ones and MonitoringPoint for all other cases) featureclasse in case of re-do the stream definition
                 m_pWS.deleteDSinAccess(SWWorkspace.mxeSWWSType.mxeSWWSTypeFGDB, esriDatasetType.esriDTFeatureClass)
@@ -97,6 +96,7 @@ Partial Friend Class frmMain
         Else
             ' When nothing is dirty, or reaches are user defined, progress is reset without
             ' asking.
+            RemoveLuLayers(m_pMxDoc, ws_openWorkspace(m_pWS.wsn(SWWorkspace.mxeSWDir.mxeSWDirGrid), mxeWSType.mxeWSTypeRaster), ws_openWorkspace(m_pWS.wsn(SWWorkspace.mxeSWDir.mxeSWDirFGDB), mxeWSType.mxeWSTypeFGDB))
             ResetMasterProgress_NewReclass(m_wsnOutGDB)
         End If
         'remove all of the stream related layers
@@ -257,9 +257,9 @@ Partial Friend Class frmMain
             If Not pInFC Is Nothing Then
                 ws_deletedataset(m_pApp, pInFC) 'remove the original dataset for override purpose
             End If
-            ' On Error GoTo 0 turns ErrorHandler off for the rest of this sub. Errors from here on
-            ' go to the caller, and the cleanup under EndSub does not run.
-            On Error GoTo 0
+            ' ErrorHandler is turned back on for the rest of this sub, so errors from here on
+            ' reach the cleanup under EndSub.
+            On Error GoTo ErrorHandler
             'defien output outlet featureclass
             'outlets fields
             pFields = New Fields
@@ -441,10 +441,10 @@ Partial Friend Class frmMain
                             pPtPrj = pPtCol.Point(j) 'use projected to calculate, unprojected for writting
                             If pPRatio.X = pPtPrj.X And pPRatio.Y = pPtPrj.Y Then Exit For
                         Next
-                        Exit For
+                        If j = pPtCol.PointCount Then Exit For
                     Next
 
-                    ' pPath here is part 0, because the loop above exits after its first pass.
+                    ' pPath here is the part whose end is not the start of any other part.
                     If pPolyline.Length > 1.6 * m_dblCellsize Then
                         pPath.QueryPoint(esriSegmentExtension.esriExtendAtFrom, pPath.Length - 1.6 * m_dblCellsize, False, pPoint) 'make the point next to the outlet
                     Else
@@ -473,6 +473,8 @@ Partial Friend Class frmMain
                 pOutletFeat.Store()
                 pInputFeature = pInputFeatCur.NextFeature
             Loop
+            If System.Runtime.InteropServices.Marshal.IsComObject(pInputFeatCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pInputFeatCur)
+            pInputFeatCur = Nothing
 
             'create layer and link table for the outlets
             'create the layers which will be used in editing subbasins
@@ -523,6 +525,8 @@ Partial Friend Class frmMain
 
         GoTo EndSub
 ErrorHandler:
+        If Not pSchemaLock Is Nothing Then pSchemaLock.ChangeSchemaLock(esriSchemaLock.esriSharedSchemaLock)
+        If Not pSchemaLock2 Is Nothing Then pSchemaLock2.ChangeSchemaLock(esriSchemaLock.esriSharedSchemaLock)
         Call ErrHandler(Err.Number, Err.Description, "Watershed delineation", "streamDef", gxerl)
 EndSub:
         ' Runs on both the success and the error path, so the form always ends in the Normal

@@ -25,6 +25,19 @@ Partial Public Class WatershedDelineationTests
     End Sub
 
     <Fact>
+    Public Sub CancelledStreamDefinitionAgainKeepsTheLandUseLayers()
+        Dim sWork As String = Nothing
+        Dim frm As Form = StreamsDefined(sWork)
+        Dim pLayer As New ESRI.ArcGIS.Carto.FeatureLayer
+        pLayer.Name = "SwatLandUse"
+        m_App.Doc.Map.AddLayer(pLayer)
+        m_User.Answers("Cancel")
+        Press(frm, "cmdStream")
+        Assert.Equal("If you proceed, the previous watershed delineation will be removed." & vbCrLf & "Continue?", m_User.Messages.Last())
+        Assert.Contains("SwatLandUse", LayerNames())
+    End Sub
+
+    <Fact>
     Public Sub SelectUndoAndDelineateWatershed()
         Dim sWork As String = Nothing
         Dim frm As Form = StreamsDefined(sWork)

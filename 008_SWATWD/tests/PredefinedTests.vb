@@ -47,6 +47,33 @@ Partial Public Class WatershedDelineationTests
     End Sub
 
     <Fact>
+    Public Sub StreamDefinitionPutsTheOutletOnTheLowerPartOfATwoPartReach()
+        Dim sWork As String = Nothing
+        Dim frm As Form = PredefinedChosen(sWork)
+        OpenUserData(frm, "cmdOpenWs", "Open User Watersheds", "userws.shp")
+        OpenUserData(frm, "cmdOpenSt", "Open User Streams", "userst.shp")
+        ' The south reach stored as two parts, its upper half first.
+        Dim pFWS As ESRI.ArcGIS.Geodatabase.IFeatureWorkspace = CType(New ESRI.ArcGIS.DataSourcesGDB.AccessWorkspaceFactory().OpenFromFile(sWork & "\Basin.mdb", 0), ESRI.ArcGIS.Geodatabase.IFeatureWorkspace)
+        Dim pQF As ESRI.ArcGIS.Geodatabase.IQueryFilter = New ESRI.ArcGIS.Geodatabase.QueryFilter
+        pQF.WhereClause = "GRID_CODE = 1"
+        Dim pFeature As ESRI.ArcGIS.Geodatabase.IFeature = pFWS.OpenFeatureClass("WDREACH").Search(pQF, False).NextFeature
+        Dim pLine As New ESRI.ArcGIS.Geometry.Polyline
+        For Each ys As Double() In {New Double() {4000435, 4000225}, New Double() {4000225, 4000015}}
+            Dim pPath As New ESRI.ArcGIS.Geometry.Path
+            For Each y As Double In ys
+                Dim pPoint As New ESRI.ArcGIS.Geometry.Point
+                pPoint.PutCoords(500465, y)
+                pPath.AddPoint(pPoint)
+            Next
+            pLine.AddGeometry(pPath)
+        Next
+        pFeature.Shape = pLine
+        pFeature.Store()
+        Press(frm, "cmdStream")
+        Assert.Equal("1,1,L,500465,4000063|2,2,L,500465,4000483", Scalar(sWork & "\Basin.mdb", "SELECT GROUP_CONCAT(POINTID || ',' || GRID_CODE || ',' || Type || ',' || CAST(Xpr AS INTEGER) || ',' || CAST(Ypr AS INTEGER), '|') FROM (SELECT * FROM WDOUTLET ORDER BY POINTID)"))
+    End Sub
+
+    <Fact>
     Public Sub SubbasinParametersOnTheUserWatershedsAndStreams()
         Dim sWork As String = Nothing
         Dim frm As Form = UserStreamsDefined(sWork)
