@@ -36,12 +36,13 @@ Partial Friend Class frmMain
         Dim pPoints As IPointCollection
         Dim pLine As IPolyline
         Dim pArea As IArea
+        Dim pFCur As IFeatureCursor = Nothing
 
         Try
             ' Check for Type of Point Sources Selected
             If strType = "User" Then
                 ' Iterate through Watershed Areas
-                Dim pFCur As IFeatureCursor = pFC.Search(Nothing, False)
+                pFCur = pFC.Search(Nothing, False)
                 ' A non-recycling cursor gives a separate feature object on each call.
                 Dim pF As IFeature = pFCur.NextFeature()
                 While Not pF Is Nothing
@@ -97,7 +98,7 @@ Partial Friend Class frmMain
                 pFC = pSrc
 
                 ' Iterate through Streams
-                Dim pFCur As IFeatureCursor = pFC.Search(Nothing, False)
+                pFCur = pFC.Search(Nothing, False)
                 Dim pF As IFeature = pFCur.NextFeature()
                 While Not pF Is Nothing
                     pLine = pF.Shape
@@ -145,6 +146,8 @@ Partial Friend Class frmMain
             End If
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "ArcSWAT")
+        Finally
+            If Not pFCur Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFCur)
         End Try
     End Sub
 #End Region
