@@ -288,7 +288,7 @@ Errorhandler:
             i = 1
         ElseIf m_dblZUnit = 0.01 Then
             i = 2
-        ElseIf Int(m_dblZUnit * 100) = 25 Then
+        ElseIf Int(m_dblZUnit * 1000) = 25 Then
             i = 3
         ElseIf Int(m_dblZUnit * 100) = 91 Then
             i = 4
@@ -380,7 +380,7 @@ Errorhandler:
             ' Slots left empty by GetParameters fail on .Name; Resume Next skips them so the rest
             ' still list.
             On Error Resume Next
-            For i = 0 To 14
+            For i = 0 To 15
                 lstGetInfoList.Items.Add("    " & pParameters(i).Name & ": " & pParameters(i).Value)
             Next
             ' Normal error handling resumes for the precision blocks below.
@@ -393,7 +393,7 @@ Errorhandler:
 
             lstGetInfoList.Items.Add("Type: Unknown Coordinate System")
             lstGetInfoList.Items.Add("Unit: Unknown")
-        Else
+        ElseIf Not (TypeOf pSpatialReference Is IGeographicCoordinateSystem) And Not (TypeOf pSpatialReference Is IProjectedCoordinateSystem) Then
             lstGetInfoList.Items.Add("Nonsense")
         End If
 

@@ -77,6 +77,23 @@ Partial Public Class WatershedDelineationTests
     End Sub
 
     <Fact>
+    Public Sub AnInchZUnitIsShownAgainAsInches()
+        Dim sWork As String = Nothing
+        Dim frm As Form = OpenForm(sWork)
+        OpenDem(frm)
+        Press(frm, "cmdMapInfo")
+        Dim info As Form = Shown("DEM Properties")
+        CType(Ctl(info, "cboZUnit"), ComboBox).SelectedIndex = 3
+        Press(info, "cmdOk")
+        info.Close()
+        Press(frm, "cmdMapInfo")
+        info = Shown("DEM Properties")
+        Assert.Equal("inches", Ctl(info, "cboZUnit").Text)
+        Assert.Equal(0.0254, CDbl(gxdic.Item(mxePST.ePST_propZfactor)))
+        Assert.Equal(ProjectMessages, m_User.Messages)
+    End Sub
+
+    <Fact>
     Public Sub MaskFromDiskIsSavedAsTheMaskGrid()
         Dim sWork As String = Nothing
         Dim frm As Form = OpenForm(sWork)
