@@ -47,11 +47,15 @@ Friend Class frmURN
     End Sub
 
     Private Sub txtCellside_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtCellside.TextChanged
-        m_dblCellside = txtCellside.Text
+        If IsNumeric(txtCellside.Text) Then m_dblCellside = txtCellside.Text
     End Sub
 
     Private Sub txtNumTracArcs_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtNumTracArcs.TextChanged
         If txtNumTracArcs.Text <> vbNullString Then
+            If Not IsNumeric(txtNumTracArcs.Text) OrElse CDbl(txtNumTracArcs.Text) > Integer.MaxValue OrElse CDbl(txtNumTracArcs.Text) < Integer.MinValue Then
+                MsgBox("input correct value")
+                Exit Sub
+            End If
             m_lngTraceArc = txtNumTracArcs.Text
             ' Accepted counts are 1 to 32766; the message does not reset the stored value.
             If m_lngTraceArc <= 0 Or m_lngTraceArc >= 32767 Then
@@ -61,7 +65,7 @@ Friend Class frmURN
     End Sub
 
     Private Sub txtThreshold_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtThreshold.TextChanged
-        m_dblThrehold = txtThreshold.Text
+        If IsNumeric(txtThreshold.Text) Then m_dblThrehold = txtThreshold.Text
     End Sub
 
     Public ReadOnly Property cellside() As Double
