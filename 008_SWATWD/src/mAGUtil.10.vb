@@ -82,6 +82,7 @@ ERRHANDLER:
         Dim pLayer As ILayer
         Dim pDS As IDataset
 
+        bExist = False
         CompStr = fullname
         'get the active view of the application
         pMxDoc = pApp.Document
@@ -129,6 +130,7 @@ ERRHANDLER:
         Dim pMxDoc As IMxDocument
         Dim pLayer As ILayer
 
+        bExist = False
         CompStr = WorkspaceName & "\" & DatasetName
         'get the active view of the application
         pMxDoc = pApp.Document
@@ -227,7 +229,7 @@ ERRHANDLER:
                 If TypeOf .Layer(i) Is IFeatureLayer Then
                     pFl = .Layer(i)
                     pFc = pFl.FeatureClass
-                    If pFc.ShapeType = eSel Then
+                    If pFc.ShapeType = eSel Or (eSel = esriShapeType.esriShapePolygon And pFc.ShapeType = esriGeometryType.esriGeometryPolygon) Then
                         FlArray.Add(pFl)
                     End If
                 End If
@@ -251,12 +253,12 @@ hell:
             Exit Sub
         End If
         With pMap
-            For i = 0 To .LayerCount - 1
+            For i = .LayerCount - 1 To 0 Step -1
 
                 If TypeOf .Layer(i) Is IFeatureLayer Then
                     pFl = .Layer(i)
                     pFc = pFl.FeatureClass
-                    If pFc.ShapeType = eSel Then
+                    If pFc.ShapeType = eSel Or (eSel = esriShapeType.esriShapePolygon And pFc.ShapeType = esriGeometryType.esriGeometryPolygon) Then
                         pMap.DeleteLayer(pFl)
                     End If
                 End If
@@ -469,6 +471,7 @@ plugError:
         pFields = pFeatCls.Fields
         pField = pFields.Field(pFields.FindField(FieldName))
 
+        If Marshal.IsComObject(pFCursor) Then Marshal.ReleaseComObject(pFCursor)
         pFCursor = Nothing
         pFields = Nothing
         pQF = Nothing
