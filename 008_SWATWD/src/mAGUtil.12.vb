@@ -29,7 +29,7 @@ Partial Module mAGUtil
         Dim i As Integer
         Dim j As Integer
         Dim iIdx As Integer
-        Dim iCount As Short
+        Dim iCount As Integer
         Dim oOut As Object
 
         Dim pFSel As IFeatureSelection
@@ -178,6 +178,7 @@ Partial Module mAGUtil
 
         If iPrecision > 0 Then FldEdit.Precision = iPrecision
         If iScale > 0 Then FldEdit.Scale = iScale
+        If Marshal.IsComObject(pFCur) Then Marshal.ReleaseComObject(pFCur)
 
 
         FldEdit = Nothing
@@ -199,7 +200,7 @@ Partial Module mAGUtil
 		pField = pFields.Field(fldIdx)
 		Dim pFieldsE As IFieldsEdit
 		pFieldsE = pFields
-		pFieldsE.DeleteField(pField)
+		pFeatureCls.DeleteField(pField)
 		Exit Sub
 
 errHandler:
@@ -222,6 +223,7 @@ errHandler:
 		fldIdx = pFields.FindField(FieldName)
 		If fldIdx = -1 Then
 			MsgBox("There is no field of which the name is " & FieldName, MsgBoxStyle.Exclamation, "ArcSWAT")
+			pSchemaLock.ChangeSchemaLock(esriSchemaLock.esriSharedSchemaLock)
 			Return
 		End If
 		pField = pFields.Field(fldIdx)
@@ -234,6 +236,7 @@ errHandler:
 
 errHandler:
 		MsgBox("dbmAGUtil.AddField: " & Err.Description, MsgBoxStyle.Exclamation, "ArcSWAT")
+		If Not pSchemaLock Is Nothing Then pSchemaLock.ChangeSchemaLock(esriSchemaLock.esriSharedSchemaLock)
 	End Sub
 
 	''' <summary>
@@ -316,6 +319,7 @@ errHandler:
 
 errHandler:
 		MsgBox("hmAGUtil.AddField: " & Err.Description, MsgBoxStyle.Exclamation, "ArcSWAT")
+		If Not pSLock Is Nothing Then pSLock.ChangeSchemaLock(esriSchemaLock.esriSharedSchemaLock)
 	End Sub
 
 	Public Sub Table_AddFieldToTable(ByRef pLayer As ILayer, _
@@ -354,8 +358,8 @@ errHandler:
 			pFL = pLayer
 			pFeatCur = pFL.Search(Nothing, False)
 			pFeat = pFeatCur.NextFeature
-			' The check reads the first feature's fields, so the layer needs at least one feature.
-			If pFeat.Fields.FindField(sFieldName) <> -1 Then
+			' The check reads the feature class's fields, so an empty layer is checked too.
+			If pFL.FeatureClass.Fields.FindField(sFieldName) <> -1 Then
 				MsgBox(sFieldName & " table arleady exists", vbExclamation, "ArcSWAT")
 				Exit Sub
 			End If
@@ -574,7 +578,7 @@ errHandler:
 
         Dim pDS2 As IDataset
         pDS2 = pDSE.Next
-        Dim i As Short
+        Dim i As Integer
         Dim iFId As Short
         Dim pCurRow As IRow
         Dim pNRow As IRowBuffer
@@ -622,6 +626,8 @@ errHandler:
                 pFeaCur.InsertRow(pNRow)
             End If
         Next i
+        pFeaCur.Flush()
+        If Marshal.IsComObject(pFeaCur) Then Marshal.ReleaseComObject(pFeaCur)
 
         If bShowTOC Then
             ' The table is opened again by name so the map gets its own standalone table entry.
