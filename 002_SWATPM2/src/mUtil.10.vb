@@ -412,6 +412,10 @@ ErrHandler:
             pFLayer = mUtil.conv_FeatureClassToFeatureLayer(pFClass)
         ElseIf TypeOf pDS Is ESRI.ArcGIS.Geodatabase.ITable Then
             pTab = pDS
+            Dim pTabSelSet As ESRI.ArcGIS.Geodatabase.ISelectionSet
+            pTabSelSet = pTab.Select(pQFlt, ESRI.ArcGIS.Geodatabase.esriSelectionType.esriSelectionTypeHybrid, ESRI.ArcGIS.Geodatabase.esriSelectionOption.esriSelectionOptionNormal, WS_ScratchWorkspace)
+            If isSelectNonSelected Then pTabSelSet = Sel_SwitchSelection2(pTab, pTabSelSet)
+            Return pTabSelSet
         End If
         pFeatSel = pFLayer
         ' The existing selection is cleared first so that only this query's result remains.

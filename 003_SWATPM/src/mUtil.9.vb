@@ -127,8 +127,7 @@ Partial Module mUtil
 
     ''' <summary>
     ''' Replaces the whole selection, because Clear runs first, and then redraws the active view.
-    ''' pDS must resolve to a feature layer, feature class or feature dataset so that pFeatSel is
-    ''' set.
+    ''' A standalone table gives a new selection set of its rows instead.
     ''' </summary>
     Public Function Sel_UpdateFeatureSelection(ByRef pApp As IApplication, ByRef pDS As IDataset, ByRef pQFlt As IQueryFilter, Optional ByRef isSelectNonSelected As Boolean = False) As ISelectionSet
         Dim pIDoc As IMxDocument
@@ -152,6 +151,11 @@ Partial Module mUtil
             pFL = conv_FeatureClassToFeatureLayer(pFC)
         ElseIf TypeOf pDS Is ITable Then
             pT = pDS
+            Dim pTSelSet As ISelectionSet
+            pTSelSet = pT.Select(pQFlt, esriSelectionType.esriSelectionTypeHybrid, esriSelectionOption.esriSelectionOptionNormal, WS_ScratchWorkspace)
+            If isSelectNonSelected Then pTSelSet = Sel_SwitchSelection2(pT, pTSelSet)
+            Sel_UpdateFeatureSelection = pTSelSet
+            Exit Function
         End If
         pFeatSel = pFL
         pFeatSel.Clear()

@@ -118,6 +118,11 @@ CleanExit:
             pFLayer = cvs_fc2fl(pFClass)
         ElseIf TypeOf pDS Is ITable Then
             pTable = pDS
+            Dim pTabSelSet As ISelectionSet
+            pTabSelSet = pTable.Select(pQFlt, esriSelectionType.esriSelectionTypeHybrid, esriSelectionOption.esriSelectionOptionNormal, ws_ScratchWorkspace())
+            If isSelectNonSelected Then pTabSelSet = sel_switch2(pTable, pTabSelSet)
+            sel_UpdateFeatureSelection = pTabSelSet
+            Exit Function
         End If
 
         pFSelect = pFLayer
@@ -426,16 +431,16 @@ ErrHandler:
         Dim i As Integer
         nSizeofArry = UBound(IDArry) - LBound(IDArry) + 1
 
-        ' Only indices 1 to the element count are searched, so the array is expected to start at
-        ' 1. Found gives the first matching index, not found gives -1.
-        For i = 1 To nSizeofArry
+        ' Only indices 1 to the upper bound are searched, so index 0 of a zero-based array is
+        ' skipped. Found gives the first matching index, not found gives -1.
+        For i = 1 To UBound(IDArry)
             If vSearchVal = IDArry(i) Then
                 FindValue = i
                 Exit For
             End If
         Next i
-        ' When the loop runs to the end without a match, i is left at count+1.
-        If i = nSizeofArry + 1 Then FindValue = -1
+        ' When the loop runs to the end without a match, i is left at the upper bound + 1.
+        If i = UBound(IDArry) + 1 Then FindValue = -1
     End Function
     ''' <summary>
     ''' Given a layer and a field name, gets the whole column of values in an array
@@ -455,8 +460,8 @@ ErrHandler:
         ' Values sit at indices 1 to RowCount and index 0 is left at 0. The array therefore holds
         ' RowCount+1 elements: a 3-row table gives a 4-element array.
         ReDim ValueArry(pTable.RowCount(Nothing))
-        ' An empty table has no first row, so pRow is Nothing and this call throws.
-        FieldIndex = pRow.Fields.FindField(FieldName)
+        ' The field index is taken from the table, so an empty table still gives an index.
+        FieldIndex = pTable.FindField(FieldName)
 
         For i = 1 To pTable.RowCount(Nothing)
             ' The target is an Integer array, so field values are converted to Integer on storing.
