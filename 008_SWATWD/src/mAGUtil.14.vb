@@ -79,9 +79,9 @@ Partial Module mAGUtil
         Do Until pSrceFeature Is Nothing
             pTopoOp = pSrceFeature.Shape
             pEle = New PolygonElement
-            ' CShort rounds the distance to a whole number and throws above 32767, so a distance
-            ' of 2.4 buffers by 2.
-            pEle.Geometry = pTopoOp.Buffer(CShort(BufferDistance))
+            ' The distance is passed as a Double, so a distance
+            ' of 2.4 buffers by 2.4.
+            pEle.Geometry = pTopoOp.Buffer(CDbl(BufferDistance))
             pBufferedPolygon = pEle.Geometry
             pNewFeature = pNewFeatClass.CreateFeature
             pNewFeature.Shape = pBufferedPolygon
@@ -157,8 +157,8 @@ Partial Module mAGUtil
         Do Until pNewFeature Is Nothing
             pTopoOp = pNewFeature.Shape
             pEle = New PolygonElement
-            ' The same CShort rounding and 32767 limit apply as in feat_CreateBuffered.
-            pEle.Geometry = pTopoOp.Buffer(CShort(BufferDistance))
+            ' The distance is passed as a Double, as in feat_CreateBuffered.
+            pEle.Geometry = pTopoOp.Buffer(CDbl(BufferDistance))
             pEnv = pEle.Geometry.Envelope
             ' A z-order of 0 is passed for every element.
             pGraphicsContainer.AddElement(pEle, 0)
@@ -172,7 +172,7 @@ Partial Module mAGUtil
         pActiveView.PartialRefresh(esriViewDrawPhase.esriViewGraphics, Nothing, Nothing)
     End Sub
     Public Sub tgraphic_create()
-        Dim pApp As IApplication
+        Dim pApp As IApplication = m_pApp
         Dim pMxDoc As IMxDocument
         Dim pMap As IMap
         Dim layer_fn As String = "mask"
@@ -259,7 +259,7 @@ Partial Module mAGUtil
     '24
     '13. Build polygon based on Center and Size
     Public Sub tfeat_GetPolygon()
-        Dim pApp As ESRI.ArcGIS.Framework.IApplication
+        Dim pApp As ESRI.ArcGIS.Framework.IApplication = m_pApp
         Dim pMxDoc As ArcMapUI.IMxDocument
         Dim pEnv As IEnvelope
         Dim pPoly As IPolygon
@@ -313,7 +313,7 @@ Partial Module mAGUtil
     '24
     '13. Create a side by side line
     Public Function tfeat_Getline()
-        Dim pApp As ESRI.ArcGIS.Framework.IApplication
+        Dim pApp As ESRI.ArcGIS.Framework.IApplication = m_pApp
         Dim pMxDoc As ArcMapUI.IMxDocument
         Dim pEnv As IEnvelope
         Dim pPoint1 As IPoint
@@ -362,7 +362,7 @@ Partial Module mAGUtil
     Public Sub tGetPageSize()
         Dim iX As Double
         Dim iY As Double
-        Dim pApp As ESRI.ArcGIS.Framework.IApplication
+        Dim pApp As ESRI.ArcGIS.Framework.IApplication = m_pApp
         Dim pMxDoc As ArcMapUI.IMxDocument
         Dim pMap As IMap
 
@@ -374,7 +374,7 @@ Partial Module mAGUtil
     '28 change data frame background
     '9. Change the map frame background color for the active view
     Public Sub map_ChangeMapFrameBackground()
-        Dim pApp As ESRI.ArcGIS.Framework.IApplication
+        Dim pApp As ESRI.ArcGIS.Framework.IApplication = m_pApp
         Dim pMxDoc As ArcMapUI.IMxDocument
         Dim pFillSymbol As IFillSymbol
         Dim pFrameElement As IFrameElement
