@@ -1237,7 +1237,7 @@ Public Function ExportShapefile(ByVal pExpflayer As ESRI.ArcGIS.Carto.IFeatureLa
     pExpWorkspaceName = New WorkspaceName
     With pExpWorkspaceName
         .PathName = strOutPath
-        .WorkspaceFactoryProgID = "esriCore.ShapefileWorkspaceFactory.1"
+        .WorkspaceFactoryProgID = "esriDataSourcesFile.ShapefileWorkspaceFactory.1"
     End With
     
     'Create the output feature class

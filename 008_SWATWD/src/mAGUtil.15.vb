@@ -175,6 +175,7 @@ ErrHand:
     Dim pGeoDataset As IGeoDataset
     Dim pInfl, pMaskFL As IFeatureLayer
     Dim pApp As IApplication
+    pApp = m_pApp
 
     Dim pMxDoc As IMxDocument
     pMxDoc = pApp.Document
@@ -259,7 +260,7 @@ ErrHand:
     pOutWSName = New WorkspaceName
     ' The output always goes to the workspace opened through this ProgID at pathname. An existing
     ' OutName there is not removed here, which is why tfeat_clip deletes it before clipping.
-    pOutWSName.WorkspaceFactoryProgID = "esriDataSourcesFile.Accessworkspacefactory.1"
+    pOutWSName.WorkspaceFactoryProgID = "esriDataSourcesGDB.Accessworkspacefactory.1"
     pOutWSName.PathName = pathname       'the path name
     pOutDSetName = pOutFClsName
     pOutDSetName.Name = OutName          'the feature class name
@@ -451,7 +452,7 @@ Err_DisplayObject:
     pOutWorkspaceName = New WorkspaceName
     With pOutWorkspaceName
       .PathName = strOutPath
-      .WorkspaceFactoryProgID = "esriCore.ShapefileWorkspaceFactory.1"
+      .WorkspaceFactoryProgID = "esriDataSourcesFile.ShapefileWorkspaceFactory.1"
     End With
 
     pGeoFeatLayer = pExpflayer
@@ -531,7 +532,7 @@ Err_DisplayObject:
     pOutWorkspaceName = New WorkspaceName
     With pOutWorkspaceName
       .PathName = strOutPath
-      .WorkspaceFactoryProgID = "esriCore.ShapefileWorkspaceFactory.1"
+      .WorkspaceFactoryProgID = "esriDataSourcesFile.ShapefileWorkspaceFactory.1"
     End With
 
     pGeoFeatLayer = pExpflayer
@@ -625,16 +626,19 @@ Err_DisplayObject:
 
     Dim pVarArray As IVariantArray
     Try
+      Dim strTempShp As String = System.IO.Path.ChangeExtension(System.IO.Path.Combine(System.IO.Path.GetTempPath(), strOutName), ".shp")
       pVarArray = New VarArray
       pVarArray.Add(strInFeatures)
-      pVarArray.Add("C:\projects\SwatTest\Test1\Temp\WDREACH.shp")
+      pVarArray.Add(strTempShp)
       pGp.OverwriteOutput = True
       pGp.Execute("CopyFeatures_management", pVarArray, Nothing)
       pGp = Nothing
       System.GC.Collect()
       System.GC.WaitForPendingFinalizers()
 
-      pVarArray.Add("C:\projects\SwatTest\Test1\Watershed\Temp\WDREACH.shp")
+      pGp = System.Activator.CreateInstance(System.Runtime.InteropServices.Marshal.GetTypeFromCLSID(g))
+      pVarArray = New VarArray
+      pVarArray.Add(strTempShp)
       pVarArray.Add(strOutPath)
       pGp.OverwriteOutput = True
       pGp.Execute("FeatureClassToGeodatabase_conversion", pVarArray, Nothing)

@@ -525,7 +525,7 @@ ErrHandler:
         pWorkspaceName = New WorkspaceName
         ' The output is always written through the Access workspace factory, whatever kind of
         ' workspace the input comes from.
-        pWorkspaceName.WorkspaceFactoryProgID = "esriDataSourcesFile.Accessworkspacefactory.1"
+        pWorkspaceName.WorkspaceFactoryProgID = "esriDataSourcesGDB.Accessworkspacefactory.1"
         pWorkspaceName.PathName = pathname
         pDSName = pFCName
         pDSName.Name = OutName
