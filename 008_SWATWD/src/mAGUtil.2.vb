@@ -69,7 +69,10 @@ Partial Module mAGUtil
         pTargetFeatSel = pTargetFL
         pTargetFeatSel.Clear()
         pFeatSel.SelectFeatures(pPntQFlt, esriSelectionResultEnum.esriSelectionResultNew, False)
-        If pEditor.SelectionCount = 0 Then Exit Function
+        If pEditor.SelectionCount = 0 Then
+            pEditor.StopEditing(False)
+            Exit Function
+        End If
 
         pEnumFeat = pEditor.EditSelection
         iSnapCnt = 0
@@ -182,7 +185,10 @@ Partial Module mAGUtil
         pTargetFeatSel = pTargetFL
         pTargetFeatSel.Clear()
         pFeatSel.SelectFeatures(pPntQFlt, esriSelectionResultEnum.esriSelectionResultNew, False)
-        If pEditor.SelectionCount = 0 Then Exit Function
+        If pEditor.SelectionCount = 0 Then
+            pEditor.StopEditing(False)
+            Exit Function
+        End If
 
         pEnumFeat = pEditor.EditSelection
         ' This is a module-level counter, reset on every call, so callers can read how many points
@@ -295,7 +301,10 @@ Partial Module mAGUtil
         pTargetFeatSel.Clear()
         pFeatSel.SelectFeatures(pPntQFlt, esriSelectionResultEnum.esriSelectionResultNew, False)
 
-        If pEditor.SelectionCount = 0 Then Exit Function
+        If pEditor.SelectionCount = 0 Then
+            pEditor.StopEditing(False)
+            Exit Function
+        End If
 
         pEnumFeat = pEditor.EditSelection
         g_valSnapCnt = 0
@@ -406,8 +415,11 @@ Partial Module mAGUtil
         ' The source layer's selection is replaced with the given set before the edit selection is
         ' read.
         pFeatSel.SelectionSet = pPntSelset
-        pFeatSel.SelectFeatures(Nothing, esriSelectionResultEnum.esriSelectionResultNew, False)
-        If pEditor.SelectionCount = 0 Then Exit Function
+        pFeatSel.SelectionChanged()
+        If pEditor.SelectionCount = 0 Then
+            pEditor.StopEditing(False)
+            Exit Function
+        End If
 
         pEnumFeat = pEditor.EditSelection
         iSnapCnt = 0

@@ -116,6 +116,7 @@ Namespace ESRI.ArcGIS.Carto
         Sub SelectFeatures(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
         Property SelectionSet() As Object
         Sub Add(Optional ByVal p1 As Object = Nothing)
+        Sub SelectionChanged()
     End Interface
 
     Public Interface IGeoFeatureLayer

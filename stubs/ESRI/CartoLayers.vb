@@ -199,6 +199,10 @@ Namespace ESRI.ArcGIS.Carto
             m_SelectionSet = Nothing
         End Sub
 
+        ''' <summary>Tells that the selection changed; nothing is drawn, so nothing to do.</summary>
+        Public Sub SelectionChanged() Implements IFeatureSelection.SelectionChanged
+        End Sub
+
         ''' <summary>The selected features (an empty set when none is selected).</summary>
         Public Property SelectionSet() As Object Implements IFeatureSelection.SelectionSet
             Get
