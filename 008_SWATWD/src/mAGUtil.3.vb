@@ -140,9 +140,9 @@ eh:
     Public Function ResizeArray(ByRef inputArray As Object)
         Dim iOldSize As Int16
 
-        ' For a 0-based array of 5 slots UBound is 4, so iOldSize is 3 and only indices 0 to 3 are
+        ' For a 0-based array of 5 slots UBound is 4, so iOldSize is 4 and indices 0 to 4 are
         ' scanned.
-        iOldSize = UBound(inputArray) - LBound(inputArray) - 1
+        iOldSize = UBound(inputArray) - LBound(inputArray)
 
         For i = 0 To iOldSize
             If IsNothing(inputArray(i)) Then
@@ -150,8 +150,8 @@ eh:
             End If
         Next
 
-        ' With index 2 empty, 5 slots become indices 0 to 1. With no empty slot among 0 to 3, i
-        ' ends at 4 and indices 0 to 3 are kept. An empty first slot gives a zero-length array.
+        ' With index 2 empty, 5 slots become indices 0 to 1. With no empty slot among 0 to 4, i
+        ' ends at 5 and indices 0 to 4 are kept. An empty first slot gives a zero-length array.
         ReDim Preserve inputArray(0 To i - 1)
         ResizeArray = inputArray
     End Function
@@ -267,8 +267,8 @@ No:
 
     End Function
     Public Function ws_deletefile(ByRef pApp As IApplication, ByRef sDir As String, ByRef sName As String) As Boolean
-        ' Under Resume Next a raising Delete does not stop the following line, so True means the
-        ' delete step was reached, not that it succeeded.
+        ' Under Resume Next a raising file delete does not stop the following line, so there True
+        ' means the delete step was reached, not that it succeeded.
         On Error Resume Next
         Dim pDS As IDataset
         Dim bDeleted As Boolean = False
@@ -287,8 +287,9 @@ No:
                 ' dataset. It is removed only when lyr_findbyDataset sets blayerorTable.
                 pMap.DeleteLayer(pLayer)
             End If
+            Err.Clear()
             pDS.Delete()
-            bDeleted = True
+            bDeleted = (Err.Number = 0)
 
         Else
             Dim pFSO As New Scripting.FileSystemObject
