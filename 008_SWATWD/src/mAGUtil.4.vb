@@ -549,6 +549,8 @@ ErrHandler:
         Exit Function
 ErrHandler:
         mErrorHandler.ErrHandler(Err.Number, Err.Description, "mAGUtil", "MakePerminentGrid", sOutName)
+        On Error GoTo -1
+        On Error Resume Next
         ' After reporting, a GRID SaveAs of the same raster is tried. The function's return value
         ' stays Nothing.
         pCRasterColl.SaveAs(sOutName, pRWS, "GRID")
