@@ -58,11 +58,11 @@ Partial Module mAGUtil
 
         pSaveAs = pRasDS
         ' Determine Filetype through file extension
-        iPos = InStr(sOutName, ".")
-        ' InStr finds the first dot, so "a.b.tif" yields the extension "b.tif". The match below is
-        ' case-sensitive, so "TIF" is rejected as well.
+        iPos = InStrRev(sOutName, ".")
+        ' InStrRev finds the last dot, so "a.b.tif" yields the extension "tif". The extension is
+        ' lower-cased, so "TIF" matches as well.
         If (iPos > 0) Then
-            sExt = Mid(sOutName, iPos + 1)
+            sExt = LCase(Mid(sOutName, iPos + 1))
         Else
             sExt = ""
         End If
@@ -96,10 +96,10 @@ Partial Module mAGUtil
         gxerL = 10002
         ' save raster
         If (eWSType = mxeRWSType.mxeRWSTypeRaster) Then
-            pRasWS = ras_openWorkspace(sPath, mxeRWSType.mxeRWSTypeFGDB, False)
-            pNewRasDS = pSaveAs.SaveAs(sOutName, pRasWS, "GRID")
+            pRasWS = ras_openWorkspace(sPath, mxeRWSType.mxeRWSTypeRaster, False)
+            pNewRasDS = pSaveAs.SaveAs(sOutName, pRasWS, sFileType)
         Else
-            pRasWSEx = ras_openWorkspace(sPath, mxeRWSType.mxeRWSTypeAccess, False)
+            pRasWSEx = ras_openWorkspace(sPath, eWSType, False)
             pNewRasDS = pSaveAs.SaveAs(sOutName, pRasWSEx, "GDB")
         End If
 
@@ -440,10 +440,9 @@ ErrHandler:
 
         s = i + 1
         ' i ends at 0 when no backslash is found, so a plain name passes through whole. A trailing
-        ' backslash returns only the first character, e.g. "C:\data\" gives "C", and an empty path
-        ' gives "".
+        ' backslash, e.g. "C:\data\", or an empty path gives "".
         If s - 1 = Len(sFilePath) Then
-            ws_filename = VB.Left(sFilePath, 1)
+            ws_filename = ""
             Exit Function
         End If
 
@@ -486,8 +485,8 @@ ErrHandler:
     Function ws_fullName(ByRef pDS As IDataset) As String
         Dim sPath As String
 
-        ' The name is appended directly, so any separator has to come from PathName.
-        sPath = pDS.Workspace.PathName & pDS.Name
+        ' A separator is placed between the workspace path and the name when PathName lacks one.
+        sPath = System.IO.Path.Combine(pDS.Workspace.PathName, pDS.Name)
         ws_fullName = sPath
     End Function
 
@@ -616,7 +615,7 @@ ErrHandler:
         s = i + 1
         ' Same backslash and extension rules as ws_filename.
         If s - 1 = Len(sFilePath) Then
-            ws_ParseForFileName = VB.Left(sFilePath, 1)
+            ws_ParseForFileName = ""
             Exit Function
         End If
 
