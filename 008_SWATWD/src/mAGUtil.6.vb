@@ -360,8 +360,8 @@ EH:
         Dim curvalue As String
         Dim addedV As Boolean
         Dim vcount As Integer
-        Dim counter As Short
-        Dim vvalue As Short
+        Dim counter As Integer
+        Dim vvalue As Integer
         Dim myEnumColor As IEnumColors
 
         pMxDoc = pApp.Document
@@ -422,10 +422,17 @@ EH:
         While counter <> vcount
             pMarkerSymbol = New SimpleFillSymbol
             pMarkerSymbol.Style = esriSimpleFillStyle.esriSFSSolid
-            pMarkerSymbol.Outline.Width = 0.4
+            Dim pOutline As ILineSymbol = pMarkerSymbol.Outline
+            pOutline.Width = 0.4
+            pMarkerSymbol.Outline = pOutline
             ' A color is drawn for every feature, including ones whose value is already listed, so
             ' the ramp advances per feature rather than per distinct value.
-            pMarkerSymbol.Color = myEnumColor.Next
+            Dim pNextColor As IColor = myEnumColor.Next
+            If pNextColor Is Nothing Then
+                myEnumColor.Reset()
+                pNextColor = myEnumColor.Next
+            End If
+            pMarkerSymbol.Color = pNextColor
             pFeat = pFeatCur.NextFeature
             curvalue = CStr(pFeat.Value(findex))
             addedV = False
@@ -437,7 +444,7 @@ EH:
             Next vvalue
 
             If addedV = False Then
-                renderer.AddValue(curvalue, "Name", CType(pMarkerSymbol, ISymbol))
+                renderer.AddValue(curvalue, FieldName, CType(pMarkerSymbol, ISymbol))
                 renderer.Label(curvalue) = curvalue
                 renderer.Symbol(curvalue) = CType(pMarkerSymbol, ISymbol)
             End If
@@ -473,6 +480,9 @@ EH:
         ' The analysis environment must be configured before MakeConstant, because the output
         ' extent and cell size come from it.
         Arclic_SpatAnalEnv(pEnv, pRasterForEnvSetting)
+        If Not pExtent Is Nothing Then
+            pEnv.SetExtent(esriRasterEnvSettingEnum.esriRasterEnvValue, pExtent)
+        End If
 
         ' bIsInt selects integer or floating point output for the constant.
         ras_makeConstantRaster = pMaker.MakeConstant(dblVal, bIsInt)
@@ -737,7 +747,7 @@ EH:
 
         Dim pFClass As IFeatureClass
         Dim pidF As IFeature
-        pidF = pFClass.CreateFeature
+        pFClass = pInF.Class
         pidF = pInF
         cvs_FeatureToFeatureDataset = pFClass.FeatureDataset
 
