@@ -490,8 +490,8 @@ Label1:
 
         Dim pOutFC As IFeatureClass
 
-        ' An output class is created only when the source class is not inside a feature dataset;
-        ' it goes in the source workspace with the source fields.
+        ' When the source class is not inside a feature dataset, the output class goes in the
+        ' source workspace; otherwise it goes in the source feature dataset. Both use the source fields.
         If pInFC.FeatureDataset Is Nothing Then
             If Not bNewOutName Then ' delete existing
                 ' A workspace with no path name has no folder to delete from, so the old class is
@@ -521,6 +521,8 @@ Label1:
 
             pOutFC = pInWS.CreateFeatureClass(sOutName, pSrceFields, Nothing, Nothing, esriFeatureType.esriFTSimple, pInFC.ShapeFieldName, "")
 
+        Else
+            pOutFC = pInFC.FeatureDataset.CreateFeatureClass(sOutName, pSrceFields, Nothing, Nothing, esriFeatureType.esriFTSimple, pInFC.ShapeFieldName, "")
         End If
 
         ' Sort table
@@ -540,7 +542,11 @@ Label1:
 
         ' loop thru the selected features extracting geometry and attribute
         Dim pCursor As IFeatureCursor
-        pCursor = pTableSort.Rows
+        If pTableSort Is Nothing Then
+            pCursor = pInFC.Search(pSortQFlt, False)
+        Else
+            pCursor = pTableSort.Rows
+        End If
 
         Dim pFSrcefeat As IFeature
         pFSrcefeat = pCursor.NextFeature
