@@ -203,6 +203,8 @@ ErrorHandler:
         End If
 
         Dim pOutFC As IFeatureClass
+        ' Buffered shapes are polygons, so a buffered copy gets a polygon class.
+        If dblBuff <> 0 Then pInFields = Table_CreateBasicFields(esriGeometryType.esriGeometryPolygon, False, False, CType(pInFC, IGeoDataset).SpatialReference)
         pOutFC = pOutWS.CreateFeatureClass(sOutName, pInFields, pUID, Nothing, esriFeatureType.esriFTSimple, pInFC.ShapeFieldName, "")
 
         ' With no selection set given, every feature of the layer is selected and copied. This
@@ -260,12 +262,12 @@ ErrorHandler:
                     Case esriGeometryType.esriGeometryPoint
                         pEle = New PolygonElement
                         pEle.Geometry = pTopoOpr.Buffer(dblBuff)
-                        pPt = pEle.Geometry
-                        pOutFeat3.Shape = pPt
+                        pPolygon = pEle.Geometry
+                        pOutFeat3.Shape = pPolygon
                     Case esriGeometryType.esriGeometryPolyline
-                        pEle = New LineElement
+                        pEle = New PolygonElement
                         pEle.Geometry = pTopoOpr.Buffer(dblBuff)
-                        pPoly = pEle.Geometry
+                        pPolygon = pEle.Geometry
                         pOutFeat3.Shape = pPolygon
                 End Select
                 pOutFeat3.Store()
