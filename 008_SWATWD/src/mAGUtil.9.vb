@@ -404,7 +404,7 @@ ErrHandler:
             lyr_Add2 = pFeatureLayer
         ElseIf TypeOf pGeoDataset Is IFeatureLayer Then
             Dim pFeatureLayer As IFeatureLayer
-            pFeatureLayer = New FeatureLayer
+            pFeatureLayer = pGeoDataset
             pFeatureLayer.Name = sName
             pMap.AddLayer(pFeatureLayer)
             lyr_Add2 = pFeatureLayer
