@@ -151,7 +151,7 @@ hell:
             Case mxeLyrType.mxeLyrTypeLine
                 pGxObjectFilter = New ESRI.ArcGIS.Catalog.GxFilterPolylineFeatureClasses
                 sTitle = "Open Line Layer"
-            Case mxeLyrType.mxeLyrTypePoint
+            Case mxeLyrType.mxeLyrTypePolygon
                 pGxObjectFilter = New ESRI.ArcGIS.Catalog.GxFilterPolygonFeatureClasses
                 sTitle = "Open Polygon Layer"
             Case mxeLyrType.mxeLyrTypeRaster
@@ -210,7 +210,7 @@ hell:
             Case mxeLyrType.mxeLyrTypeLine
                 pGxObjectFilter = New ESRI.ArcGIS.Catalog.GxFilterPolylineFeatureClasses
                 sTitle = "Open Line Layer"
-            Case mxeLyrType.mxeLyrTypePoint
+            Case mxeLyrType.mxeLyrTypePolygon
                 pGxObjectFilter = New ESRI.ArcGIS.Catalog.GxFilterPolygonFeatureClasses
                 sTitle = "Open Polygon Layer"
             Case mxeLyrType.mxeLyrTypeRaster
@@ -241,7 +241,7 @@ hell:
                     If TypeOf pObj Is ESRI.ArcGIS.Catalog.GxDataset Then
                         pGxDataset = pObj
                         Select Case eSelectionType
-                            Case mxeLyrType.mxeLyrTypePoint, mxeLyrType.mxeLyrTypeLine, mxeLyrType.mxeLyrTypeShape
+                            Case mxeLyrType.mxeLyrTypePoint, mxeLyrType.mxeLyrTypeLine, mxeLyrType.mxeLyrTypePolygon, mxeLyrType.mxeLyrTypeShape
                                 pFeatureLayer = New FeatureLayer
                                 pFeatureLayer.FeatureClass = pGxDataset.Dataset
                                 pFeatureLayer.Name = pGxDataset.Dataset.Name
@@ -350,7 +350,7 @@ hell:
 
         iSubS = i + 1
         If iSubS - 1 = Len(sFilePath) Then
-            S = Left(sFilePath, 1)
+            S = ""
         Else
             S = Mid$(sFilePath, iSubS)
         End If
@@ -384,7 +384,7 @@ hell:
         Dim pGxObjectFilter As ESRI.ArcGIS.Catalog.IGxObjectFilter
         Dim sTitle As String
 
-        pGxObjectFilter = New ESRI.ArcGIS.Catalog.GxLayer
+        pGxObjectFilter = New ESRI.ArcGIS.Catalog.GxFilterLayers
         sTitle = "Save Layer"
 
         pGxDialog = New ESRI.ArcGIS.CatalogUI.GxDialog
@@ -582,7 +582,7 @@ hell:
         Dim pNewfeat As ESRI.ArcGIS.Geodatabase.IFeature
         Dim pInfc As ESRI.ArcGIS.Geodatabase.IFeatureClass
         Dim pFeatCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor
-        Dim pFeatCount As Short
+        Dim pFeatCount As Integer
         Dim pRaster_prop As ESRI.ArcGIS.DataSourcesRaster.IRasterProps
         Dim pRLayer As ESRI.ArcGIS.Carto.IRasterLayer
         Dim pSS As ESRI.ArcGIS.Geodatabase.ISelectionSet
@@ -655,6 +655,8 @@ hell:
 hell:
 
         MsgBox(Err.Description, MsgBoxStyle.Exclamation, "ArcSWAT")
+        pFeatCursor = Nothing
+        System.GC.Collect()
     End Sub
 
 End Module
