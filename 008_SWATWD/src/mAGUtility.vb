@@ -40,12 +40,14 @@ Partial Module mAGUtil
             If strParam2 = strRasterName Then Exit Sub
         Catch ex As Exception
             MsgBox(ex.Message + ": " + "In CleanRaster", MsgBoxStyle.Information, "ArcSWAT")
+            Exit Sub
         End Try
         Try
             strParam2 = ws_uniqueFilename(frmMainForm.m_pGridWS.PathName, strRasterName, "")
             If strParam2 = strRasterName Then Exit Sub
         Catch ex As Exception
             MsgBox(ex.Message + ": " + "In CleanRaster", MsgBoxStyle.Information, "ArcSWAT")
+            Exit Sub
         End Try
         Try
             ' Derives the newest numbered copy from the first free name. For "dem" and "dem3":
