@@ -124,6 +124,7 @@ ErrHandler:
 
         'Clean-up
         pFCur.Flush()
+        If System.Runtime.InteropServices.Marshal.IsComObject(pFCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFCur)
 
         ' Returning here keeps the normal path out of the error handler below.
         Return pPolyShpFC
@@ -131,6 +132,7 @@ ErrHandler:
         'Got an error, so don't create a GRID and Exit Sub.
 ErrHandler:
         MsgBox("GenerateGrid error : " & Err.Source & "," & Err.Description)
+        If Not pFCur Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(pFCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFCur)
 
     End Function
 
@@ -201,7 +203,6 @@ ErrHandler:
     Private Function CreateFC(ByRef strWorkPath As String, ByRef strName As String, ByRef pFlds As IFields) As IFeatureClass
         On Error GoTo ErrHandler
         Dim pUID As UID
-        Dim pCLSID As UID
         Dim pFC As IFeatureClass
         Dim pWrkSpace As IWorkspace
 
@@ -214,11 +215,9 @@ ErrHandler:
 
         pUID = New UID
         pUID.Value = "esriGeoDatabase.Feature"
-        pCLSID = New UID
-        pCLSID.Generate()
 
 
-        pFC = pFeatWrkSpace.CreateFeatureClass(strName, pFlds, pUID, pCLSID, _
+        pFC = pFeatWrkSpace.CreateFeatureClass(strName, pFlds, pUID, Nothing, _
                                                 esriFeatureType.esriFTSimple, _
                                                    "Shape", "")
         Return pFC
