@@ -18,7 +18,7 @@ Module mLenConversion
     Public Const m_1LS As String = "299792458#"
     Public Const m_1AU As String = "149597870000#"
     Public Const m_1LY As String = "9.4607304725808E+15"
-    Public Const m_1Psc As String = "1.95141573788288E+21"
+    Public Const m_1Psc As String = "3.0856775814913673E+16"
     Public Const Kg_1Lb As String = "0.45359237"
     Public Const Kg_1Oz As String = "0.028349523125"
     Public Const Kg_1N As String = "9.80665"
@@ -141,8 +141,8 @@ Module mLenConversion
         '  strip off from_Units suffix
         Dim label_Part As String
         label_Part = UCase(Lab_Part_Of(from_Units))
-        ' A bare number such as "60" has no unit and is rejected.
-        If label_Part = "" Then   '  only picks up from_Units, if present
+        ' A bare number such as "60" has no unit and is rejected, as is a unit with no number.
+        If label_Part = "" Or value_Part = "" Then   '  only picks up from_Units, if present
             lengthConversion = errInput
             GoTo L9999
         End If
@@ -161,7 +161,7 @@ Module mLenConversion
                 from_Units_meter = value_Part / 1000000000.0#
             Case "UM", "MICROMETER", "MICROMETERS", "MICRONS"
                 from_Units_meter = value_Part / 1000000.0#
-            Case "MM", "MILIMETER", "MILIMETERS"
+            Case "MM", "MILIMETER", "MILIMETERS", "MILLIMETER", "MILLIMETERS"
                 from_Units_meter = value_Part / 1000.0#
             Case "CM", "CENTIMETER", "CENTIMETERS"
                 from_Units_meter = value_Part / 100.0#
@@ -180,7 +180,7 @@ Module mLenConversion
             Case "NMI", "NAUTICAL MILE", "NAUTICAL MILES"
                 from_Units_meter = value_Part * m_1NMi
             Case "AU"
-                from_Units_meter = value_Part * CDbl(m_1AU)
+                from_Units_meter = value_Part * Val(m_1AU)
             Case "LY"
                 from_Units_meter = value_Part * m_1LY
             Case "PSC"
@@ -201,7 +201,7 @@ Module mLenConversion
                 to_Unit_meter = from_Units_meter * 1000000000.0#
             Case "UM", "MICROMETER", "MICROMETERS", "MICRONS"
                 to_Unit_meter = from_Units_meter * 1000000.0#
-            Case "MM", "MILIMETER", "MILIMETERS"
+            Case "MM", "MILIMETER", "MILIMETERS", "MILLIMETER", "MILLIMETERS"
                 to_Unit_meter = from_Units_meter * 1000.0#
             Case "CM", "CENTIMETER", "CENTIMETERS"
                 to_Unit_meter = from_Units_meter * 100.0#
@@ -220,7 +220,7 @@ Module mLenConversion
             Case "NMI", "NAUTICAL MILE", "NAUTICAL MILES"
                 to_Unit_meter = from_Units_meter / m_1NMi
             Case "AU"
-                to_Unit_meter = from_Units_meter / CDbl(m_1AU)
+                to_Unit_meter = from_Units_meter / Val(m_1AU)
             Case "LY"
                 to_Unit_meter = from_Units_meter / m_1LY
             Case "PSC"
