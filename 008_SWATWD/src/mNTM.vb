@@ -457,7 +457,7 @@ ErrorHandler:
         Dim LengthDown(m_textlinecount) As Double
         Dim SaveUpstreamLength(m_textlinecount) As Double
         ' Holds up to numTracArcs traced line indexes, filled from index 1.
-        Dim vArcArray(numTracArcs) As Short
+        Dim vArcArray(numTracArcs) As Integer
 
         Dim j, k, m, kk, ir, n, jR, a As Integer
 
@@ -599,6 +599,7 @@ ErrorHandler:
                             iCurNodeID = n
                             n = 1
                             If iNodeCnt = numTracArcs Then
+                                iNodeCnt = iNodeCnt + 1
                                 Exit For
                             Else
                                 iNodeCnt = iNodeCnt + 1
@@ -608,11 +609,9 @@ ErrorHandler:
                     Next
                     Exit Do
 77:             Loop
-                ' When the path ends before the limit, iNodeCnt was incremented once past the last
-                ' stored line.
-                If iNodeCnt <> numTracArcs Then
-                    iNodeCnt = iNodeCnt - 1
-                End If
+                ' Whether the path ends before the limit or at it, iNodeCnt was incremented once
+                ' past the last stored line.
+                iNodeCnt = iNodeCnt - 1
 
                 'Find if it forms a loop within the number of arcs specified.
                 'Sum arc length and calculate maximum down stream length within specified arcs
