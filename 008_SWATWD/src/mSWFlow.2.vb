@@ -108,6 +108,9 @@ Partial Module mSWFlow
             pMPF = pMPFCur.NextFeature
             If pMPF Is Nothing Then
                 MsgBox("No outlet is found...", MsgBoxStyle.Exclamation, "ArcSWAT")
+                iTmpCount = iTmpCount + 1
+                pHEF = pHEFCur.NextFeature
+                Continue While
             End If
             pMPPt = pMPF.Shape
             mSWGlobal.gxerl = "Set pHE1SelSet = ExtractUpstreamFromOutlet2(pMPPt, pCHEFL, dblCellsize/100 )"
@@ -180,9 +183,9 @@ Partial Module mSWFlow
                         Exit While
                     End If
                 End While
-                If iVertexID = 0 Then
+                If iVertexID = 0 AndAlso IsNumeric(pOneRasterValue) Then
                     pHEF.Value(iMaxEl) = pOneRasterValue * dblZFactor
-                ElseIf iVertexID = 1 Then
+                ElseIf iVertexID = 1 AndAlso IsNumeric(pOneRasterValue) Then
                     pHEF.Value(iMinEl) = pOneRasterValue * dblZFactor
                 End If
                 pHESEmumVtx.ResetToEnd()
@@ -339,10 +342,10 @@ Partial Module mSWFlow
                         relOperator = ptspfrompoint
                         ' Each upstream reach is tied to the first part whose from-point
                         ' touches it and weighted by its AREAC. dblLenSum is therefore a sum
-                        ' of areas. If two upstream reaches touch the same part, Hashtable.Add
-                        ' raises on the duplicate key and the run ends through ErrorHandler.
+                        ' of areas. If two upstream reaches touch the same part, their areas
+                        ' are added together under that part's key.
                         If relOperator.Touches(pEnuHERF.ShapeCopy) Then
-                            pTlHERF.Add(n, pEnuHERF.Value(iAreaC))
+                            pTlHERF(n) = If(pTlHERF.ContainsKey(n), pTlHERF(n), 0) + pEnuHERF.Value(iAreaC)
                             dblLenSum = dblLenSum + pEnuHERF.Value(iAreaC)
                             Exit For
                         End If
@@ -361,9 +364,11 @@ Partial Module mSWFlow
                     toLengthRatio = toLengthRatio + ((dicItem.Value / dblLenSum) * pLinePathID(dicItem.Key))
 
                 End While
-                ' This replaces the first-pass length. The slope is then recomputed from the
+                ' A positive traced length replaces the first-pass length. The slope is then recomputed from the
                 ' same elevations, with the same 0.1 floor.
-                pHEF.Value(iLen2) = toLengthRatio
+                If toLengthRatio > 0 Then
+                    pHEF.Value(iLen2) = toLengthRatio
+                End If
                 pHEF.Value(iSlo1) = (((pHEF.Value(iMaxEl)) - (pHEF.Value(iMinEl))) / pHEF.Value(iLen2)) * 100
                 If pHEF.Value(iSlo1) <= 0 Then
                     pHEF.Value(iSlo1) = 0.1
@@ -422,7 +427,7 @@ ErrorHandler:
         ' The reported context adds the last subbasin where clause. The current reach is
         ' stored so values set before the failure are kept, and then cleanup runs.
         mErrorHandler.ErrHandler(Err.Number, Err.Description, "mSWFlow", "Setparameters", mSWGlobal.gxerl & " " & pSBQueryFilter.WhereClause)
-        pHEF.Store()
+        If Not pHEF Is Nothing Then pHEF.Store()
         Resume CleanUp
     End Function
 
