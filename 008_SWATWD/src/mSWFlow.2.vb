@@ -179,7 +179,7 @@ Partial Module mSWFlow
                     intAdj = intAdj + 1
                     pOneRasterValue = searchingDemData(pDEMRL, pledpt, dblCellSize, intAdj)
                     If intAdj = 4 Then
-                        MsgBox("No dem value is found..", MsgBoxStyle.Exclamation, "ArcSWAT")
+                        If pOneRasterValue = "NoData" Then MsgBox("No dem value is found..", MsgBoxStyle.Exclamation, "ArcSWAT")
                         Exit While
                     End If
                 End While

@@ -299,7 +299,7 @@ Partial Module mSWFlow
                     i2 = i2 + 1
                     pElev = searchingDemData(pDEMRL, pDEMPt, dblCellSize, i2)
                     If i2 = 4 Then
-                        MsgBox("No dem value is found..", MsgBoxStyle.Exclamation, "ArcSWAT")
+                        If pElev = "NoData" Then MsgBox("No dem value is found..", MsgBoxStyle.Exclamation, "ArcSWAT")
                         Exit Do
                     End If
                 Loop
@@ -312,7 +312,7 @@ Partial Module mSWFlow
                     i2 = i2 + 1
                     pElev = searchingDemData(pDEMRL, pDEMPt, dblCellSize, i2)
                     If i2 = 4 Then
-                        MsgBox("No dem value is found..", MsgBoxStyle.Exclamation, "ArcSWAT")
+                        If pElev = "NoData" Then MsgBox("No dem value is found..", MsgBoxStyle.Exclamation, "ArcSWAT")
                         Exit Do
                     End If
                 Loop
@@ -347,6 +347,9 @@ Partial Module mSWFlow
         Loop
 
         'Set-up cursor
+        If Not pHEFCursor Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(pHEFCursor) Then
+            Runtime.InteropServices.Marshal.ReleaseComObject(pHEFCursor)
+        End If
         pHEFCursor = pHEFL.Search(Nothing, False)
         pHEFeat = pHEFCursor.NextFeature
         ' The progress bar restarts for the second pass over the same row count.
@@ -538,6 +541,9 @@ NCont:
         pInFeat = Nothing
         pNewFeatCursor = Nothing
         pHEFeat = Nothing
+        If Not pHEFCursor Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(pHEFCursor) Then
+            Runtime.InteropServices.Marshal.ReleaseComObject(pHEFCursor)
+        End If
         pHEFCursor = Nothing
         pArea = Nothing
         pSplitCurve = Nothing
