@@ -176,6 +176,8 @@ Partial Module mSWFlow
                 Case 128
                     xCoord = xCoord + 1
                     yCoord = yCoord - 1
+                Case Else
+                    Exit Do
             End Select
 
 
@@ -206,7 +208,7 @@ Partial Module mSWFlow
                     If Checked = False Then
 
                         If TypeOf (pixelValue) Is System.UInt16 Or TypeOf (pixelValue) Is System.UInt32 Then
-                            Checked = pixelValue.Equals(oldvalue)
+                            Checked = (System.Convert.ToInt64(pixelValue) = System.Convert.ToInt64(oldvalue))
                         Else
                             If pixelValue = oldvalue Then
                                 Checked = True
@@ -248,6 +250,11 @@ Partial Module mSWFlow
                             If streamindex = j Then
                                 Exit Do
                             End If
+                        End If
+
+                        ' A cell already written in this pass means the flow directions loop.
+                        If OutPixels(xCoord - colOffset, yCoord - rowOffset) = oldvalue Then
+                            Exit Do
                         End If
 
                         If TypeOf (pixelValue) Is System.UInt16 Then
@@ -482,7 +489,7 @@ Err:
 127:
 128:                    If Checked = False Then
 132:                        If TypeOf (pixelValue) Is System.UInt16 Or TypeOf (pixelValue) Is System.UInt32 Then
-133:                            Checked = pixelValue.Equals(oldvalue)
+133:                            Checked = (System.Convert.ToInt64(pixelValue) = System.Convert.ToInt64(oldvalue))
 134:
                             Else
 135:                            If pixelValue = oldvalue Then
@@ -581,6 +588,7 @@ Err:
 Err:
         ' Err.Erl reports the last numeric line label passed before the error.
         ErrHandler(Err.Number, Err.Description, "mSWFlow X = " & point.X, "AddstreamNew", "Line Num = " & Err.Erl)
+        If Not pRasterCache Is Nothing Then rawpixels2.ReturnCache(pRasterCache)
 
 
     End Sub
