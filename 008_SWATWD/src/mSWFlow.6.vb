@@ -119,6 +119,8 @@ Partial Module mSWFlow
 				pQF.WhereClause = sUIDField & "=" & Trim(Str(vValues(iArc)))
 				pStmFeatCur = pStmFC.Search(pQF, False)
 				pRowBuf = pStmFeatCur.NextFeature()
+				If System.Runtime.InteropServices.Marshal.IsComObject(pStmFeatCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pStmFeatCur)
+				pStmFeatCur = Nothing
 
 				' The field just before TO_NODE is read as the other node of the segment, so this
 				' depends on the field order of the stream table. Reordering the fields changes
@@ -284,10 +286,11 @@ ErrHandler:
 
 		pStreamFC = pStreamFL.FeatureClass
 		pOutletFeat = GetLineFeatureNearPoint(pStreamFC, pPnt, dDistance)
-		' When no line lies within dDistance of the point, vValues(0) stays unset and the walk
-		' below starts from it anyway.
+		' When no line lies within dDistance of the point, the user is told and the function
+		' returns without walking the network.
 		If pOutletFeat Is Nothing Then
 			MsgBox("No stream on the point", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "ArcSWAT")
+			GoTo Handler
 		Else
 			vValues(0) = pOutletFeat.Value(0)
 		End If
@@ -315,6 +318,7 @@ ErrHandler:
 				pQFDwn.WhereClause = "ObjectID=" & Trim(Str(vValues(j)))
 				pOutputFeatCur = pOutputFC.Search(pQFDwn, False)
 				pRowBuf = pOutputFeatCur.NextFeature()
+				If System.Runtime.InteropServices.Marshal.IsComObject(pOutputFeatCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pOutputFeatCur)
 				lFieldIndexFrom = pRowBuf.Fields.FindField("TO_NODE")
 				iToNODE = pRowBuf.Value(lFieldIndexFrom)
 				iFromNODE = pRowBuf.Value(lFieldIndexFrom - 1)
