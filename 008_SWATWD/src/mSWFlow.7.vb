@@ -206,12 +206,13 @@ Partial Module mSWFlow
 
             pSpatialFilter = New ESRI.ArcGIS.Geodatabase.SpatialFilter
             With pSpatialFilter
-                ' Every reach touching this polygon is picked, including reaches shared with a
-                ' neighbour. A reach touching several polygons keeps the values of the last
-                ' subbasin processed.
+                ' Only reaches whose interior meets this polygon's interior are picked; a reach
+                ' that only touches it at a boundary node is not. A reach lying in several
+                ' polygons keeps the values of the last subbasin processed.
                 .Geometry = pCatchF.Shape
                 .GeometryField = "SHAPE"
-                .SpatialRel = ESRI.ArcGIS.Geodatabase.esriSpatialRelEnum.esriSpatialRelIntersects
+                .SpatialRel = ESRI.ArcGIS.Geodatabase.esriSpatialRelEnum.esriSpatialRelRelation
+                .SpatialRelDescription = "T********"
             End With
             pHEFGC = pHEFL.Search(pSpatialFilter, False)
             pHEF2 = pHEFGC.NextFeature
@@ -266,9 +267,9 @@ Partial Module mSWFlow
             ' then find the length of travel (current subasin)
             ' get subbasion id
             pMPQF = New ESRI.ArcGIS.Geodatabase.QueryFilter
-            ' Unlike the second pass, TYPE is not filtered here, so the first point with this
-            ' GRID_CODE is used, whatever its type.
-            pMPQF.WhereClause = "GRID_CODE=" & lCurrSubasin
+            ' As in the second pass, the first point with this GRID_CODE whose TYPE is not 'D'
+            ' or 'P' is used.
+            pMPQF.WhereClause = "GRID_CODE=" & lCurrSubasin & " AND TYPE <> 'D' AND TYPE <> 'P'"
 
             pMPFGC = pMPFL.Search(pMPQF, False)
             pMPFtemp = pMPFGC.NextFeature 'get the first point feature
@@ -558,11 +559,12 @@ errHandler:
 
             pSpatialFilter = New ESRI.ArcGIS.Geodatabase.SpatialFilter
             With pSpatialFilter
-                ' A reach touching several polygons keeps the values of the last subbasin
+                ' A reach lying in several polygons keeps the values of the last subbasin
                 ' processed.
                 .Geometry = pCatchF.Shape
                 .GeometryField = "SHAPE"
-                .SpatialRel = ESRI.ArcGIS.Geodatabase.esriSpatialRelEnum.esriSpatialRelIntersects
+                .SpatialRel = ESRI.ArcGIS.Geodatabase.esriSpatialRelEnum.esriSpatialRelRelation
+                .SpatialRelDescription = "T********"
             End With
             pHEFGC = pHEFL.Search(pSpatialFilter, False)
             pHEF2 = pHEFGC.NextFeature
@@ -614,8 +616,8 @@ errHandler:
             ' then find the length of travel (current subasin)
             ' get subbasion id
             pMPQF = New ESRI.ArcGIS.Geodatabase.QueryFilter
-            ' TYPE is not filtered here, unlike the second pass.
-            pMPQF.WhereClause = "GRID_CODE=" & lCurrSubasin
+            ' TYPE is filtered here, as in the second pass.
+            pMPQF.WhereClause = "GRID_CODE=" & lCurrSubasin & " AND TYPE <> 'D' AND TYPE <> 'P'"
 
             pMPFGC = pMPFL.Search(pMPQF, False)
             pMPFtemp = pMPFGC.NextFeature 'get the first point feature

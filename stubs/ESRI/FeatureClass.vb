@@ -68,6 +68,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Select Case pFilter.SpatialRel
                     Case esriSpatialRelEnum.esriSpatialRelContains : bTake = q.Contains(g)
                     Case esriSpatialRelEnum.esriSpatialRelWithin : bTake = q.Within(g)
+                    Case esriSpatialRelEnum.esriSpatialRelRelation : bTake = q.Relate(g, pFilter.SpatialRelDescription)
                     Case Else : bTake = q.Intersects(g)
                 End Select
                 If bTake Then result.Add(r)
@@ -371,6 +372,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Property Geometry() As IGeometry Implements ISpatialFilter.Geometry
         Public Property GeometryField() As String = "" Implements ISpatialFilter.GeometryField
         Public Property SpatialRel() As esriSpatialRelEnum = esriSpatialRelEnum.esriSpatialRelIntersects Implements ISpatialFilter.SpatialRel
+        Public Property SpatialRelDescription() As String = "" Implements ISpatialFilter.SpatialRelDescription
     End Class
 
     ''' <summary>The geometry type and spatial reference of a shape field.</summary>

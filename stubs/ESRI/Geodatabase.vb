@@ -16,6 +16,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         esriSpatialRelIntersects = 0
         esriSpatialRelContains = 1
         esriSpatialRelWithin = 2
+        esriSpatialRelRelation = 9
     End Enum
 
     Public Enum esriWorkspaceType
@@ -415,6 +416,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property Geometry() As IGeometry
         Property GeometryField() As String
         Property SpatialRel() As esriSpatialRelEnum
+        Property SpatialRelDescription() As String
     End Interface
 
 End Namespace
