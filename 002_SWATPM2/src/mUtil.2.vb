@@ -115,7 +115,7 @@ Partial Module mUtil
                         ctr = ctr + 1
                         pPntFeat.Store()
                         pMoveSS.Add(pPntFeat.OID)
-                        If pPntFeat.FeatureType = esriFeatureType.esriFTSimpleEdge Then
+                        If pPntFeat.FeatureType = esriFeatureType.esriFTSimpleJunction Then
                             pPntNetFeat = pPntFeat
                             pPntNetFeat.Connect()
                         End If
@@ -138,6 +138,8 @@ Partial Module mUtil
                 pMxDoc = pApp.Document
                 pMxDoc.ActiveView.Refresh()
             End If
+        Else
+            pEdtr.StopEditing(False)
         End If
 
         BatchSnapping = pMoveSS
@@ -477,7 +479,7 @@ eh:
     ''' </summary>
     Public Function ResizeArray(ByRef inputArray) As Object
         Dim count As Short
-        count = UBound(inputArray) - LBound(inputArray) - 1
+        count = UBound(inputArray) - LBound(inputArray)
 
         For i = 0 To count
             If IsNothing(inputArray(i)) Then
@@ -491,9 +493,8 @@ eh:
     Function LocationSupportsAccess(ByRef sContainer As String) As Boolean
 
         On Error GoTo eh
-        ' InStr compares case-sensitively here, so only the lower-case ".mdb" found anywhere in
-        ' the path counts.
-        LocationSupportsAccess = InStr(sContainer, ".mdb") > 0
+        ' InStr ignores case here, so ".mdb" or ".MDB" found anywhere in the path counts.
+        LocationSupportsAccess = InStr(1, sContainer, ".mdb", Microsoft.VisualBasic.CompareMethod.Text) > 0
 
         Exit Function
 eh:
@@ -643,8 +644,8 @@ eh:
     ''' <summary>
     ''' Deletes the dataset sName in sDir, removing pSrcL from the map first so no layer is left
     ''' over deleted data. If the dataset cannot be opened or sDir is empty, the first feature class
-    ''' named sName in pSrcL's workspace is deleted instead. Errors are skipped, and the result is
-    ''' True on every path.
+    ''' named sName in pSrcL's workspace is deleted instead. Errors are skipped. The result is False
+    ''' when nothing named sName is found or that feature class in pSrcL's workspace is not deleted.
     ''' </summary>
     Function WS_DeleteFile(ByRef pApp As ESRI.ArcGIS.Framework.IApplication, _
                            ByRef sDir As String, _
@@ -703,7 +704,12 @@ eh:
             Do While Not pChWkDS Is Nothing
                 ' BrowseName must equal sName exactly. Only the first match is deleted.
                 If pChWkDS.BrowseName = sName Then
+                    Err.Clear()
                     pChWkDS.Delete()
+                    If Err.Number = 0 Then
+                        WS_DeleteFile = True
+                        Exit Function
+                    End If
                     Exit Do
                 End If
                 pChWkDS = pEnumDS.Next
@@ -715,7 +721,11 @@ eh:
 
         pFSO = New FileSystemObject
         If Not pFSO.FolderExists(sDir + "\" + sName) = False Or (pFSO.FileExists(sDir + "\" + sName)) = True Then
-            pFSO.DeleteFile(sDir + "\" + sName)
+            If pFSO.FolderExists(sDir + "\" + sName) Then
+                pFSO.DeleteFolder(sDir + "\" + sName)
+            Else
+                pFSO.DeleteFile(sDir + "\" + sName)
+            End If
             WS_DeleteFile = True
             Exit Function
         End If
@@ -724,7 +734,7 @@ eh:
         pMap = Nothing
         pLayer = Nothing
 
-        WS_DeleteFile = True
+        WS_DeleteFile = False
     End Function
 
 

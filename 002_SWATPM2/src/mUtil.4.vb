@@ -218,9 +218,8 @@ exitfunc:
         Exit Function
 
 ErrorHandler:
-        ' Any failing step is skipped; if creation fails, the function returns Nothing with no
-        ' message.
-        Resume Next
+        ' A failing step shows its error and the function returns Nothing.
+        MsgBox(Err.Description, MsgBoxStyle.OkOnly, "Error Number: " & Err.Number)
     End Function
     Function WS_CreateShapefile2(ByRef featWorkspace As IFeatureWorkspace, ByRef strName As String, _
                              ByRef geomType As esriGeometryType, Optional ByRef pFields As IFields = Nothing, Optional ByRef pCLSID As UID = Nothing) As IFeatureClass
@@ -454,7 +453,7 @@ ErrHandler:
         Dim pUVR As IUniqueValueRenderer
         pUVR = New UniqueValueRenderer
 
-        Dim cursor As Short
+        Dim cursor As Integer
         Dim pSymbol As ISimpleMarkerSymbol
         pSymbol = New SimpleMarkerSymbol
         pSymbol.Style = esriSimpleMarkerStyle.esriSMSCircle
@@ -487,7 +486,11 @@ ErrHandler:
             pFeatureInput = pFcursor.NextFeature()
             ' Values are compared as strings, so each distinct text form gets one entry and
             ' repeats are skipped.
-            UVvalue = pFeatureInput.Value(fieldPosition)
+            If IsDBNull(pFeatureInput.Value(fieldPosition)) Then
+                UVvalue = ""
+            Else
+                UVvalue = pFeatureInput.Value(fieldPosition)
+            End If
             bAlreadyExits = False
             Dim i As Short
             For i = 0 To pUVR.ValueCount - 1
@@ -500,6 +503,7 @@ ErrHandler:
             End If
             cursor = cursor + 1
         Loop
+        If System.Runtime.InteropServices.Marshal.IsComObject(pFcursor) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pFcursor)
 
         ' One colour per unique value; the seed fixed at 50 gives the same colours for the same
         ' value count on every run.

@@ -132,15 +132,15 @@ Partial Module mUtil
         If eFType = esriGeometryType.esriGeometryPoint Then
             pPoint = New Point
             ' The buffer distance is in the units of the feature's spatial reference.
-            pPoint = pTopoOp.Buffer(dblBufferValue)
-            pFeature.Shape = pPoint
+            pPolygon = pTopoOp.Buffer(dblBufferValue)
+            pFeature.Shape = pPolygon
         ElseIf eFType = esriGeometryType.esriGeometryPolygon Then
             pPolygon = New Polygon
             pPolygon = pTopoOp.Buffer(dblBufferValue)
             pFeature.Shape = pPolygon
         ElseIf eFType = esriGeometryType.esriGeometryPolyline Then
             pPolyline = New Polyline
-            pPolyline = pTopoOp.Buffer(dblBufferValue)
+            pPolyline = CType(pTopoOp.Buffer(dblBufferValue), ITopologicalOperator).Boundary
             pFeature.Shape = pPolyline
         End If
         ' The changed shape is written back to the data source even when eFType matches none of
@@ -324,9 +324,9 @@ ErrHandler:
         pQrySelSet.Search(Nothing, False, pQryFeatCur)
         pQryFeat = pQryFeatCur.NextFeature
 
-        ' The field index is read from the first feature before the loop, so pQrySelSet must hold
-        ' at least one feature. The same index is then used for every feature in the set.
-        i = pQryFeat.Fields.FindField(sQryFieldName)
+        ' The field index is read from the first feature before the loop; an empty pQrySelSet
+        ' gives an empty result. The same index is then used for every feature in the set.
+        If Not pQryFeat Is Nothing Then i = pQryFeat.Fields.FindField(sQryFieldName)
         While Not pQryFeat Is Nothing
             ' Str adds a leading space to non-negative numbers here too, and the value is not
             ' quoted, so both fields are expected to be numeric.
@@ -509,6 +509,7 @@ ErrHandler:
         pTab = pFC
         Dim pFCur As IFeatureCursor
         pFCur = pFC.Update(Nothing, False)
+        If Marshal.IsComObject(pFCur) Then Marshal.ReleaseComObject(pFCur)
         Dim pFlds As IFields
         pFlds = pFC.Fields
         Dim pFld As IFieldEdit
@@ -565,7 +566,7 @@ ErrHandler:
 
         End With
         Dim pF As IField
-        pF = objNewField
+        pF = pFeatureCls.Fields.Field(pFeatureCls.Fields.FindField(sFieldName))
         ' Delete the field from the feature class.
         pFeatureCls.DeleteField(pF)
 

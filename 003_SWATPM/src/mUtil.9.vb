@@ -127,8 +127,7 @@ Partial Module mUtil
 
     ''' <summary>
     ''' Replaces the whole selection, because Clear runs first, and then redraws the active view.
-    ''' pDS must resolve to a feature layer, feature class or feature dataset so that pFeatSel is
-    ''' set.
+    ''' A standalone table gives a new selection set of its rows instead.
     ''' </summary>
     Public Function Sel_UpdateFeatureSelection(ByRef pApp As IApplication, ByRef pDS As IDataset, ByRef pQFlt As IQueryFilter, Optional ByRef isSelectNonSelected As Boolean = False) As ISelectionSet
         Dim pIDoc As IMxDocument
@@ -152,6 +151,11 @@ Partial Module mUtil
             pFL = conv_FeatureClassToFeatureLayer(pFC)
         ElseIf TypeOf pDS Is ITable Then
             pT = pDS
+            Dim pTSelSet As ISelectionSet
+            pTSelSet = pT.Select(pQFlt, esriSelectionType.esriSelectionTypeHybrid, esriSelectionOption.esriSelectionOptionNormal, WS_ScratchWorkspace)
+            If isSelectNonSelected Then pTSelSet = Sel_SwitchSelection2(pT, pTSelSet)
+            Sel_UpdateFeatureSelection = pTSelSet
+            Exit Function
         End If
         pFeatSel = pFL
         pFeatSel.Clear()
@@ -314,6 +318,7 @@ Partial Module mUtil
             Case mshGEO_UNIT.eINCHES_mshGEO_UNIT
                 Unit_ZFactor = 0.0254
             Case mshGEO_UNIT.eYARDS_mshGEO_UNIT
+                Unit_ZFactor = 0.9144
         End Select
     End Function
 
@@ -442,7 +447,7 @@ Partial Module mUtil
         Do Until i > cnt
             ' UPGRADE_WARNING: Couldn't resolve default property of object vSearchVal. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             ' UPGRADE_WARNING: Couldn't resolve default property of object IDArry(i). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-            If vSearchVal = IDArry(i) Then
+            If vSearchVal = IDArry(LBound(IDArry) + i - 1) Then
                 FindValue = i
                 Exit Do
             End If

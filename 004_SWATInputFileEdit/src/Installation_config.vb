@@ -85,6 +85,9 @@ Namespace SWAT_InputFileEdit
 
             ' Run "ESRIRegAsm.exe SWAT_InputFileEdit.dll /p:Desktop /s" with a 10 second timeout
             iRtrn = ExecuteCommand(sESRIRegAsmPath, sParams, 10000)
+            If iRtrn <> 0 Then
+                MsgBox("Registration of 'SWAT_InputFileEdit.dll' failed with exit code " & iRtrn & ".", MsgBoxStyle.Information, "ArcSWAT")
+            End If
         Catch ex As Exception
 
         End Try
@@ -143,11 +146,13 @@ Namespace SWAT_InputFileEdit
             ProcessInfo.UseShellExecute = False
             Process = System.Diagnostics.Process.Start(ProcessInfo)
             ' If the tool is still running after Timeout, reading ExitCode throws, and the handler
-            ' shows that message. Close is then skipped.
-            Process.WaitForExit(Timeout)
-            ExitCode = Process.ExitCode
-
-            Process.Close()
+            ' shows that message. Close still runs.
+            Try
+                Process.WaitForExit(Timeout)
+                ExitCode = Process.ExitCode
+            Finally
+                Process.Close()
+            End Try
             ExecuteCommand = ExitCode
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information)

@@ -321,6 +321,7 @@ L0:
         ' otherwise be read as SplitHrus being present.
         pDS = Nothing
         pDS = pFWS.OpenTable("SplitHrus")
+        On Error GoTo L0
 
         If pDS Is Nothing Then
             ' define the fields of SplitHrus
@@ -387,6 +388,7 @@ L0:
         On Error Resume Next
         pDS = Nothing
         pDS = pFWS.OpenTable("LuExempt")
+        On Error GoTo L0
 
         If pDS Is Nothing Then
             ' define the fields of LuExempt
@@ -507,6 +509,9 @@ L0:
         ' References are dropped and a collection forced so the ArcObjects COM objects held by the
         ' cursor, row and workspace can be released.
         System.GC.Collect()
+        Exit Sub
+L0:
+        MsgBox(Err.Description, MsgBoxStyle.Information, "ArcSWAT")
     End Sub
 
 
@@ -574,11 +579,9 @@ L0:
         End If
 
         Dim nRows As Integer
-        nRows = dgLuSplit.VisibleRowCount
-        ' The last visible row is the grid's blank new-row line, so the loop stops at
-        ' VisibleRowCount - 2 and scans only data rows. Only the row at CurrentRowIndex supplies
-        ' the delete parameters.
-        For i = 0 To nRows - 2
+        nRows = tbSplitLu.Rows.Count
+        ' Only the row at CurrentRowIndex supplies the delete parameters.
+        For i = 0 To nRows - 1
             If dgLuSplit.CurrentRowIndex = i Then
                 ' The delete matches all three columns, so only the selected sub-land-use row
                 ' goes, even when other rows share its land use. OleDb fills ? placeholders by
@@ -587,7 +590,7 @@ L0:
                 pSQLcommand.Parameters.Clear()
                 pSQLcommand.Parameters.AddWithValue("@LANDUSE", dgLuSplit.Item(i, 0))
                 pSQLcommand.Parameters.AddWithValue("@SUBLU", dgLuSplit.Item(i, 1))
-                pSQLcommand.Parameters.AddWithValue("@PERCENT", dgLuSplit.Item(i, 2))
+                pSQLcommand.Parameters.AddWithValue("@PERCENT", dsSwat.Tables("tblSplitLu").Rows(i).Item("PERCENT", DataRowVersion.Original))
             End If
         Next i
 
@@ -596,13 +599,12 @@ L0:
         pSQLcommand.ExecuteNonQuery()
 
         ' Refilling the grid from SplitHrus_edit would lose percent edits that are typed but not
-        ' saved, so they are copied here first, skipping the deleted row. The array holds at most
-        ' 21 values (indices 0 to 20).
-        Dim percs(20) As Integer
+        ' saved, so they are copied here first, skipping the deleted row.
+        Dim percs(nRows) As Double
         Dim j As Integer
         'get percentages to refill datagrid
         j = 0
-        For i = 0 To LULSvariables.frmHRUsForm.dgLuSplit.VisibleRowCount - 2
+        For i = 0 To nRows - 1
             If dgLuSplit.CurrentRowIndex <> i Then
                 percs(j) = LULSvariables.frmHRUsForm.dgLuSplit.Item(i, 2)
                 j = j + 1
