@@ -64,50 +64,11 @@ Public Class frmEditDatabases
     End Sub
 
     ''' <summary>
-    ''' Shares the OK button's dispatch strings, without its message for an empty selection.
+    ''' Opens the chosen database's editor as OK does, without its message for an empty selection.
     ''' </summary>
     Private Sub lstTables_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstTables.DoubleClick
 
-        If lstTables.SelectedItem = "Pesticides" Then
-
-            frmPestEditForm = New frmPestEdit
-            frmPestEditForm.ShowDialog()
-
-        ElseIf lstTables.SelectedItem = "Tillage" Then
-
-            frmTillEditForm = New frmTillEdit
-            frmTillEditForm.ShowDialog()
-
-        ElseIf lstTables.SelectedItem = "Fertilizers" Then
-
-            frmFertEditForm = New frmFertEdit
-            frmFertEditForm.ShowDialog()
-
-        ElseIf lstTables.SelectedItem = "Urban" Then
-
-            frmUrbanEditForm = New frmUrbanEdit
-            frmUrbanEditForm.ShowDialog()
-
-        ElseIf lstTables.SelectedItem = "Land Cover/Plant Growth" Then
-
-            frmCropEditForm = New frmCropEdit
-            frmCropEditForm.ShowDialog()
-
-        ElseIf lstTables.SelectedItem = "User Soils" Then
-
-            frmUsrSoilEditForm = New frmUsrSoilEdit
-            frmUsrSoilEditForm.ShowDialog()
-
-        ElseIf lstTables.SelectedItem = "User Weather Stations" Then
-            frmUserWgnEditForm = New frmUserWgnEdit
-            frmUserWgnEditForm.ShowDialog()
-        ElseIf lstTables.SelectedItem = "Septic WQ" Then
-            frmSeptWqEditForm = New frmSeptWqEdit
-            frmSeptWqEditForm.ShowDialog()
-        ElseIf lstTables.SelectedItem = "Low Impact Development (LID)" Then
-            frmLIDEditForm = New frmLIDEdit
-            frmLIDEditForm.ShowDialog()
-        End If
+        If lstTables.SelectedItem IsNot Nothing Then cmdOk_Click(sender, e)
 
     End Sub
 End Class
