@@ -92,12 +92,14 @@ Partial Module mSWFlow
 
                 pTemp = pHEFL.Search(pTempFilter, False)
                 pTempF = pTemp.NextFeature
+                If Marshal.IsComObject(pTemp) Then Marshal.ReleaseComObject(pTemp)
 
                 If pTempF Is Nothing Then
                     ' Outlet points are matched to streams by POINTID equal to the stream's ArcID.
                     pMPQF.WhereClause = "POINTID=" + Str(pHEF.Value(Arc_Field))
                     pMPCur = pMPFL.Search(pMPQF, False)
                     pMPF = pMPCur.NextFeature
+                    If Marshal.IsComObject(pMPCur) Then Marshal.ReleaseComObject(pMPCur)
                     If pMPF Is Nothing Then
                         'if the stream is totally a deleted arc and it is not mapped as an outlet, delete the deleted arc
                         pHEF.Delete()
@@ -107,6 +109,7 @@ Partial Module mSWFlow
                     pMPQF.WhereClause = "POINTID=" + Str(pHEF.Value(Arc_Field))
                     pMPCur = pMPFL.Search(pMPQF, False)
                     pMPF = pMPCur.NextFeature
+                    If Marshal.IsComObject(pMPCur) Then Marshal.ReleaseComObject(pMPCur)
 
                     If pMPF Is Nothing Then
 
@@ -117,6 +120,7 @@ Partial Module mSWFlow
 
                         pTemp = pHEFL.Search(pTempFilter, False)
                         pTempF = pTemp.NextFeature
+                        If Marshal.IsComObject(pTemp) Then Marshal.ReleaseComObject(pTemp)
                         Dim from_node_1, arc_value_1 As Integer
                         Dim to_node_1 As Integer
                         Dim Code_Value_1 As Integer
@@ -201,7 +205,9 @@ Partial Module mSWFlow
         Arc_Field = pHEF.Fields.FindField("ArcID")
         ' The Type field index is read from the first outlet point, so the outlet layer must not
         ' be empty.
-        POINTTYPEField = pMPFL.Search(Nothing, False).NextFeature.Fields.FindField("Type")
+        pMPCur = pMPFL.Search(Nothing, False)
+        POINTTYPEField = pMPCur.NextFeature.Fields.FindField("Type")
+        If Marshal.IsComObject(pMPCur) Then Marshal.ReleaseComObject(pMPCur)
         Do Until pHEF Is Nothing
 
             'Search for the corresponding mapping outlet point
@@ -210,6 +216,7 @@ Partial Module mSWFlow
             pMPCur = pMPFL.Search(pMPQF, False)
             'And get the matching mapping outlet feature
             pMPF = pMPCur.NextFeature
+            If Marshal.IsComObject(pMPCur) Then Marshal.ReleaseComObject(pMPCur)
 
             'Delete the delineated watershed polygons for stream deleted in stream network
             Dim pWSDF As IFeature
