@@ -172,8 +172,8 @@ Partial Module mSWFlow
 				End If
 				
 				' Each table is filtered twice with the same clause, once with False and once with
-				' True as the last argument. The results go to Rf3.shp and Rf3Not.shp. Only the
-				' first set feeds the burn-in grid.
+				' True as the last argument. The results go to Rf3<n>.shp and Rf3Not<n>.shp, n being
+				' the table's position. Only the first set feeds the burn-in grid.
 				For iPos = 0 To pArFTab0.Count - 1
 					pTab = pArFTab0.Element(iPos)
 					If iFlag = 1 Then
@@ -183,16 +183,16 @@ Partial Module mSWFlow
 					End If
 					pFsset = mAGUtil.sel_UpdateFeatureSelection(pApp, pTab, pQD, False)
 					If pFsset.Count <> 0 Then
-						' The export name is fixed, so any earlier file of that name is deleted
+						' Each table gets its own export name, and any earlier file of that name is deleted
 						' first or the export would collide with it.
-						Call mAGUtil.ws_deletefile(pApp, sOutShapePath, "Rf3.shp")
-						pMFTab = mAGUtil.fc_exportds(pApp, pTab, sOutShapePath, "Rf3.shp", pFsset, mAGUtil.mxeProgIDType.mxeProgIDTypeShape, True)
+						Call mAGUtil.ws_deletefile(pApp, sOutShapePath, "Rf3" & CStr(iPos) & ".shp")
+						pMFTab = mAGUtil.fc_exportds(pApp, pTab, sOutShapePath, "Rf3" & CStr(iPos) & ".shp", pFsset, mAGUtil.mxeProgIDType.mxeProgIDTypeShape, True)
 						pArFTab.Add(pMFTab)
 					End If
 					pFsset = mAGUtil.sel_UpdateFeatureSelection(pApp, pTab, pQD, True)
 					If pFsset.Count <> 0 Then
-						Call mAGUtil.ws_deletefile(pApp, sOutShapePath, "Rf3Not.shp")
-						pMFTabN = mAGUtil.fc_exportds(pApp, pTab, sOutShapePath, "Rf3Not.shp", pFsset, mAGUtil.mxeProgIDType.mxeProgIDTypeShape, True)
+						Call mAGUtil.ws_deletefile(pApp, sOutShapePath, "Rf3Not" & CStr(iPos) & ".shp")
+						pMFTabN = mAGUtil.fc_exportds(pApp, pTab, sOutShapePath, "Rf3Not" & CStr(iPos) & ".shp", pFsset, mAGUtil.mxeProgIDType.mxeProgIDTypeShape, True)
 						pArFTabN.Add(pMFTabN)
 					End If
 					pFsset = mAGUtil.sel_UpdateFeatureSelection(pApp, pTab, Nothing, False)
@@ -247,6 +247,7 @@ Partial Module mSWFlow
 						pRow = pCur.NextRow
 					Loop 
 					
+					If System.Runtime.InteropServices.Marshal.IsComObject(pCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCur)
 					pCur = pFTabN.Search(Nothing, False)
 					pRow = pCur.NextRow
 					Do While Not (pRow Is Nothing)
@@ -265,7 +266,7 @@ Partial Module mSWFlow
 									pFieldNewComIDName = pRow.Value(pFTabN.Fields.FindField("Rel_Com_Id"))
 									aRecDSN(2) = pDsCOMIDValue2
 									aRecDSN(3) = pFieldNewComIDName
-									pDic.Add(pDsCOMIDValue2, aRecDSN)
+									pDic.Item(pDsCOMIDValue1) = aRecDSN
 									
 								End If
 								
@@ -275,7 +276,7 @@ Partial Module mSWFlow
 									pFieldNewComIDName = pRow.Value(pFTabN.Fields.FindField("Rel_Com_Id"))
 									aRecUPS(4) = pDsCOMIDValue2
 									aRecUPS(5) = pFieldNewComIDName
-									pDic.Add(pDsCOMIDValue2, aRecUPS)
+									pDic.Item(pDsCOMIDValue2) = aRecUPS
 									
 								End If
 								
@@ -287,6 +288,7 @@ Partial Module mSWFlow
 						
 					Loop 
 					
+					If System.Runtime.InteropServices.Marshal.IsComObject(pCur) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(pCur)
 					If (pFTab1 Is Nothing) Then
 						MsgBox("pTmpFtab is nothing")
 					End If
@@ -313,17 +315,17 @@ Partial Module mSWFlow
 					
 					pFsset = pFSel.SelectionSet
 					If pFsset.Count <> 0 Then
-						Call mAGUtil.ws_deletefile(pApp, sOutShapePath, "nhd.shp")
-						pFtab = mAGUtil.fc_exportds(pApp, pFTab1, sOutShapePath, "nhd.shp", pFsset, mAGUtil.mxeProgIDType.mxeProgIDTypeShape, True)
+						Call mAGUtil.ws_deletefile(pApp, sOutShapePath, "nhd" & CStr(iPos) & ".shp")
+						pFtab = mAGUtil.fc_exportds(pApp, pFTab1, sOutShapePath, "nhd" & CStr(iPos) & ".shp", pFsset, mAGUtil.mxeProgIDType.mxeProgIDTypeShape, True)
 						pArFTab.Add(pFtab)
 					End If
-					pFSel.SelectFeatures(Nothing, esriSelectionResultEnum.esriSelectionResultSubtract, False)
+					pFSel.SelectFeatures(Nothing, esriSelectionResultEnum.esriSelectionResultXOR, False)
 					pFsset = pFSel.SelectionSet
 					
 					If pFsset.Count <> 0 Then
-						Call mAGUtil.ws_deletefile(pApp, sOutShapePath, "nhdNot.shp")
-						pFtab = mAGUtil.fc_exportds(pApp, pFTab1, sOutShapePath, "nhdNot.shp", pFsset, mAGUtil.mxeProgIDType.mxeProgIDTypeShape, True)
-						pArFTab.Add(pFtab)
+						Call mAGUtil.ws_deletefile(pApp, sOutShapePath, "nhdNot" & CStr(iPos) & ".shp")
+						pFtab = mAGUtil.fc_exportds(pApp, pFTab1, sOutShapePath, "nhdNot" & CStr(iPos) & ".shp", pFsset, mAGUtil.mxeProgIDType.mxeProgIDTypeShape, True)
+						pArFTabN.Add(pFtab)
 					End If
 					pFSel.Clear()
 				Next 
@@ -359,6 +361,8 @@ Partial Module mSWFlow
 		
 		If pArFTabN.Count >= 1 Then
 			If pArFTabN.Count = 1 Then
+				pMFTabN = pArFTabN.Element(0)
+			Else
 				Call mAGUtil.ws_deletefile(pApp, sOutShapePath, "MergedTabN")
 				pMFTabN = mAGUtil.geoproc_merge(pArFTabN, sOutShapePath, "MergedTabN")
 				If pMFTabN Is Nothing Then
@@ -366,7 +370,7 @@ Partial Module mSWFlow
 					Exit Function
 				End If
 			End If
-			If pMFTabN.Fields.Field(pMFTabN.FindField("Shape")).GeometryDef.GeometryType <> esriGeometryType.esriGeometryLine Then
+			If pMFTabN.Fields.Field(pMFTabN.FindField("Shape")).GeometryDef.GeometryType <> esriGeometryType.esriGeometryPolyline Then
 				MsgBox("This feature class is not a line")
 				Exit Function
 			End If

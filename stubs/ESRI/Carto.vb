@@ -13,6 +13,7 @@ Namespace ESRI.ArcGIS.Carto
         esriSelectionResultAdd = 1
         esriSelectionResultSubtract = 2
         esriSelectionResultAnd = 3
+        esriSelectionResultXOR = 4
     End Enum
 
     Public Enum esriViewDrawPhase

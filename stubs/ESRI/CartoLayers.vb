@@ -184,6 +184,12 @@ Namespace ESRI.ArcGIS.Carto
                     Next
                     pNew.RemoveList(lDrop.Count, lDrop.ToArray())
                     m_SelectionSet = pNew
+                Case esriSelectionResultEnum.esriSelectionResultXOR
+                    Dim pSel As ISelectionSet = CType(SelectionSet, ISelectionSet)
+                    Dim lHad As List(Of Integer) = IDsOf(pSel)
+                    For Each lID As Integer In IDsOf(pNew)
+                        If lHad.Contains(lID) Then pSel.RemoveList(1, {lID}) Else pSel.Add(lID)
+                    Next
                 Case Else
                     m_SelectionSet = pNew
             End Select
