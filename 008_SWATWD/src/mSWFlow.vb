@@ -349,17 +349,19 @@ ErrHandler:
 
         pSrceFeat = pFeatCur.NextFeature
         ' An empty source layer leaves pSrceFeat as Nothing here.
+        If pSrceFeat Is Nothing Then Exit Sub
         iFieldIndex = pSrceFeat.Fields.FindField(sFieldName)
 
         ' The counter is Short, so a selection above 32,767 features overflows it.
         For i = 0 To pSelSet.Count - 1 Step 1
             pPoint = pSrceFeat.Shape
             pTargetFeat = GetLineFeatureNearPoint(pTargetFL.FeatureClass, pPoint, dDistance)
-            ' The field index found on the source is reused on the target, so the field must sit
-            ' at the same position in both classes. If no line lies within dDistance, pTargetFeat
-            ' is Nothing and this fails.
-            pTargetFeat.Value(iFieldIndex) = pSrceFeat.Value(iFieldIndex)
-            pTargetFeat.Store()
+            ' The field is looked up by name on the target. If no line lies within dDistance,
+            ' pTargetFeat is Nothing and the source feature is skipped.
+            If Not pTargetFeat Is Nothing Then
+                pTargetFeat.Value(pTargetFeat.Fields.FindField(sFieldName)) = pSrceFeat.Value(iFieldIndex)
+                pTargetFeat.Store()
+            End If
             pSrceFeat = pFeatCur.NextFeature
         Next
 
