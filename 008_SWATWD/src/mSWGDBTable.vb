@@ -34,6 +34,7 @@ Module mSWGDBTable
         Dim pFeatWS As IFeatureWorkspace, pWS As IWorkspace
         Dim pFields As IFields
         Dim sNewName As String
+        Dim i As Integer
         sNewName = TableName
 
         pFeatWS = mAGUtil.ws_OpenAccessDatabase(sFullPath)
@@ -51,7 +52,7 @@ Module mSWGDBTable
         Else
             If pDataSet1 IsNot Nothing Then
                 Do While Not pDataSet1 Is Nothing
-                    sNewName = sNewName & i
+                    sNewName = TableName & i
                     ' Each candidate name needs a fresh scan from the first dataset, because the
                     ' previous search moved the enumerator forward.
                     pEnumDS.Reset()
@@ -65,7 +66,7 @@ Module mSWGDBTable
         ' the same fields.
         If pFieldsEdit Is Nothing Then pFieldsEdit = BasicDbfFields(TableName)
 
-        pFeatWS.CreateTable(sNewName, pFieldsEdit, Nothing, Nothing, TableName)
+        createTable = pFeatWS.CreateTable(sNewName, pFieldsEdit, Nothing, Nothing, TableName)
 
         Exit Function
 
@@ -95,14 +96,14 @@ ErrHandler:
                 pFieldsEdit.FieldCount = 4
             Case mSWGDBTable.SW_TABLE_PRJPROPERTY
                 Name = New String() {"cboXYUnit", "cboZUnit", "tbCellSize", "tbCellArea", "tbAddByTable"}
-                Fieldtype = New Object() {esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString}
+                Fieldtype = New Object() {esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString}
                 Flag = New Object() {10, 10, 10, 10, 50}
-                pFieldsEdit.FieldCount = 4
+                pFieldsEdit.FieldCount = 5
             Case mSWGDBTable.SW_TABLE_DATASTATUS
                 Name = New String() {"WSDTool", "FlowDirAcc", "StreamDef", "WSDDelin", "WSDParam", "ProjectSetup", "CurProc"}
                 Fieldtype = New Object() {esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeInteger}
                 Flag = New Object() {2, 2, 2, 2, 2, 2, 2}
-                pFieldsEdit.FieldCount = 6
+                pFieldsEdit.FieldCount = 7
             Case mSWGDBTable.SW_TABLE_ROOTDIRSETUP
                 Name = New String() {"Project", "Watershed", "Grid", "Shape", "Text", "TextinOut", "GDBWS", "Scenarios", "Default", "ScenDir"}
                 Fieldtype = New Object() {esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeString, _
