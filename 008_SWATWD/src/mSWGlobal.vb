@@ -551,8 +551,8 @@ L0:
         Dim pIdenObj As IFeatureIdentifyObj
         Dim pIden As IIdentify
 
-        ' Every point is first snapped onto the stream boundaries. After that, each point must lie
-        ' within the 0.5 map-unit buffer below, because pStreamF is used without a Nothing check.
+        ' Every point is first snapped onto the stream boundaries. After that, a point with no
+        ' stream within the 0.5 map-unit buffer below is left where it is.
         BatchSnappingToPoints(pApp, pPntFL, Nothing, pHEFL, esriGeometryHitPartType.esriGeometryPartBoundary, SnapDist)
 
         pfCur = pPntFL.Search(Nothing, False)
@@ -574,6 +574,7 @@ L0:
 
             Dim pStreamfCur As IFeatureCursor = pHEFL.Search(pSFlt, False)
             Dim pStreamF As IFeature = pStreamfCur.NextFeature
+            If (pStreamF Is Nothing) = False Then
 
             'move pPt slightly toward the center of the stream segment... 
             '  it will move along the stream link for a short distance for sure.
@@ -600,6 +601,7 @@ L0:
             ' separate feature object each time, which is what lets the feature be edited and
             ' stored here.
             pFId.Store()
+            End If
             pFId = pfCur.NextFeature
 
             pStreamfCur = Nothing
@@ -675,6 +677,7 @@ L0:
         System.GC.Collect()
         Exit Sub
 L0:
+        Call ErrHandler(Err.Number, Err.Description, "mSWGlobal", "SetFieldValue", Nothing)
     End Sub
 
     ' move point features based on the input point feature and its target point.
