@@ -374,9 +374,12 @@ ErrHandler:
             ' literal intact.
             oRst = New OleDb.OleDbCommand("SELECT * INTO SubElevPct IN '" & Replace(m_wsnOutGDB, "'", "''") & "' FROM ElevCsv.txt ORDER BY SUB ASC, ELEV ASC;", oRst1)
             oRst.ExecuteNonQuery()
+            oRst.Dispose()
+            oRst1.Close()
         End If
 218:    PrintLine(intSub, "-----------------------------------------------------------------------------------------------------------------------------" & vbCrLf)
 219:    pFileHandler.CloseTextFile()
+        intSub = 0
 220:    'clean up
 221:    pRaTable = Nothing
 222:    pTableCursor = Nothing
@@ -385,11 +388,19 @@ ErrHandler:
 225:    System.GC.Collect() 'release all network locks
 226:
 227:
+        TopographicReport = True
 228:    Exit Function
 ' The numeric labels on this function's lines exist so that Err.Erl can report which step failed.
 ' Removing them makes Erl report 0.
 ErrorHandler:
-        MsgBox("Topographic Report:" & Err.Description & ", " & Err.Erl & " " & pTable.RowCount(Nothing))
+        If pTable Is Nothing Then
+            MsgBox("Topographic Report:" & Err.Description & ", " & Err.Erl)
+        Else
+            MsgBox("Topographic Report:" & Err.Description & ", " & Err.Erl & " " & pTable.RowCount(Nothing))
+        End If
+        If strConstr <> "" Then FileClose(10)
+        If intSub <> 0 Then pFileHandler.CloseTextFile()
+        If oRst1 IsNot Nothing Then oRst1.Close()
         Exit Function
     End Function
 
@@ -551,6 +562,7 @@ ErrHandler:
         With pTableSort
             .Fields = sFieldName
             .Ascending(sFieldName) = bAscending
+            .CaseSensitive(sFieldName) = bCaseSensitive
             '---as needed
             If pQueryFilter Is Nothing = False Then .QueryFilter = pQueryFilter
 
