@@ -31,16 +31,16 @@ Module mSWSubbasins
         
         Dim pFeat As IFeature
         varRows = GetFieldValue(pRL, "Value")
-        ' j is the element count minus one. Only the element at index 1 is tested. When it is 0,
-        ' each later element moves down one slot and the top slot is trimmed, so the zero entry is
-        ' dropped and the order of the rest is kept. For example, bounds 1..4 holding 0,3,5,7 give
-        ' j = 3, and the array ends holding 3,5,7.
+        ' GetFieldValue leaves index 0 unused, so j is the last index. Only the element at index 1
+        ' is tested. When it is 0, each later element moves down one slot and the top slot is
+        ' trimmed, so the zero entry is dropped and the order of the rest is kept. For example,
+        ' indices 1..4 holding 0,3,5,7 give j = 4, and indices 1..3 end holding 3,5,7.
         j = UBound(varRows) - LBound(varRows)
         If varRows(1) = 0 Then
-            For i = 1 To j
+            For i = 1 To j - 1
                 varRows(i) = varRows(i + 1)
             Next
-            ReDim Preserve varRows(j)
+            ReDim Preserve varRows(j - 1)
         End If
         GetInitialGridCode = varRows
     End Function
@@ -86,8 +86,10 @@ Module mSWSubbasins
             pFeat2 = ExtractFeatureFromOnePoint(pFL, pPT)
             ' -9999 marks a polygon for the last pass. It must not be used as a real code, and
             ' this pass must finish before the renumbering below.
-            pFeat2.Value(pFeat2.Fields.FindField("GRIDCODE")) = -9999
-            pFeat2.Store()
+            If Not pFeat2 Is Nothing Then
+                pFeat2.Value(pFeat2.Fields.FindField("GRIDCODE")) = -9999
+                pFeat2.Store()
+            End If
             pFeat = pFtCur.NextFeature
         Loop
         pQFlt.WhereClause = "GRIDCODE <> -9999"
@@ -443,6 +445,7 @@ Module mSWSubbasins
                     ' class pFtCur5 came from.
                     pTbl = pLPFL.FeatureClass
                 End If
+                If Not pFeat4 Is Nothing Then
 145:            fromFldInd = pFeat4.Fields.FindField("From_Node")
                 toFldInd = pFeat4.Fields.FindField("To_Node")
                 pFlt3 = New QueryFilter
@@ -473,10 +476,10 @@ Module mSWSubbasins
                 ' last segment gives the upstream DEM value sngElev.
                 Do Until pFeat4 Is Nothing
                     pFlt3 = New QueryFilter
-                    pFlt3.WhereClause = "To_Node=" & Str(pFeat4.Value(fromFldInd))
-                    ' The upstream search always uses the longest-path layer and filters only on
-                    ' To_Node, even when the start segment came from the hydro edges.
-                    pUpCur = pLPFL.Search(pFlt3, True)
+                    pFlt3.WhereClause = "GRID_CODE = " & Str(pBasin.Value(gcFldInd)) & " AND To_Node=" & Str(pFeat4.Value(fromFldInd))
+                    ' The upstream search uses the same class as the start segment and stays within
+                    ' this subbasin's GRID_CODE.
+                    pUpCur = CType(pTbl, IFeatureClass).Search(pFlt3, True)
                     pFeature = pUpCur.NextFeature()
                     If pFeature Is Nothing Then
                         pEV = pPtCol.EnumVertices
@@ -506,6 +509,11 @@ Module mSWSubbasins
 188:                pBasin.Value(slFldInd) = 0.1
                 End If
 191:            pBasin.Value(lenFldInd) = sngLen
+                Else
+                    ' No segment exists for this grid code, so Csl and Len1 are written as 0.
+                    pBasin.Value(slFldInd) = 0
+                    pBasin.Value(lenFldInd) = 0
+                End If
             Else
                 ' Without a flow direction grid, no channel is traced and Csl and Len1 are written
                 ' as 0.
@@ -599,8 +607,12 @@ CleanUp:
 ErrHandle:
         ' The message carries the grid code and the last where clause, which identify the subbasin
         ' and the query that was running.
-        ErrHandler(Err.Number, Err.Description, "mSubbains", "Setparameters", "Subbasin " & Str(pBasin.Value(gcFldInd)) & " Line: " & Err.Erl & " " & pFlt2.WhereClause)
-        pBasin.Store()
+        If pBasin Is Nothing Then
+            ErrHandler(Err.Number, Err.Description, "mSubbains", "Setparameters", "Line: " & Err.Erl)
+        Else
+            ErrHandler(Err.Number, Err.Description, "mSubbains", "Setparameters", "Subbasin " & Str(pBasin.Value(gcFldInd)) & " Line: " & Err.Erl & " " & pFlt2.WhereClause)
+            pBasin.Store()
+        End If
         GoTo CleanUp
     End Function
     ''' <summary>
@@ -619,6 +631,7 @@ ErrHandle:
         Dim pRSOp As ISurfaceOp, pZonalOp As IZonalOp
         Dim oldWP As IWorkspace, pSaveGDS As ISaveAs
         Dim pRasterAnaEnv As IRasterAnalysisEnvironment
+        Dim bEnvSet As Boolean = False
         tempWS = pGridWS.PathName
         On Error GoTo ErrHandle
         pRasterAnaEnv = New RasterAnalysis
@@ -627,6 +640,7 @@ ErrHandle:
         pRasterAnaEnv.SetCellSize(esriRasterEnvSettingEnum.esriRasterEnvMinOf)
         pRasterAnaEnv.SetExtent(esriRasterEnvSettingEnum.esriRasterEnvValue, pZoneGDS, pZoneGDS)
         pRasterAnaEnv.SetAsNewDefaultEnvironment()
+        bEnvSet = True
         pRSOp = New RasterSurfaceOp
 
         ' Percent rise, so Slo1 and the Sll bands in SetParameters are in percent.
@@ -648,6 +662,7 @@ ErrHandle:
 ' On error the function returns Nothing.
 ErrHandle:
         ErrHandler(Err.Number, Err.Description, "mSWSubbasins", "getslope", gxerl)
+        If bEnvSet Then pRasterAnaEnv.RestoreToPreviousDefaultEnvironment()
         Exit Function
     End Function
     ''' <summary>
