@@ -142,18 +142,28 @@ Partial Public Class SimulationTests
                                           Click(f, "cmdOk")
                                           Click(f, "cmdCancel")
                                       End Sub)
-        ' the viewer is found on the PATH, where the start puts its folder
-        Environment.SetEnvironmentVariable("PATH", AppDomain.CurrentDomain.BaseDirectory & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
-        Dim before As Integer() = Process.GetProcesses().Select(Function(p) p.Id).ToArray()
-        Customize("Sensitivity/Calibration Reports").PerformClick()
+        ' In notepad's place, a viewer that notes the file it is to show.
+        Dim sViewer As String = Path.Combine(m_Dir, "viewer")
+        Directory.CreateDirectory(sViewer)
+        File.WriteAllText(Path.Combine(sViewer, "notepad.exe"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > """ & sViewer & "/shown.txt""" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(sViewer, "notepad.exe")).WaitForExit()
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", sViewer & Path.PathSeparator & sPath)
+        Try
+            Customize("Sensitivity/Calibration Reports").PerformClick()
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+        End Try
 
         Assert.Equal({"Objective functions values for each optimization run", "Objective function values for the good parameter sets in 'goodpar.out'", "The best parameter values"}, listed("Auto-calibration"))
         Assert.Equal({"List of parameter ranks", "Normalized OAT sampling points"}, listed("Sensitivity Analysis"))
         ' the viewer was started on the listed file
-        Dim viewer As Process = Process.GetProcesses().Where(Function(p) Not before.Contains(p.Id) AndAlso File.Exists("/proc/" & p.Id & "/cmdline")) _
-            .Single(Function(p) File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains("notepad.exe"))
-        Assert.Contains("AutoCal\bestpar.out", File.ReadAllText("/proc/" & viewer.Id & "/cmdline"))
-        viewer.Kill()
+        Dim sShown As String = Path.Combine(sViewer, "shown.txt")
+        For i As Integer = 1 To 50
+            If File.Exists(sShown) AndAlso File.ReadAllText(sShown).Length > 0 Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.EndsWith("AutoCal\bestpar.out", File.ReadAllText(sShown))
     End Sub
 
     <Fact>
