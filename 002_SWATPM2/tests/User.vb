@@ -49,6 +49,28 @@ Friend Class User
         Next
     End Sub
 
+    ''' <summary>Runs a job with a viewer in notepad's place that notes the file it is to show, and
+    ''' returns that file's path ("" if none was shown within 5 s).</summary>
+    Public Function Viewed(ByVal sDir As String, ByVal job As Action) As String
+        Dim sViewer As String = Path.Combine(sDir, "viewer")
+        Directory.CreateDirectory(sViewer)
+        File.WriteAllText(Path.Combine(sViewer, "notepad.exe"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > """ & sViewer & "/shown.txt""" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(sViewer, "notepad.exe")).WaitForExit()
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", sViewer & Path.PathSeparator & sPath)
+        Try
+            job()
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+        End Try
+        Dim sShown As String = Path.Combine(sViewer, "shown.txt")
+        For i As Integer = 1 To 50
+            If File.Exists(sShown) AndAlso File.ReadAllText(sShown).Length > 0 Then Return File.ReadAllText(sShown)
+            Threading.Thread.Sleep(100)
+        Next
+        Return ""
+    End Function
+
     ''' <summary>Also disposes the windows shown that are still undisposed (kept by the parts'
     ''' globals): finalized at unload instead, with the drawing library gone, an owned one fails to
     ''' lay out its owner and the run fails.</summary>

@@ -170,12 +170,6 @@ Partial Public Class HruAnalysisMenuTests
         File.WriteAllText(sWork.Replace("\"c, "/"c) & "/Watershed/text/LandUseSoilsReport.txt", "overlay")
         Dim cmd As ESRI.ArcGIS.SystemUI.ICommand = Command("SWAT_HRUs.ComHruReports")
         Assert.True(cmd.Enabled)
-        ' In notepad's place, a viewer that notes the file it is to show.
-        Dim sViewer As String = Path.Combine(m_Dir, "viewer")
-        Directory.CreateDirectory(sViewer)
-        File.WriteAllText(Path.Combine(sViewer, "notepad.exe"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > """ & sViewer & "/shown.txt""" & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(sViewer, "notepad.exe")).WaitForExit()
-        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
         Dim reports As String() = Nothing
         m_User.On("HRU Analysis Reports", Sub(f)
                                               Dim lst As ListBox = CType(Ctl(f, "lstReports"), ListBox)
@@ -184,16 +178,10 @@ Partial Public Class HruAnalysisMenuTests
                                               CType(Ctl(f, "cmdOK"), Button).PerformClick()
                                               CType(Ctl(f, "cmdCancel"), Button).PerformClick()
                                           End Sub)
-        Environment.SetEnvironmentVariable("PATH", sViewer & Path.PathSeparator & sPath)
-        Try
-            cmd.OnClick()
-        Finally
-            Environment.SetEnvironmentVariable("PATH", sPath)
-        End Try
+        ' In notepad's place, a viewer that notes the file it is to show.
+        Dim sShown As String = m_User.Viewed(m_Dir, AddressOf cmd.OnClick)
         Assert.Equal({"Land Use, Soils, Slope Distribution", "Final HRU Distribution"}, reports)
-        Dim sShown As String = Path.Combine(sViewer, "shown.txt")
-        WaitFor(Function() File.Exists(sShown) AndAlso File.ReadAllText(sShown).Length > 0)
-        Assert.Equal(sWork & "\Watershed\text\HRULandUseSoilsReport.txt", File.ReadAllText(sShown))
+        Assert.Equal(sWork & "\Watershed\text\HRULandUseSoilsReport.txt", sShown)
     End Sub
 
     <Fact>

@@ -143,27 +143,12 @@ Partial Public Class SimulationTests
                                           Click(f, "cmdCancel")
                                       End Sub)
         ' In notepad's place, a viewer that notes the file it is to show.
-        Dim sViewer As String = Path.Combine(m_Dir, "viewer")
-        Directory.CreateDirectory(sViewer)
-        File.WriteAllText(Path.Combine(sViewer, "notepad.exe"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > """ & sViewer & "/shown.txt""" & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(sViewer, "notepad.exe")).WaitForExit()
-        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", sViewer & Path.PathSeparator & sPath)
-        Try
-            Customize("Sensitivity/Calibration Reports").PerformClick()
-        Finally
-            Environment.SetEnvironmentVariable("PATH", sPath)
-        End Try
+        Dim sShown As String = m_User.Viewed(m_Dir, Sub() Customize("Sensitivity/Calibration Reports").PerformClick())
 
         Assert.Equal({"Objective functions values for each optimization run", "Objective function values for the good parameter sets in 'goodpar.out'", "The best parameter values"}, listed("Auto-calibration"))
         Assert.Equal({"List of parameter ranks", "Normalized OAT sampling points"}, listed("Sensitivity Analysis"))
         ' the viewer was started on the listed file
-        Dim sShown As String = Path.Combine(sViewer, "shown.txt")
-        For i As Integer = 1 To 50
-            If File.Exists(sShown) AndAlso File.ReadAllText(sShown).Length > 0 Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
-        Assert.EndsWith("AutoCal\bestpar.out", File.ReadAllText(sShown))
+        Assert.EndsWith("AutoCal\bestpar.out", sShown)
     End Sub
 
     <Fact>

@@ -159,12 +159,6 @@ Partial Public Class WatershedDelineationTests
         ParametersCalculated(sWork)
         Dim cmd As ICommand = Command("SWAT_WD.ComWdReports")
         Assert.True(cmd.Enabled)
-        ' In notepad's place, a viewer that notes the file it is to show.
-        Dim sViewer As String = Path.Combine(m_Dir, "viewer")
-        Directory.CreateDirectory(sViewer)
-        File.WriteAllText(Path.Combine(sViewer, "notepad.exe"), "#!/bin/sh" & vbLf & "printf '%s' ""$1"" > """ & sViewer & "/shown.txt""" & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(sViewer, "notepad.exe")).WaitForExit()
-        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
         Dim reports As String() = Nothing
         m_User.On("Watershed Reports", Sub(f)
                                            Dim lst As ListBox = CType(Ctl(f, "lstReports"), ListBox)
@@ -173,19 +167,10 @@ Partial Public Class WatershedDelineationTests
                                            Press(f, "cmdOK")
                                            Press(f, "cmdCancel")
                                        End Sub)
-        Environment.SetEnvironmentVariable("PATH", sViewer & Path.PathSeparator & sPath)
-        Try
-            cmd.OnClick()
-        Finally
-            Environment.SetEnvironmentVariable("PATH", sPath)
-        End Try
+        ' In notepad's place, a viewer that notes the file it is to show.
+        Dim sShown As String = m_User.Viewed(m_Dir, AddressOf cmd.OnClick)
         Assert.Equal({"Topographic Report"}, reports)
-        Dim sShown As String = Path.Combine(sViewer, "shown.txt")
-        For i As Integer = 1 To 50
-            If File.Exists(sShown) AndAlso File.ReadAllText(sShown).Length > 0 Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
-        Assert.Equal(sWork & "\Watershed\text\TopoRep.txt", File.ReadAllText(sShown))
+        Assert.Equal(sWork & "\Watershed\text\TopoRep.txt", sShown)
     End Sub
 
     ''' <summary>The test DEM through DEM set-up, flow direction/accumulation and DEM-based stream
