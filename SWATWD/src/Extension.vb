@@ -100,7 +100,6 @@ Public Class Extension
         End Get
     End Property
     Private Sub IExtension_Startup(ByRef initializationData As Object) Implements ESRI.ArcGIS.esriSystem.IExtension.Startup
-        Const clsidMainForm As String = "EE09B103-97E0-11CF-978F-00A02463E06F"
         ' This object becomes the settings dictionary. Load, Save and Shutdown all use it, so
         ' Startup has to run before any of them.
         gxdic = CreateObject("Scripting.Dictionary")

@@ -146,10 +146,7 @@ Public Class SWWorkspace
         End Select
     End Function
     Private Sub connect2workspace()
-        Dim clsType As System.Type = _
-        System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
         Dim FS As Scripting.FileSystemObject
-        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
         '
         Me.m_pApp.StatusBar.Message(0) = "Connecting to workspaces..."
@@ -259,10 +256,7 @@ Public Class SWWorkspace
     End Function
     Public Function createProjectDirectories()
         '
-        Dim clsType As System.Type = _
-        System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
         Dim FS As Scripting.FileSystemObject
-        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
 
         ' Folders are created in enum order, Project through TxtInOut (1 to 12). Each parent comes
@@ -335,8 +329,6 @@ L0:
 
         'Delete *.ldb file
         Dim sLDB As String
-        Dim clsType As System.Type = _
-        System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
         FS = CreateObject("Scripting.FileSystemObject")
         On Error Resume Next
         sLDB = Left(pWS.PathName, Len(pWS.PathName) - 3) + "ldb"
@@ -392,8 +384,6 @@ L0:
         'Delete *.ldb file
         Dim pSL As ISchemaLock
         Dim sLDB As String
-        Dim clsType As System.Type = _
-        System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
         FS = CreateObject("Scripting.FileSystemObject")
         On Error Resume Next
         sLDB = Left(Me.m_pFDS.Workspace.PathName, Len(Me.m_pFDS.Workspace.PathName) - 3) + "ldb"
@@ -748,9 +738,6 @@ L0:
     End Function
     Public Function createGeodatabase(ByRef sGDBName As String, ByRef eGDBType As mxeSWGDBType) As IFeatureWorkspace
         Dim FS As Scripting.FileSystemObject
-        Dim clsType As System.Type = _
-            System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
-        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
         ' Must run before m_dir(m_iDirIndex) is read, because it picks the FGDB or RGDB path slot.
         Me.SetDirIndex(eGDBType)
@@ -779,9 +766,6 @@ L0:
     Public Function connect2gdb(ByRef eGDBType As mxeSWGDBType) As IFeatureWorkspace
         Dim FS As Scripting.FileSystemObject
         '
-        Dim clsType As System.Type = _
-            System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
-        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
         '
         SetDirIndex(eGDBType)
@@ -813,9 +797,6 @@ L0:
     Public Sub removeGeodatabase(ByRef eGDBType As mxeSWGDBType)
         Dim FS As Scripting.FileSystemObject
         '
-        Dim clsType As System.Type = _
-            System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
-        FS = CreateObject("Scripting.FileSystemObject")
         FS = CreateObject("Scripting.FileSystemObject")
         Me.SetDirIndex(eGDBType)
         If FS.FileExists(Me.m_dir(Me.m_iDirIndex)) Then
@@ -852,8 +833,6 @@ L0:
     '
     Public Sub removeAndreceateDirectory(ByRef eDirName As mxeSWDir)
         Dim FS As Scripting.FileSystemObject
-        Dim clsType As System.Type = _
-                            System.Type.GetTypeFromCLSID(New System.Guid("0D43FE01-F093-11CF-8940-00A0C9054228"))
         Dim pDir As String
         FS = CreateObject("Scripting.FileSystemObject")
         pDir = WorkspaceFullName(eDirName)
