@@ -314,16 +314,16 @@ Public Class ArcMapCommandBars
         m_App = app
     End Sub
 
-    Public Function Find(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) As Object Implements ICommandBars.Find
-        Dim id As String = CStr(p1.Value)
+    Public Function Find(Optional ByVal identifier As Object = Nothing, Optional ByVal noRecurse As Object = Nothing, Optional ByVal noCreate As Object = Nothing) As Object Implements ICommandBars.Find
+        Dim id As String = CStr(identifier.Value)
         If String.Equals(id, "esriEditor.EditingToolbarNew", StringComparison.OrdinalIgnoreCase) Then Return m_EditorToolbar
         Dim cmd As ICommand = CommandOf(id, m_App)
         If cmd Is Nothing Then Return Nothing
         Return New ArcMapCommandItem(cmd, m_App)
     End Function
 
-    ''' <summary>A new bar named p1 (its type p2, a shortcut menu for the parts).</summary>
-    Public Function Create(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object Implements ICommandBars.Create
+    ''' <summary>A new bar with this name (its type barType, a shortcut menu for the parts).</summary>
+    Public Function Create(Optional ByVal name As Object = Nothing, Optional ByVal barType As Object = Nothing) As Object Implements ICommandBars.Create
         Return New ArcMapCommandBar With {.App = m_App}
     End Function
 
@@ -345,20 +345,20 @@ Public Class ArcMapCommandBar
     Private ReadOnly m_IDs As New List(Of String)
     Private m_Visible As Boolean
 
-    Public Sub Add(Optional ByVal p1 As Object = Nothing) Implements ICommandBar.Add
-        m_IDs.Add(CStr(p1.Value))
+    Public Sub Add(Optional ByVal id As Object = Nothing) Implements ICommandBar.Add
+        m_IDs.Add(CStr(id.Value))
     End Sub
 
     ''' <summary>Hidden by esriDockHide, shown by any other dock.</summary>
-    Public Sub Dock(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements ICommandBar.Dock
-        m_Visible = CType(p1, esriDockFlags) <> esriDockFlags.esriDockHide
+    Public Sub Dock(Optional ByVal dockFlags As Object = Nothing, Optional ByVal referenceBar As Object = Nothing) Implements ICommandBar.Dock
+        m_Visible = CType(dockFlags, esriDockFlags) <> esriDockFlags.esriDockHide
     End Sub
 
     Public Function IsVisible() As Object Implements ICommandBar.IsVisible
         Return m_Visible
     End Function
 
-    Public Sub Popup(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements ICommandBar.Popup
+    Public Sub Popup(Optional ByVal x As Object = Nothing, Optional ByVal y As Object = Nothing) Implements ICommandBar.Popup
         If App Is Nothing Then Return
         Dim menu As New ContextMenuStrip
         For Each id As String In m_IDs

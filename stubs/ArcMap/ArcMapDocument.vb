@@ -79,8 +79,8 @@ Public Class ArcMapDocument
         If m_App.Form IsNot Nothing Then m_App.Form.RefreshContents()
     End Sub
 
-    Public Sub AddLayer(Optional ByVal p1 As Object = Nothing) Implements IMxDocument.AddLayer
-        Map.AddLayer(p1)
+    Public Sub AddLayer(Optional ByVal inLayer As Object = Nothing) Implements IMxDocument.AddLayer
+        Map.AddLayer(inLayer)
         UpdateContents()
     End Sub
 

@@ -331,9 +331,9 @@ Namespace ESRI.ArcGIS.DataSourcesGDB
         End Function
 
         ''' <summary>The raster sName kept in this geodatabase (RasterStore).</summary>
-        Public Function OpenRasterDataset(Optional ByVal p1 As Object = Nothing) As Object Implements IRasterWorkspaceEx.OpenRasterDataset
-            Dim pDataset As RasterDataset = RasterStore.OpenFromMdb(m_Path, CStr(p1))
-            If pDataset Is Nothing Then Throw New ArgumentException("The raster " & CStr(p1) & " was not found in " & m_Path)
+        Public Function OpenRasterDataset(Optional ByVal name As Object = Nothing) As Object Implements IRasterWorkspaceEx.OpenRasterDataset
+            Dim pDataset As RasterDataset = RasterStore.OpenFromMdb(m_Path, CStr(name))
+            If pDataset Is Nothing Then Throw New ArgumentException("The raster " & CStr(name) & " was not found in " & m_Path)
             Return pDataset
         End Function
 

@@ -10,7 +10,7 @@ Namespace ESRI.ArcGIS.ArcMapUI
         Property RelativePaths() As Object
         Sub UpdateContents()
         Function PageLayout() As Object
-        Sub AddLayer(Optional ByVal p1 As Object = Nothing)
+        Sub AddLayer(Optional ByVal inLayer As Object = Nothing)
     End Interface
 
     Public Interface IPopupDocument

@@ -32,14 +32,14 @@ Namespace ESRI.ArcGIS.Carto
     End Class
 
     Public Interface IBasicGeoprocessor
-        Function Clip(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing) As Object
-        Function Dissolve(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing) As Object
-        Function Intersect(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing, Optional ByVal p4 As Object = Nothing, Optional ByVal p5 As Object = Nothing, Optional ByVal p6 As Object = Nothing) As Object
-        Function Merge(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) As Object
+        Function Clip(Optional ByVal inputTable As Object = Nothing, Optional ByVal useSelectedInput As Object = Nothing, Optional ByVal clipTable As Object = Nothing, Optional ByVal useSelectedClip As Object = Nothing, Optional ByVal tolerance As Object = Nothing, Optional ByVal outputName As Object = Nothing) As Object
+        Function Dissolve(Optional ByVal inputTable As Object = Nothing, Optional ByVal useSelected As Object = Nothing, Optional ByVal dissolveField As Object = Nothing, Optional ByVal summaryFields As Object = Nothing, Optional ByVal outputName As Object = Nothing) As Object
+        Function Intersect(Optional ByVal inputTable As Object = Nothing, Optional ByVal useSelectedInput As Object = Nothing, Optional ByVal overlayTable As Object = Nothing, Optional ByVal useSelectedOverlay As Object = Nothing, Optional ByVal tolerance As Object = Nothing, Optional ByVal outputName As Object = Nothing) As Object
+        Function Merge(Optional ByVal tables As Object = Nothing, Optional ByVal tableType As Object = Nothing, Optional ByVal outputName As Object = Nothing) As Object
     End Interface
 
     Public Interface IActiveView
-        Sub PartialRefresh(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
+        Sub PartialRefresh(Optional ByVal phase As Object = Nothing, Optional ByVal data As Object = Nothing, Optional ByVal envelope As Object = Nothing)
         Sub Refresh()
         Function ScreenDisplay() As Object
         Property Extent() As Object
@@ -48,24 +48,24 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
 
     Public Interface IBasicMap
-        Function Layer(Optional ByVal p1 As Object = Nothing) As ILayer
+        Function Layer(Optional ByVal index As Object = Nothing) As ILayer
         ReadOnly Property LayerCount() As Integer
     End Interface
 
     Public Interface IMap
-        Sub AddLayer(Optional ByVal p1 As Object = Nothing)
+        Sub AddLayer(Optional ByVal layer As Object = Nothing)
         Sub ClearSelection()
-        Sub DeleteLayer(Optional ByVal p1 As Object = Nothing)
+        Sub DeleteLayer(Optional ByVal layer As Object = Nothing)
         ReadOnly Property FeatureSelection() As Object
-        Function Layer(Optional ByVal p1 As Object = Nothing) As ILayer
+        Function Layer(Optional ByVal index As Object = Nothing) As ILayer
         ReadOnly Property LayerCount() As Integer
-        Function Layers(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
+        Function Layers(Optional ByVal uid As Object = Nothing, Optional ByVal recursive As Object = Nothing) As Object
         Property SpatialReference() As Object
-        Sub GetPageSize(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
-        Sub MoveLayer(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Sub GetPageSize(Optional ByVal widthInches As Object = Nothing, Optional ByVal heightInches As Object = Nothing)
+        Sub MoveLayer(Optional ByVal layer As Object = Nothing, Optional ByVal toIndex As Object = Nothing)
         Property Name() As Object
         ReadOnly Property SelectionCount() As Object
-        Sub SelectByShape(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
+        Sub SelectByShape(Optional ByVal shape As Object = Nothing, Optional ByVal selectionEnvironment As Object = Nothing, Optional ByVal justOne As Object = Nothing)
     End Interface
 
     Public Interface IMapFrame
@@ -85,11 +85,11 @@ Namespace ESRI.ArcGIS.Carto
 
     Public Interface ICompositeLayer
         ReadOnly Property Count() As Object
-        Function Layer(Optional ByVal p1 As Object = Nothing) As Object
+        Function Layer(Optional ByVal index As Object = Nothing) As Object
     End Interface
 
     Public Interface IGroupLayer
-        Sub Add(Optional ByVal p1 As Object = Nothing)
+        Sub Add(Optional ByVal layer As Object = Nothing)
     End Interface
 
     Public Interface IDataLayer
@@ -104,7 +104,7 @@ Namespace ESRI.ArcGIS.Carto
     Public Interface IFeatureLayer
         Property FeatureClass() As Geodatabase.IFeatureClass
         Property Name() As String
-        Function Search(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
+        Function Search(Optional ByVal queryFilter As Object = Nothing, Optional ByVal recycling As Object = Nothing) As Object
         Property Selectable() As Object
     End Interface
 
@@ -114,9 +114,9 @@ Namespace ESRI.ArcGIS.Carto
 
     Public Interface IFeatureSelection
         Sub Clear()
-        Sub SelectFeatures(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
+        Sub SelectFeatures(Optional ByVal filter As Object = Nothing, Optional ByVal method As Object = Nothing, Optional ByVal justOne As Object = Nothing)
         Property SelectionSet() As Object
-        Sub Add(Optional ByVal p1 As Object = Nothing)
+        Sub Add(Optional ByVal feature As Object = Nothing)
         Sub SelectionChanged()
     End Interface
 
@@ -132,7 +132,7 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
 
     Public Interface IIdentify
-        Function Identify(Optional ByVal p1 As Object = Nothing) As Object
+        Function Identify(Optional ByVal geom As Object = Nothing) As Object
     End Interface
 
     Public Interface IIdentifyObj
@@ -152,9 +152,9 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
 
     Public Interface IRasterLayer
-        Sub CreateFromDataset(Optional ByVal p1 As Object = Nothing)
-        Sub CreateFromRaster(Optional ByVal p1 As Object = Nothing)
-        Sub CreateFromFilePath(Optional ByVal p1 As Object = Nothing)
+        Sub CreateFromDataset(Optional ByVal rasterDataset As Object = Nothing)
+        Sub CreateFromRaster(Optional ByVal raster As Object = Nothing)
+        Sub CreateFromFilePath(Optional ByVal path As Object = Nothing)
         Property Name() As String
         ReadOnly Property Raster() As Object
         Function AreaOfInterest() As Object
@@ -174,9 +174,9 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
 
     Public Interface IStandaloneTableCollection
-        Sub AddStandaloneTable(Optional ByVal p1 As Object = Nothing)
-        Sub RemoveStandaloneTable(Optional ByVal p1 As Object = Nothing)
-        Function StandaloneTable(Optional ByVal p1 As Object = Nothing) As Object
+        Sub AddStandaloneTable(Optional ByVal table As Object = Nothing)
+        Sub RemoveStandaloneTable(Optional ByVal table As Object = Nothing)
+        Function StandaloneTable(Optional ByVal index As Object = Nothing) As Object
         Function StandaloneTableCount() As Object
     End Interface
 
@@ -185,18 +185,18 @@ Namespace ESRI.ArcGIS.Carto
     End Interface
 
     Public Interface IUniqueValueRenderer
-        Sub AddValue(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
+        Sub AddValue(Optional ByVal value As Object = Nothing, Optional ByVal heading As Object = Nothing, Optional ByVal symbol As Object = Nothing)
         Property ColorScheme() As Object
         Property DefaultSymbol() As Object
-        Property Field(Optional ByVal p1 As Object = Nothing) As Object
+        Property Field(Optional ByVal index As Object = Nothing) As Object
         Property FieldCount() As Object
-        Property FieldType(Optional ByVal p1 As Object = Nothing) As Object
-        Property Label(Optional ByVal p1 As Object = Nothing) As Object
-        Property Symbol(Optional ByVal p1 As Object = Nothing) As Object
+        Property FieldType(Optional ByVal index As Object = Nothing) As Object
+        Property Label(Optional ByVal uniqueValue As Object = Nothing) As Object
+        Property Symbol(Optional ByVal uniqueValue As Object = Nothing) As Object
         Property UseDefaultSymbol() As Object
-        Function Value(Optional ByVal p1 As Object = Nothing) As Object
+        Function Value(Optional ByVal index As Object = Nothing) As Object
         ReadOnly Property ValueCount() As Object
-        Sub RemoveValue(Optional ByVal p1 As Object = Nothing)
+        Sub RemoveValue(Optional ByVal value As Object = Nothing)
     End Interface
 
     Public Interface ISimpleRenderer
@@ -239,12 +239,12 @@ Namespace ESRI.ArcGIS.Carto
 
     Public Interface IGraphicsContainer
         Sub DeleteAllElements()
-        Sub AddElement(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
-        Function FindFrame(Optional ByVal p1 As Object = Nothing) As Object
+        Sub AddElement(Optional ByVal element As Object = Nothing, Optional ByVal zorder As Object = Nothing)
+        Function FindFrame(Optional ByVal frameObject As Object = Nothing) As Object
     End Interface
 
     Public Interface IGraphicsContainerSelect
-        Sub SelectElement(Optional ByVal p1 As Object = Nothing)
+        Sub SelectElement(Optional ByVal element As Object = Nothing)
         Function SelectedElements() As Object
     End Interface
 

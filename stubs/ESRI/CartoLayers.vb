@@ -146,8 +146,8 @@ Namespace ESRI.ArcGIS.Carto
             Return m_FeatureClass
         End Function
 
-        Public Function Search(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object Implements IFeatureLayer.Search
-            Return CType(m_FeatureClass, IFeatureClass).Search(p1, If(p2, False))
+        Public Function Search(Optional ByVal queryFilter As Object = Nothing, Optional ByVal recycling As Object = Nothing) As Object Implements IFeatureLayer.Search
+            Return CType(m_FeatureClass, IFeatureClass).Search(queryFilter, If(recycling, False))
         End Function
 
         ''' <summary>The envelope of all features.</summary>
@@ -157,15 +157,15 @@ Namespace ESRI.ArcGIS.Carto
 
         ' IFeatureSelection
 
-        ''' <summary>Selects the features that p1 (a query or spatial filter; Nothing = all) finds
-        ''' through the class's Select, combined with the current selection by p2
-        ''' (esriSelectionResultEnum); p3 = only one.</summary>
-        Public Sub SelectFeatures(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) Implements IFeatureSelection.SelectFeatures
+        ''' <summary>Selects the features that filter (a query or spatial filter; Nothing = all) finds
+        ''' through the class's Select, combined with the current selection by method
+        ''' (esriSelectionResultEnum); justOne = only one.</summary>
+        Public Sub SelectFeatures(Optional ByVal filter As Object = Nothing, Optional ByVal method As Object = Nothing, Optional ByVal justOne As Object = Nothing) Implements IFeatureSelection.SelectFeatures
             Dim eOption As esriSelectionOption = esriSelectionOption.esriSelectionOptionNormal
-            If p3 IsNot Nothing AndAlso CBool(p3) Then eOption = esriSelectionOption.esriSelectionOptionOnlyOne
-            Dim pNew As ISelectionSet = CType(m_FeatureClass, ITable).Select(CType(p1, IQueryFilter), esriSelectionType.esriSelectionTypeHybrid, eOption, Nothing)
+            If justOne IsNot Nothing AndAlso CBool(justOne) Then eOption = esriSelectionOption.esriSelectionOptionOnlyOne
+            Dim pNew As ISelectionSet = CType(m_FeatureClass, ITable).Select(CType(filter, IQueryFilter), esriSelectionType.esriSelectionTypeHybrid, eOption, Nothing)
             Dim eResult As esriSelectionResultEnum = esriSelectionResultEnum.esriSelectionResultNew
-            If p2 IsNot Nothing Then eResult = CType(p2, esriSelectionResultEnum)
+            If method IsNot Nothing Then eResult = CType(method, esriSelectionResultEnum)
             Select Case eResult
                 Case esriSelectionResultEnum.esriSelectionResultAdd
                     Dim pSel As ISelectionSet = CType(SelectionSet, ISelectionSet)
@@ -196,8 +196,8 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
 
         ''' <summary>Adds one feature to the selection.</summary>
-        Public Sub Add(Optional ByVal p1 As Object = Nothing) Implements IFeatureSelection.Add
-            CType(SelectionSet, ISelectionSet).Add(CInt(CType(p1, IFeature).OID))
+        Public Sub Add(Optional ByVal feature As Object = Nothing) Implements IFeatureSelection.Add
+            CType(SelectionSet, ISelectionSet).Add(CInt(CType(feature, IFeature).OID))
         End Sub
 
         ''' <summary>Empties the selection.</summary>
@@ -262,10 +262,10 @@ Namespace ESRI.ArcGIS.Carto
         Public Sub Disconnect() Implements IDataLayer2.Disconnect
         End Sub
 
-        ''' <summary>The features whose shape holds the point (p1), nearest first; within one
+        ''' <summary>The features whose shape holds the point (geom), nearest first; within one
         ''' hundredth of the layer's width for points and lines. Nothing when none.</summary>
-        Public Function Identify(Optional ByVal p1 As Object = Nothing) As Object Implements IIdentify.Identify
-            Dim pPoint As NetTopologySuite.Geometries.Geometry = GeometryConvert.ToNts(CType(p1, IGeometry))
+        Public Function Identify(Optional ByVal geom As Object = Nothing) As Object Implements IIdentify.Identify
+            Dim pPoint As NetTopologySuite.Geometries.Geometry = GeometryConvert.ToNts(CType(geom, IGeometry))
             Dim pExtent As IEnvelope = CType(AreaOfInterest(), IEnvelope)
             Dim dTol As Double = 0
             If pExtent IsNot Nothing Then dTol = Math.Max(CDbl(pExtent.XMax) - CDbl(pExtent.XMin), CDbl(pExtent.YMax) - CDbl(pExtent.YMin)) / 100
@@ -423,18 +423,18 @@ Namespace ESRI.ArcGIS.Carto
         End Property
 
         ''' <summary>The layer shows the dataset's default raster; its name is the dataset's.</summary>
-        Public Sub CreateFromDataset(Optional ByVal p1 As Object = Nothing) Implements IRasterLayer.CreateFromDataset
-            m_Dataset = p1
-            m_Raster = CType(p1, IRasterDataset).CreateDefaultRaster
-            If TypeOf p1 Is IDataset Then m_Name = CType(p1, IDataset).Name
+        Public Sub CreateFromDataset(Optional ByVal rasterDataset As Object = Nothing) Implements IRasterLayer.CreateFromDataset
+            m_Dataset = rasterDataset
+            m_Raster = CType(rasterDataset, IRasterDataset).CreateDefaultRaster
+            If TypeOf rasterDataset Is IDataset Then m_Name = CType(rasterDataset, IDataset).Name
         End Sub
 
         ''' <summary>The layer shows the raster; its dataset is the one of the raster's first band, if any.</summary>
-        Public Sub CreateFromRaster(Optional ByVal p1 As Object = Nothing) Implements IRasterLayer.CreateFromRaster
-            m_Raster = p1
+        Public Sub CreateFromRaster(Optional ByVal raster As Object = Nothing) Implements IRasterLayer.CreateFromRaster
+            m_Raster = raster
             m_Dataset = Nothing
             Try
-                If TypeOf p1 Is IRasterBandCollection Then m_Dataset = CType(CType(p1, IRasterBandCollection).Item(0), IRasterBand).RasterDataset
+                If TypeOf raster Is IRasterBandCollection Then m_Dataset = CType(CType(raster, IRasterBandCollection).Item(0), IRasterBand).RasterDataset
             Catch ex As Exception
                 m_Dataset = Nothing
             End Try
@@ -442,8 +442,8 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
 
         ''' <summary>Opens the grid at the path (a folder workspace and a name in it).</summary>
-        Public Sub CreateFromFilePath(Optional ByVal p1 As Object = Nothing) Implements IRasterLayer.CreateFromFilePath
-            Dim sPath As String = CStr(p1).Replace("/"c, "\"c).TrimEnd("\"c)
+        Public Sub CreateFromFilePath(Optional ByVal path As Object = Nothing) Implements IRasterLayer.CreateFromFilePath
+            Dim sPath As String = CStr(path).Replace("/"c, "\"c).TrimEnd("\"c)
             Dim iSep As Integer = sPath.LastIndexOf("\"c)
             Dim pFactory As IWorkspaceFactory = New RasterWorkspaceFactory
             Dim pWorkspace As IRasterWorkspace = CType(pFactory.OpenFromFile(sPath.Substring(0, Math.Max(0, iSep)), 0), IRasterWorkspace)
@@ -504,8 +504,8 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
 
         ''' <summary>The value of the cell under the point; Nothing outside the raster.</summary>
-        Public Function Identify(Optional ByVal p1 As Object = Nothing) As Object Implements IIdentify.Identify
-            Dim pPoint As IPoint = CType(p1, IPoint)
+        Public Function Identify(Optional ByVal geom As Object = Nothing) As Object Implements IIdentify.Identify
+            Dim pPoint As IPoint = CType(geom, IPoint)
             Dim pGrid As GridData = RasterStore.GridOf(m_Raster)
             Dim r As Integer = pGrid.RowOf(CDbl(pPoint.Y)), c As Integer = pGrid.ColOf(CDbl(pPoint.X))
             If Not pGrid.Inside(r, c) Then Return Nothing

@@ -31,29 +31,29 @@ Namespace ESRI.ArcGIS.Carto
         Public Event Refreshed As EventHandler
 
         ''' <summary>Adds a layer on top.</summary>
-        Public Sub AddLayer(Optional ByVal p1 As Object = Nothing) Implements IMap.AddLayer
-            If p1 Is Nothing Then Return
-            LayerList.Insert(0, p1)
-            If SpatialReference Is Nothing AndAlso TypeOf p1 Is IGeoDataset Then
+        Public Sub AddLayer(Optional ByVal layer As Object = Nothing) Implements IMap.AddLayer
+            If layer Is Nothing Then Return
+            LayerList.Insert(0, layer)
+            If SpatialReference Is Nothing AndAlso TypeOf layer Is IGeoDataset Then
                 Try
-                    SpatialReference = CType(p1, IGeoDataset).SpatialReference
+                    SpatialReference = CType(layer, IGeoDataset).SpatialReference
                 Catch ex As Exception
                 End Try
             End If
         End Sub
 
-        Public Sub DeleteLayer(Optional ByVal p1 As Object = Nothing) Implements IMap.DeleteLayer
-            LayerList.Remove(p1)
+        Public Sub DeleteLayer(Optional ByVal layer As Object = Nothing) Implements IMap.DeleteLayer
+            LayerList.Remove(layer)
         End Sub
 
-        ''' <summary>Moves layer p1 to index p2.</summary>
-        Public Sub MoveLayer(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements IMap.MoveLayer
-            If Not LayerList.Remove(p1) Then Return
-            LayerList.Insert(Math.Max(0, Math.Min(CInt(p2), LayerList.Count)), p1)
+        ''' <summary>Moves the layer to index toIndex.</summary>
+        Public Sub MoveLayer(Optional ByVal layer As Object = Nothing, Optional ByVal toIndex As Object = Nothing) Implements IMap.MoveLayer
+            If Not LayerList.Remove(layer) Then Return
+            LayerList.Insert(Math.Max(0, Math.Min(CInt(toIndex), LayerList.Count)), layer)
         End Sub
 
-        Public Function Layer(Optional ByVal p1 As Object = Nothing) As ILayer Implements IMap.Layer, IBasicMap.Layer
-            Return LayerList(CInt(p1))
+        Public Function Layer(Optional ByVal index As Object = Nothing) As ILayer Implements IMap.Layer, IBasicMap.Layer
+            Return LayerList(CInt(index))
         End Function
 
         Public ReadOnly Property LayerCount() As Integer Implements IMap.LayerCount, IBasicMap.LayerCount
@@ -62,11 +62,11 @@ Namespace ESRI.ArcGIS.Carto
             End Get
         End Property
 
-        ''' <summary>The layers (p2 = also those inside group layers); p1, a UID, may ask for the
+        ''' <summary>The layers (recursive = also those inside group layers); uid, a UID, may ask for the
         ''' feature layers only.</summary>
-        Public Function Layers(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object Implements IMap.Layers
-            Dim bRecursive As Boolean = p2 IsNot Nothing AndAlso CBool(p2)
-            Dim bFeatureOnly As Boolean = p1 IsNot Nothing AndAlso String.Equals(CStr(CType(p1, IUID).Value), IID_IGeoFeatureLayer, StringComparison.OrdinalIgnoreCase)
+        Public Function Layers(Optional ByVal uid As Object = Nothing, Optional ByVal recursive As Object = Nothing) As Object Implements IMap.Layers
+            Dim bRecursive As Boolean = recursive IsNot Nothing AndAlso CBool(recursive)
+            Dim bFeatureOnly As Boolean = uid IsNot Nothing AndAlso String.Equals(CStr(CType(uid, IUID).Value), IID_IGeoFeatureLayer, StringComparison.OrdinalIgnoreCase)
             Dim list As New List(Of Object)
             For Each pLayer As Object In AllLayers(bRecursive)
                 If Not bFeatureOnly OrElse TypeOf pLayer Is IGeoFeatureLayer Then list.Add(pLayer)
@@ -129,20 +129,20 @@ Namespace ESRI.ArcGIS.Carto
             End Get
         End Property
 
-        ''' <summary>Selects in each selectable feature layer the features that meet the shape p1 (an
+        ''' <summary>Selects in each selectable feature layer the features that meet the shape (an
         ''' envelope, a polygon, or a point taken with a tolerance of 3 pixels), combined as the
-        ''' selection environment p2 says; p3 = only one feature.</summary>
-        Public Sub SelectByShape(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) Implements IMap.SelectByShape
-            Dim pShape As Object = p1
-            If TypeOf p1 Is IPoint Then
-                Dim pPoint As IPoint = CType(p1, IPoint)
+        ''' selectionEnvironment says; justOne = only one feature.</summary>
+        Public Sub SelectByShape(Optional ByVal shape As Object = Nothing, Optional ByVal selectionEnvironment As Object = Nothing, Optional ByVal justOne As Object = Nothing) Implements IMap.SelectByShape
+            Dim pShape As Object = shape
+            If TypeOf shape Is IPoint Then
+                Dim pPoint As IPoint = CType(shape, IPoint)
                 Dim dTol As Double = CType(ScreenDisplay(), ScreenDisplay).DisplayTransformation.FromPoints(3)
                 Dim pEnv As IEnvelope = New Envelope
                 pEnv.PutCoords(CDbl(pPoint.X) - dTol, CDbl(pPoint.Y) - dTol, CDbl(pPoint.X) + dTol, CDbl(pPoint.Y) + dTol)
                 pShape = pEnv
             End If
             Dim eResult As esriSelectionResultEnum = esriSelectionResultEnum.esriSelectionResultNew
-            If TypeOf p2 Is ISelectionEnvironment Then eResult = CType(CType(p2, ISelectionEnvironment).CombinationMethod, esriSelectionResultEnum)
+            If TypeOf selectionEnvironment Is ISelectionEnvironment Then eResult = CType(CType(selectionEnvironment, ISelectionEnvironment).CombinationMethod, esriSelectionResultEnum)
             For Each pLayer As Object In AllLayers(True)
                 If Not TypeOf pLayer Is FeatureLayer Then Continue For
                 Dim pFL As FeatureLayer = CType(pLayer, FeatureLayer)
@@ -151,13 +151,13 @@ Namespace ESRI.ArcGIS.Carto
                 pFilter.Geometry = pShape
                 pFilter.GeometryField = pFL.FeatureClass.ShapeFieldName
                 pFilter.SpatialRel = esriSpatialRelEnum.esriSpatialRelIntersects
-                pFL.SelectFeatures(pFilter, eResult, p3)
+                pFL.SelectFeatures(pFilter, eResult, justOne)
             Next
         End Sub
 
         ' Page and view
 
-        Public Sub GetPageSize(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements IMap.GetPageSize
+        Public Sub GetPageSize(Optional ByVal widthInches As Object = Nothing, Optional ByVal heightInches As Object = Nothing) Implements IMap.GetPageSize
         End Sub
 
         ''' <summary>The union of the layers' extents; Nothing for a map with no data.</summary>
@@ -195,7 +195,7 @@ Namespace ESRI.ArcGIS.Carto
             RaiseEvent Refreshed(Me, EventArgs.Empty)
         End Sub
 
-        Public Sub PartialRefresh(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) Implements IActiveView.PartialRefresh
+        Public Sub PartialRefresh(Optional ByVal phase As Object = Nothing, Optional ByVal data As Object = Nothing, Optional ByVal envelope As Object = Nothing) Implements IActiveView.PartialRefresh
             RaiseEvent Refreshed(Me, EventArgs.Empty)
         End Sub
 
@@ -211,8 +211,8 @@ Namespace ESRI.ArcGIS.Carto
             End Get
         End Property
 
-        Public Sub AddElement(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements IGraphicsContainer.AddElement
-            m_Elements.Add(p1)
+        Public Sub AddElement(Optional ByVal element As Object = Nothing, Optional ByVal zorder As Object = Nothing) Implements IGraphicsContainer.AddElement
+            m_Elements.Add(element)
         End Sub
 
         Public Sub DeleteAllElements() Implements IGraphicsContainer.DeleteAllElements
@@ -221,12 +221,12 @@ Namespace ESRI.ArcGIS.Carto
         End Sub
 
         ''' <summary>A map has no frames of its own.</summary>
-        Public Function FindFrame(Optional ByVal p1 As Object = Nothing) As Object Implements IGraphicsContainer.FindFrame
+        Public Function FindFrame(Optional ByVal frameObject As Object = Nothing) As Object Implements IGraphicsContainer.FindFrame
             Return Nothing
         End Function
 
-        Public Sub SelectElement(Optional ByVal p1 As Object = Nothing) Implements IGraphicsContainerSelect.SelectElement
-            If Not m_SelectedElements.Contains(p1) Then m_SelectedElements.Add(p1)
+        Public Sub SelectElement(Optional ByVal element As Object = Nothing) Implements IGraphicsContainerSelect.SelectElement
+            If Not m_SelectedElements.Contains(element) Then m_SelectedElements.Add(element)
         End Sub
 
         Public Function SelectedElements() As Object Implements IGraphicsContainerSelect.SelectedElements
@@ -235,16 +235,16 @@ Namespace ESRI.ArcGIS.Carto
 
         ' Standalone tables
 
-        Public Sub AddStandaloneTable(Optional ByVal p1 As Object = Nothing) Implements IStandaloneTableCollection.AddStandaloneTable
-            m_Tables.Add(p1)
+        Public Sub AddStandaloneTable(Optional ByVal table As Object = Nothing) Implements IStandaloneTableCollection.AddStandaloneTable
+            m_Tables.Add(table)
         End Sub
 
-        Public Sub RemoveStandaloneTable(Optional ByVal p1 As Object = Nothing) Implements IStandaloneTableCollection.RemoveStandaloneTable
-            m_Tables.Remove(p1)
+        Public Sub RemoveStandaloneTable(Optional ByVal table As Object = Nothing) Implements IStandaloneTableCollection.RemoveStandaloneTable
+            m_Tables.Remove(table)
         End Sub
 
-        Public Function StandaloneTable(Optional ByVal p1 As Object = Nothing) As Object Implements IStandaloneTableCollection.StandaloneTable
-            Return m_Tables(CInt(p1))
+        Public Function StandaloneTable(Optional ByVal index As Object = Nothing) As Object Implements IStandaloneTableCollection.StandaloneTable
+            Return m_Tables(CInt(index))
         End Function
 
         Public Function StandaloneTableCount() As Object Implements IStandaloneTableCollection.StandaloneTableCount

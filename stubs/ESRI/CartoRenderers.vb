@@ -23,45 +23,45 @@ Namespace ESRI.ArcGIS.Carto
         Public Property UseDefaultSymbol() As Object = False Implements IUniqueValueRenderer.UseDefaultSymbol
         Public Property FieldCount() As Object = 0 Implements IUniqueValueRenderer.FieldCount
 
-        Public Property Field(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.Field
+        Public Property Field(Optional ByVal index As Object = Nothing) As Object Implements IUniqueValueRenderer.Field
             Get
                 Dim v As Object = Nothing
-                m_Fields.TryGetValue(CInt(p1), v)
+                m_Fields.TryGetValue(CInt(index), v)
                 Return v
             End Get
             Set(ByVal value As Object)
-                m_Fields(CInt(p1)) = value
+                m_Fields(CInt(index)) = value
             End Set
         End Property
 
-        ''' <summary>True when field p1 holds text.</summary>
-        Public Property FieldType(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.FieldType
+        ''' <summary>True when the field at index holds text.</summary>
+        Public Property FieldType(Optional ByVal index As Object = Nothing) As Object Implements IUniqueValueRenderer.FieldType
             Get
                 Dim v As Object = False
-                m_FieldTypes.TryGetValue(CInt(p1), v)
+                m_FieldTypes.TryGetValue(CInt(index), v)
                 Return v
             End Get
             Set(ByVal value As Object)
-                m_FieldTypes(CInt(p1)) = value
+                m_FieldTypes(CInt(index)) = value
             End Set
         End Property
 
-        ''' <summary>Adds value p1 (heading p2) with symbol p3; a value already there keeps its place.</summary>
-        Public Sub AddValue(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) Implements IUniqueValueRenderer.AddValue
-            Dim sValue As String = CStr(p1)
+        ''' <summary>Adds the value (under heading) with its symbol; a value already there keeps its place.</summary>
+        Public Sub AddValue(Optional ByVal value As Object = Nothing, Optional ByVal heading As Object = Nothing, Optional ByVal symbol As Object = Nothing) Implements IUniqueValueRenderer.AddValue
+            Dim sValue As String = CStr(value)
             If Not m_Values.Contains(sValue) Then m_Values.Add(sValue)
-            m_Symbols(sValue) = p3
+            m_Symbols(sValue) = symbol
         End Sub
 
-        Public Sub RemoveValue(Optional ByVal p1 As Object = Nothing) Implements IUniqueValueRenderer.RemoveValue
-            Dim sValue As String = CStr(p1)
+        Public Sub RemoveValue(Optional ByVal value As Object = Nothing) Implements IUniqueValueRenderer.RemoveValue
+            Dim sValue As String = CStr(value)
             m_Values.Remove(sValue)
             m_Symbols.Remove(sValue)
             m_Labels.Remove(sValue)
         End Sub
 
-        Public Function Value(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.Value
-            Return m_Values(CInt(p1))
+        Public Function Value(Optional ByVal index As Object = Nothing) As Object Implements IUniqueValueRenderer.Value
+            Return m_Values(CInt(index))
         End Function
 
         Public ReadOnly Property ValueCount() As Object Implements IUniqueValueRenderer.ValueCount
@@ -70,25 +70,25 @@ Namespace ESRI.ArcGIS.Carto
             End Get
         End Property
 
-        Public Property Label(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.Label
+        Public Property Label(Optional ByVal uniqueValue As Object = Nothing) As Object Implements IUniqueValueRenderer.Label
             Get
                 Dim v As Object = Nothing
-                m_Labels.TryGetValue(CStr(p1), v)
+                m_Labels.TryGetValue(CStr(uniqueValue), v)
                 Return v
             End Get
             Set(ByVal value As Object)
-                m_Labels(CStr(p1)) = value
+                m_Labels(CStr(uniqueValue)) = value
             End Set
         End Property
 
-        Public Property Symbol(Optional ByVal p1 As Object = Nothing) As Object Implements IUniqueValueRenderer.Symbol
+        Public Property Symbol(Optional ByVal uniqueValue As Object = Nothing) As Object Implements IUniqueValueRenderer.Symbol
             Get
                 Dim v As Object = Nothing
-                m_Symbols.TryGetValue(CStr(p1), v)
+                m_Symbols.TryGetValue(CStr(uniqueValue), v)
                 Return v
             End Get
             Set(ByVal value As Object)
-                m_Symbols(CStr(p1)) = value
+                m_Symbols(CStr(uniqueValue)) = value
             End Set
         End Property
     End Class

@@ -32,7 +32,7 @@ Namespace ESRI.ArcGIS.Catalog
     End Interface
 
     Public Interface IGxCatalog
-        Function GetObjectFromFullName(Optional ByVal p1 As Object = Nothing, Optional ByRef p2 As Object = Nothing) As Object
+        Function GetObjectFromFullName(Optional ByVal name As Object = Nothing, Optional ByRef numFound As Object = Nothing) As Object
     End Interface
 
     Public Interface IGxDatabase
@@ -547,20 +547,20 @@ Namespace ESRI.ArcGIS.Catalog
         End Property
     End Class
 
-    ''' <summary>The catalog: gives the item of a full path (p2 gets the number found).</summary>
+    ''' <summary>The catalog: gives the item of a full path (numFound gets the number found).</summary>
     Public Class GxCatalog
         Implements IGxCatalog
-        Public Function GetObjectFromFullName(Optional ByVal p1 As Object = Nothing, Optional ByRef p2 As Object = Nothing) As Object Implements IGxCatalog.GetObjectFromFullName
-            Dim sPath As String = CStr(p1)
+        Public Function GetObjectFromFullName(Optional ByVal name As Object = Nothing, Optional ByRef numFound As Object = Nothing) As Object Implements IGxCatalog.GetObjectFromFullName
+            Dim sPath As String = CStr(name)
             If sPath.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(GxObject.LocalPath(sPath)) Then
-                p2 = 1
+                numFound = 1
                 Return New GxDatabase(sPath)
             End If
             If GxDatasets.TryOpen(sPath) IsNot Nothing Then
-                p2 = 1
+                numFound = 1
                 Return New GxDataset(sPath)
             End If
-            p2 = 0
+            numFound = 0
             Return Nothing
         End Function
     End Class

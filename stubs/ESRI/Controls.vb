@@ -13,8 +13,8 @@ Namespace ESRI.ArcGIS.Controls
     End Enum
 
     Public Interface IPointSnapper
-        Sub ExcludedLayers(ByRef p1 As Object)
-        Function Snap(Optional ByVal p1 As Object = Nothing) As Object
+        Sub ExcludedLayers(ByRef layerSet As Object)
+        Function Snap(Optional ByVal point As Object = Nothing) As Object
     End Interface
 
     Public Interface ISnappingEnvironment
@@ -60,12 +60,12 @@ Namespace ESRI.ArcGIS.Controls
         Implements IPointSnapper
         Private ReadOnly m_Excluded As ISet = New ESRI.ArcGIS.esriSystem.Set
 
-        ''' <summary>Gives the set of excluded layers in p1.</summary>
-        Public Sub ExcludedLayers(ByRef p1 As Object) Implements IPointSnapper.ExcludedLayers
-            p1 = m_Excluded
+        ''' <summary>Gives the set of excluded layers in layerSet.</summary>
+        Public Sub ExcludedLayers(ByRef layerSet As Object) Implements IPointSnapper.ExcludedLayers
+            layerSet = m_Excluded
         End Sub
 
-        Public Function Snap(Optional ByVal p1 As Object = Nothing) As Object Implements IPointSnapper.Snap
+        Public Function Snap(Optional ByVal point As Object = Nothing) As Object Implements IPointSnapper.Snap
             Return Nothing
         End Function
     End Class

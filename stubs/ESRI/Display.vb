@@ -87,7 +87,7 @@ Namespace ESRI.ArcGIS.Display
     Public Interface IAlgorithmicColorRamp
         Property Algorithm() As Object
         Function Colors() As Object
-        Sub CreateRamp(Optional ByRef p1 As Object = Nothing)
+        Sub CreateRamp(Optional ByRef ok As Object = Nothing)
         Property FromColor() As Object
         Property Size() As Object
         Property ToColor() As Object
@@ -105,8 +105,8 @@ Namespace ESRI.ArcGIS.Display
         Public Function Colors() As Object Implements IAlgorithmicColorRamp.Colors
             Return New EnumColors(m_Colors)
         End Function
-        ''' <summary>Makes the colors; p1 (ok) is set True.</summary>
-        Public Sub CreateRamp(Optional ByRef p1 As Object = Nothing) Implements IAlgorithmicColorRamp.CreateRamp
+        ''' <summary>Makes the colors; ok is set True.</summary>
+        Public Sub CreateRamp(Optional ByRef ok As Object = Nothing) Implements IAlgorithmicColorRamp.CreateRamp
             Dim pFrom As IRgbColor = CType(FromColor, IRgbColor)
             Dim pTo As IRgbColor = CType(ToColor, IRgbColor)
             Dim n As Integer = CInt(Size)
@@ -119,13 +119,13 @@ Namespace ESRI.ArcGIS.Display
                 c.Blue = CInt(pFrom.Blue + t * (pTo.Blue - pFrom.Blue))
                 m_Colors.Add(c)
             Next
-            p1 = True
+            ok = True
         End Sub
     End Class
 
     Public Interface IRandomColorRamp
         ReadOnly Property Colors() As Object
-        Sub CreateRamp(Optional ByRef p1 As Object = Nothing)
+        Sub CreateRamp(Optional ByRef ok As Object = Nothing)
         Property EndHue() As Object
         Property MaxSaturation() As Object
         Property MaxValue() As Object
@@ -156,8 +156,8 @@ Namespace ESRI.ArcGIS.Display
                 Return New EnumColors(m_Colors)
             End Get
         End Property
-        ''' <summary>Makes the colors; p1 (ok) is set True.</summary>
-        Public Sub CreateRamp(Optional ByRef p1 As Object = Nothing) Implements IRandomColorRamp.CreateRamp
+        ''' <summary>Makes the colors; ok is set True.</summary>
+        Public Sub CreateRamp(Optional ByRef ok As Object = Nothing) Implements IRandomColorRamp.CreateRamp
             Dim rnd As Random = If(CBool(UseSeed), New Random(CInt(Seed)), New Random())
             m_Colors.Clear()
             For i As Integer = 0 To CInt(Size) - 1
@@ -166,7 +166,7 @@ Namespace ESRI.ArcGIS.Display
                 Dim v As Double = (CDbl(MinValue) + rnd.NextDouble() * (CDbl(MaxValue) - CDbl(MinValue))) / 100
                 m_Colors.Add(FromHsv(h, s, v))
             Next
-            p1 = True
+            ok = True
         End Sub
         Private Shared Function FromHsv(ByVal h As Double, ByVal s As Double, ByVal v As Double) As IColor
             Dim c As Double = v * s
@@ -299,11 +299,11 @@ Namespace ESRI.ArcGIS.Display
 
     Public Interface IScreenDisplay
         Property ActiveCache() As Object
-        Sub DrawPolygon(Optional ByVal p1 As Object = Nothing)
-        Sub DrawPolyline(Optional ByVal p1 As Object = Nothing)
+        Sub DrawPolygon(Optional ByVal polygon As Object = Nothing)
+        Sub DrawPolyline(Optional ByVal polyline As Object = Nothing)
         Sub FinishDrawing()
-        Sub SetSymbol(Optional ByVal p1 As Object = Nothing)
-        Sub StartDrawing(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Sub SetSymbol(Optional ByVal sym As Object = Nothing)
+        Sub StartDrawing(Optional ByVal hDC As Object = Nothing, Optional ByVal cacheID As Object = Nothing)
         Function hDC() As Object
         ReadOnly Property DisplayTransformation() As IDisplayTransformation
     End Interface
@@ -329,15 +329,15 @@ Namespace ESRI.ArcGIS.Display
             End Get
         End Property
 
-        Public Sub DrawPolygon(Optional ByVal p1 As Object = Nothing) Implements IScreenDisplay.DrawPolygon
+        Public Sub DrawPolygon(Optional ByVal polygon As Object = Nothing) Implements IScreenDisplay.DrawPolygon
         End Sub
-        Public Sub DrawPolyline(Optional ByVal p1 As Object = Nothing) Implements IScreenDisplay.DrawPolyline
+        Public Sub DrawPolyline(Optional ByVal polyline As Object = Nothing) Implements IScreenDisplay.DrawPolyline
         End Sub
         Public Sub FinishDrawing() Implements IScreenDisplay.FinishDrawing
         End Sub
-        Public Sub SetSymbol(Optional ByVal p1 As Object = Nothing) Implements IScreenDisplay.SetSymbol
+        Public Sub SetSymbol(Optional ByVal sym As Object = Nothing) Implements IScreenDisplay.SetSymbol
         End Sub
-        Public Sub StartDrawing(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements IScreenDisplay.StartDrawing
+        Public Sub StartDrawing(Optional ByVal hDC As Object = Nothing, Optional ByVal cacheID As Object = Nothing) Implements IScreenDisplay.StartDrawing
         End Sub
         Public Function hDC() As Object Implements IScreenDisplay.hDC
             Return 0
@@ -384,8 +384,8 @@ Namespace ESRI.ArcGIS.Display
 
     Public Interface INewEnvelopeFeedback
         Property Display() As Object
-        Sub MoveTo(Optional ByVal p1 As Object = Nothing)
-        Sub Start(Optional ByVal p1 As Object = Nothing)
+        Sub MoveTo(Optional ByVal point As Object = Nothing)
+        Sub Start(Optional ByVal point As Object = Nothing)
         Function [Stop]() As Object
     End Interface
 
@@ -395,12 +395,12 @@ Namespace ESRI.ArcGIS.Display
         Private m_Start As IPoint
         Private m_Last As IPoint
         Public Property Display() As Object Implements INewEnvelopeFeedback.Display
-        Public Sub Start(Optional ByVal p1 As Object = Nothing) Implements INewEnvelopeFeedback.Start
-            m_Start = CType(p1, IPoint)
+        Public Sub Start(Optional ByVal point As Object = Nothing) Implements INewEnvelopeFeedback.Start
+            m_Start = CType(point, IPoint)
             m_Last = m_Start
         End Sub
-        Public Sub MoveTo(Optional ByVal p1 As Object = Nothing) Implements INewEnvelopeFeedback.MoveTo
-            m_Last = CType(p1, IPoint)
+        Public Sub MoveTo(Optional ByVal point As Object = Nothing) Implements INewEnvelopeFeedback.MoveTo
+            m_Last = CType(point, IPoint)
         End Sub
         Public Function [Stop]() As Object Implements INewEnvelopeFeedback.Stop
             If m_Start Is Nothing Then Return Nothing
@@ -415,15 +415,15 @@ Namespace ESRI.ArcGIS.Display
     End Interface
 
     Public Interface IRubberBand
-        Function TrackNew(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
+        Function TrackNew(Optional ByVal display As Object = Nothing, Optional ByVal symbol As Object = Nothing) As Object
     End Interface
 
     ''' <summary>Tracks a polygon on the screen display's panel: its vertices are the press that
     ''' started it and each press after, up to a double press. Nothing when no polygon was made.</summary>
     Public Class RubberPolygon
         Implements IRubberBand
-        Public Function TrackNew(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object Implements IRubberBand.TrackNew
-            Dim pDisplay As ScreenDisplay = TryCast(p1, ScreenDisplay)
+        Public Function TrackNew(Optional ByVal display As Object = Nothing, Optional ByVal symbol As Object = Nothing) As Object Implements IRubberBand.TrackNew
+            Dim pDisplay As ScreenDisplay = TryCast(display, ScreenDisplay)
             If pDisplay Is Nothing Then Return Nothing
             Dim points As List(Of IPoint) = pDisplay.TrackPoints()
             If points Is Nothing OrElse points.Count < 3 Then Return Nothing

@@ -29,10 +29,10 @@ Namespace ESRI.ArcGIS.Editor
         ReadOnly Property EditSelection() As Object
         ReadOnly Property EditState() As Object
         ReadOnly Property SelectionCount() As Object
-        Sub StartEditing(Optional ByVal p1 As Object = Nothing)
+        Sub StartEditing(Optional ByVal workspace As Object = Nothing)
         Sub StartOperation()
-        Sub StopEditing(Optional ByVal p1 As Object = Nothing)
-        Sub StopOperation(Optional ByVal p1 As Object = Nothing)
+        Sub StopEditing(Optional ByVal saveChanges As Object = Nothing)
+        Sub StopOperation(Optional ByVal menuText As Object = Nothing)
         Sub AbortOperation()
         Function HasEdits() As Object
         Property CurrentTask() As Object
@@ -43,11 +43,11 @@ Namespace ESRI.ArcGIS.Editor
 
     Public Interface IEditLayers
         ReadOnly Property CurrentLayer() As Object
-        Sub SetCurrentLayer(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Sub SetCurrentLayer(Optional ByVal layer As Object = Nothing, Optional ByVal subtype As Object = Nothing)
     End Interface
 
     Public Interface IEditSketch
-        Sub AddPoint(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Sub AddPoint(Optional ByVal point As Object = Nothing, Optional ByVal allowUndo As Object = Nothing)
         Sub FinishSketch()
         ReadOnly Property Geometry() As Object
         ReadOnly Property LastPoint() As Object
@@ -73,17 +73,17 @@ Namespace ESRI.ArcGIS.Editor
     End Interface
 
     Public Interface ISnapEnvironment
-        Sub AddSnapAgent(Optional ByVal p1 As Object = Nothing)
+        Sub AddSnapAgent(Optional ByVal snapAgent As Object = Nothing)
         Sub ClearSnapAgents()
-        Function SnapAgent(Optional ByVal p1 As Object = Nothing) As Object
+        Function SnapAgent(Optional ByVal index As Object = Nothing) As Object
         ReadOnly Property SnapAgentCount() As Object
-        Function SnapPoint(Optional ByVal p1 As Object = Nothing) As Object
+        Function SnapPoint(Optional ByVal point As Object = Nothing) As Object
         Property SnapTolerance() As Object
         Property SnapToleranceUnits() As Object
     End Interface
 
     Public Interface ISnapEnvironment3
-        Function SnapPoint(Optional ByVal p1 As Object = Nothing) As Object
+        Function SnapPoint(Optional ByVal point As Object = Nothing) As Object
     End Interface
 
     Public Interface ISnappingWindow
@@ -93,9 +93,9 @@ Namespace ESRI.ArcGIS.Editor
     End Interface
 
     Public Interface ISketchOperation
-        Sub Finish(Optional ByVal p1 As Object = Nothing)
+        Sub Finish(Optional ByVal invalEnv As Object = Nothing)
         Property MenuString() As Object
-        Sub Start(Optional ByVal p1 As Object = Nothing)
+        Sub Start(Optional ByVal editor As Object = Nothing)
     End Interface
 
     Public Delegate Sub IEditEvents_OnCreateFeatureEventHandler(ByVal obj As ESRI.ArcGIS.Geodatabase.IObject)
@@ -166,9 +166,9 @@ Namespace ESRI.ArcGIS.Editor
     Public Class SketchOperation
         Implements ISketchOperation
         Public Property MenuString() As Object = "" Implements ISketchOperation.MenuString
-        Public Sub Start(Optional ByVal p1 As Object = Nothing) Implements ISketchOperation.Start
+        Public Sub Start(Optional ByVal editor As Object = Nothing) Implements ISketchOperation.Start
         End Sub
-        Public Sub Finish(Optional ByVal p1 As Object = Nothing) Implements ISketchOperation.Finish
+        Public Sub Finish(Optional ByVal invalEnv As Object = Nothing) Implements ISketchOperation.Finish
         End Sub
     End Class
 
@@ -239,19 +239,19 @@ Namespace ESRI.ArcGIS.Editor
             End Get
         End Property
 
-        ''' <summary>Starts an edit session on the workspace p1.</summary>
-        Public Sub StartEditing(Optional ByVal p1 As Object = Nothing) Implements IEditor.StartEditing
+        ''' <summary>Starts an edit session on the workspace.</summary>
+        Public Sub StartEditing(Optional ByVal workspace As Object = Nothing) Implements IEditor.StartEditing
             If m_Workspace IsNot Nothing Then Return
-            Dim pWorkspaceEdit As IWorkspaceEdit = CType(p1, IWorkspaceEdit)
+            Dim pWorkspaceEdit As IWorkspaceEdit = CType(workspace, IWorkspaceEdit)
             If Not pWorkspaceEdit.IsBeingEdited Then pWorkspaceEdit.StartEditing(True)
-            m_Workspace = CType(p1, IWorkspace)
+            m_Workspace = CType(workspace, IWorkspace)
             m_Sketch.Clear()
         End Sub
 
-        ''' <summary>Ends the session, keeping the edits when p1 (save) is True, and raises OnStopEditing.</summary>
-        Public Sub StopEditing(Optional ByVal p1 As Object = Nothing) Implements IEditor.StopEditing
+        ''' <summary>Ends the session, keeping the edits when saveChanges is True, and raises OnStopEditing.</summary>
+        Public Sub StopEditing(Optional ByVal saveChanges As Object = Nothing) Implements IEditor.StopEditing
             If m_Workspace Is Nothing Then Return
-            Dim bSave As Boolean = p1 Is Nothing OrElse CBool(p1)
+            Dim bSave As Boolean = saveChanges Is Nothing OrElse CBool(saveChanges)
             Dim pWorkspaceEdit As IWorkspaceEdit = CType(m_Workspace, IWorkspaceEdit)
             If pWorkspaceEdit.IsBeingEdited Then pWorkspaceEdit.StopEditing(bSave)
             EndSession(bSave)
@@ -272,8 +272,8 @@ Namespace ESRI.ArcGIS.Editor
             CType(m_Workspace, IWorkspaceEdit).StartEditOperation()
         End Sub
 
-        ''' <summary>Ends the edit operation (p1 is its name).</summary>
-        Public Sub StopOperation(Optional ByVal p1 As Object = Nothing) Implements IEditor.StopOperation
+        ''' <summary>Ends the edit operation (menuText is its name).</summary>
+        Public Sub StopOperation(Optional ByVal menuText As Object = Nothing) Implements IEditor.StopOperation
             CType(m_Workspace, IWorkspaceEdit).StopEditOperation()
         End Sub
 
@@ -336,15 +336,15 @@ Namespace ESRI.ArcGIS.Editor
             End Get
         End Property
 
-        ''' <summary>The layer new features go to (p2, the subtype, is not used).</summary>
-        Public Sub SetCurrentLayer(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements IEditLayers.SetCurrentLayer
-            m_CurrentLayer = p1
+        ''' <summary>The layer new features go to (subtype is not used).</summary>
+        Public Sub SetCurrentLayer(Optional ByVal layer As Object = Nothing, Optional ByVal subtype As Object = Nothing) Implements IEditLayers.SetCurrentLayer
+            m_CurrentLayer = layer
         End Sub
 
         ' IEditSketch: the points of the sketch; finishing a point sketch creates the feature.
 
-        Public Sub AddPoint(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements IEditSketch.AddPoint
-            m_Sketch.Add(CType(p1, IPoint))
+        Public Sub AddPoint(Optional ByVal point As Object = Nothing, Optional ByVal allowUndo As Object = Nothing) Implements IEditSketch.AddPoint
+            m_Sketch.Add(CType(point, IPoint))
         End Sub
 
         Public Sub FinishSketch() Implements IEditSketch.FinishSketch
@@ -378,16 +378,16 @@ Namespace ESRI.ArcGIS.Editor
 
         ' ISnapEnvironment
 
-        Public Sub AddSnapAgent(Optional ByVal p1 As Object = Nothing) Implements ISnapEnvironment.AddSnapAgent
-            m_SnapAgents.Add(p1)
+        Public Sub AddSnapAgent(Optional ByVal snapAgent As Object = Nothing) Implements ISnapEnvironment.AddSnapAgent
+            m_SnapAgents.Add(snapAgent)
         End Sub
 
         Public Sub ClearSnapAgents() Implements ISnapEnvironment.ClearSnapAgents
             m_SnapAgents.Clear()
         End Sub
 
-        Public Function SnapAgent(Optional ByVal p1 As Object = Nothing) As Object Implements ISnapEnvironment.SnapAgent
-            Return m_SnapAgents(CInt(p1))
+        Public Function SnapAgent(Optional ByVal index As Object = Nothing) As Object Implements ISnapEnvironment.SnapAgent
+            Return m_SnapAgents(CInt(index))
         End Function
 
         Public ReadOnly Property SnapAgentCount() As Object Implements ISnapEnvironment.SnapAgentCount
@@ -396,10 +396,10 @@ Namespace ESRI.ArcGIS.Editor
             End Get
         End Property
 
-        ''' <summary>Moves the point p1 to the nearest place its feature snap agents find within the
+        ''' <summary>Moves the point to the nearest place its feature snap agents find within the
         ''' snap tolerance (pixels are turned into map units through the display); True when it moved.</summary>
-        Public Function SnapPoint(Optional ByVal p1 As Object = Nothing) As Object Implements ISnapEnvironment.SnapPoint, ISnapEnvironment3.SnapPoint
-            Dim pPoint As IPoint = CType(p1, IPoint)
+        Public Function SnapPoint(Optional ByVal point As Object = Nothing) As Object Implements ISnapEnvironment.SnapPoint, ISnapEnvironment3.SnapPoint
+            Dim pPoint As IPoint = CType(point, IPoint)
             Dim dTol As Double = CDbl(SnapTolerance)
             If CType(SnapToleranceUnits, esriSnapToleranceUnits) = esriSnapToleranceUnits.esriSnapTolerancePixels AndAlso m_App IsNot Nothing Then
                 dTol = CType(Display, ScreenDisplay).DisplayTransformation.FromPoints(dTol)

@@ -231,8 +231,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
 
         ''' <summary>Gives the feature class another spatial reference (its coordinates are kept).</summary>
-        Public Sub AlterSpatialReference(Optional ByVal p1 As Object = Nothing) Implements IGeoDatasetSchemaEdit.AlterSpatialReference
-            m_Prj = GeometryConvert.PrjOf(CType(p1, ISpatialReference))
+        Public Sub AlterSpatialReference(Optional ByVal spatialReference As Object = Nothing) Implements IGeoDatasetSchemaEdit.AlterSpatialReference
+            m_Prj = GeometryConvert.PrjOf(CType(spatialReference, ISpatialReference))
             m_SR = Nothing
             m_Store.SetPrj(m_Name, m_Prj)
         End Sub
@@ -391,14 +391,14 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Property AvgNumPoints() As Object Implements IGeometryDefEdit.AvgNumPoints
         Public Property GeometryType() As Object = esriGeometryType.esriGeometryPolygon Implements IGeometryDefEdit.GeometryType
         Public Property GridCount() As Object Implements IGeometryDefEdit.GridCount
-        Public Property GridSize(Optional ByVal p1 As Object = Nothing) As Object Implements IGeometryDefEdit.GridSize
+        Public Property GridSize(Optional ByVal index As Object = Nothing) As Object Implements IGeometryDefEdit.GridSize
             Get
                 Dim v As Object = Nothing
-                m_GridSizes.TryGetValue(CInt(If(p1, 0)), v)
+                m_GridSizes.TryGetValue(CInt(If(index, 0)), v)
                 Return v
             End Get
             Set(ByVal value As Object)
-                m_GridSizes(CInt(If(p1, 0))) = value
+                m_GridSizes(CInt(If(index, 0))) = value
             End Set
         End Property
         Public Property HasM() As Object = False Implements IGeometryDefEdit.HasM

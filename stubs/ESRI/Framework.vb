@@ -93,17 +93,17 @@ Namespace ESRI.ArcGIS.Framework
 
     ''' <summary>A toolbar or menu of the host: Add puts a command (by UID) on it.</summary>
     Public Interface ICommandBar
-        Sub Add(Optional ByVal p1 As Object = Nothing)
-        Sub Dock(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Sub Add(Optional ByVal id As Object = Nothing)
+        Sub Dock(Optional ByVal dockFlags As Object = Nothing, Optional ByVal referenceBar As Object = Nothing)
         Function IsVisible() As Object
-        Sub Popup(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Sub Popup(Optional ByVal x As Object = Nothing, Optional ByVal y As Object = Nothing)
     End Interface
 
     ''' <summary>The host's command bars: Find gives the item of a command (ICommandItem) or a
     ''' toolbar (ICommandBar) by UID; Create makes a new bar (a shortcut menu).</summary>
     Public Interface ICommandBars
-        Function Create(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) As Object
-        Function Find(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing) As Object
+        Function Create(Optional ByVal name As Object = Nothing, Optional ByVal barType As Object = Nothing) As Object
+        Function Find(Optional ByVal identifier As Object = Nothing, Optional ByVal noRecurse As Object = Nothing, Optional ByVal noCreate As Object = Nothing) As Object
     End Interface
 
 End Namespace

@@ -224,7 +224,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub AddField(ByVal field As IField)
         Property Field(ByVal index As Integer) As IField
         Property FieldCount() As Integer
-        Sub DeleteField(Optional ByVal p1 As Object = Nothing)
+        Sub DeleteField(Optional ByVal field As Object = Nothing)
     End Interface
 
     Public Interface IGeoDataset
@@ -233,7 +233,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
 
     Public Interface IGeoDatasetSchemaEdit
-        Sub AlterSpatialReference(Optional ByVal p1 As Object = Nothing)
+        Sub AlterSpatialReference(Optional ByVal spatialReference As Object = Nothing)
         ReadOnly Property CanAlterSpatialReference() As Object
     End Interface
 
@@ -249,7 +249,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Property AvgNumPoints() As Object
         Property GeometryType() As Object
         Property GridCount() As Object
-        Property GridSize(Optional ByVal p1 As Object = Nothing) As Object
+        Property GridSize(Optional ByVal index As Object = Nothing) As Object
         Property HasM() As Object
         Property HasZ() As Object
         Property SpatialReference() As Object

@@ -45,7 +45,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     End Interface
 
     Public Interface IRasterWorkspaceEx
-        Function OpenRasterDataset(Optional ByVal p1 As Object = Nothing) As Object
+        Function OpenRasterDataset(Optional ByVal name As Object = Nothing) As Object
     End Interface
 
     Public Interface ISaveAs

@@ -46,7 +46,7 @@ End Namespace
 Namespace ESRI.ArcGIS.Geoprocessing
 
     Public Interface IGeoProcessor2
-        Sub Execute(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing, Optional ByVal p3 As Object = Nothing)
+        Sub Execute(Optional ByVal name As Object = Nothing, Optional ByVal valueArray As Object = Nothing, Optional ByVal trackCancel As Object = Nothing)
         Property OverwriteOutput() As Object
     End Interface
 

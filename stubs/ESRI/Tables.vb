@@ -106,8 +106,8 @@ Namespace ESRI.ArcGIS.Geodatabase
             End Get
         End Property
         ''' <summary>Removes the field from this collection (a table's schema is changed through its DeleteField).</summary>
-        Public Sub DeleteField(Optional ByVal p1 As Object = Nothing) Implements IFieldsEdit.DeleteField
-            m_Fields.Remove(CType(p1, IField))
+        Public Sub DeleteField(Optional ByVal field As Object = Nothing) Implements IFieldsEdit.DeleteField
+            m_Fields.Remove(CType(field, IField))
         End Sub
     End Class
 

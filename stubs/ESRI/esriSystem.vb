@@ -150,16 +150,16 @@ Namespace ESRI.ArcGIS.esriSystem
     Public Class Array
         Implements IArray
         Private ReadOnly m_Items As New List(Of Object)
-        Public Sub Add(Optional ByVal p1 As Object = Nothing) Implements IArray.Add
-            m_Items.Add(p1)
+        Public Sub Add(Optional ByVal unk As Object = Nothing) Implements IArray.Add
+            m_Items.Add(unk)
         End Sub
         Public ReadOnly Property Count() As Object Implements IArray.Count
             Get
                 Return m_Items.Count
             End Get
         End Property
-        Public Function Element(Optional ByVal p1 As Object = Nothing) As Object Implements IArray.Element
-            Return m_Items(CInt(p1))
+        Public Function Element(Optional ByVal index As Object = Nothing) As Object Implements IArray.Element
+            Return m_Items(CInt(index))
         End Function
         Public Sub RemoveAll() Implements IArray.RemoveAll
             m_Items.Clear()
@@ -171,13 +171,13 @@ Namespace ESRI.ArcGIS.esriSystem
     Public Class ExtensionManager
         Implements IExtensionManager, IExtensionManagerAdmin
         Private ReadOnly m_Extensions As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
-        Public Sub AddExtension(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing) Implements IExtensionManagerAdmin.AddExtension
-            Dim sId As String = CStr(CType(p1, IUID).Value)
+        Public Sub AddExtension(Optional ByVal extensionCLSID As Object = Nothing, Optional ByVal initializationData As Object = Nothing) Implements IExtensionManagerAdmin.AddExtension
+            Dim sId As String = CStr(CType(extensionCLSID, IUID).Value)
             If Not m_Extensions.ContainsKey(sId) Then m_Extensions(sId) = New UnlicensedExtension(sId)
         End Sub
-        Public Function FindExtension(Optional ByVal p1 As Object = Nothing) As Object Implements IExtensionManager.FindExtension
+        Public Function FindExtension(Optional ByVal nameOrID As Object = Nothing) As Object Implements IExtensionManager.FindExtension
             Dim ext As Object = Nothing
-            m_Extensions.TryGetValue(CStr(CType(p1, IUID).Value), ext)
+            m_Extensions.TryGetValue(CStr(CType(nameOrID, IUID).Value), ext)
             Return ext
         End Function
     End Class
@@ -234,9 +234,9 @@ Namespace ESRI.ArcGIS.esriSystem
     End Class
 
     Public Interface IArray
-        Sub Add(Optional ByVal p1 As Object = Nothing)
+        Sub Add(Optional ByVal unk As Object = Nothing)
         ReadOnly Property Count() As Object
-        Function Element(Optional ByVal p1 As Object = Nothing) As Object
+        Function Element(Optional ByVal index As Object = Nothing) As Object
         Sub RemoveAll()
     End Interface
 
@@ -251,11 +251,11 @@ Namespace ESRI.ArcGIS.esriSystem
     End Interface
 
     Public Interface IExtensionManager
-        Function FindExtension(Optional ByVal p1 As Object = Nothing) As Object
+        Function FindExtension(Optional ByVal nameOrID As Object = Nothing) As Object
     End Interface
 
     Public Interface IExtensionManagerAdmin
-        Sub AddExtension(Optional ByVal p1 As Object = Nothing, Optional ByVal p2 As Object = Nothing)
+        Sub AddExtension(Optional ByVal extensionCLSID As Object = Nothing, Optional ByVal initializationData As Object = Nothing)
     End Interface
 
     Public Interface IName
@@ -280,7 +280,7 @@ Namespace ESRI.ArcGIS.esriSystem
     End Class
 
     Public Interface IVariantArray
-        Sub Add(Optional ByVal p1 As Object = Nothing)
+        Sub Add(Optional ByVal element As Object = Nothing)
     End Interface
 
     Public Class PropertySetClass
@@ -288,15 +288,15 @@ Namespace ESRI.ArcGIS.esriSystem
     End Class
 
     Public Interface ISet
-        Sub Add(Optional ByVal p1 As Object = Nothing)
+        Sub Add(Optional ByVal unk As Object = Nothing)
     End Interface
 
     ''' <summary>A set of objects.</summary>
     Public Class [Set]
         Implements ISet
         Private ReadOnly m_Items As New List(Of Object)
-        Public Sub Add(Optional ByVal p1 As Object = Nothing) Implements ISet.Add
-            If Not m_Items.Contains(p1) Then m_Items.Add(p1)
+        Public Sub Add(Optional ByVal unk As Object = Nothing) Implements ISet.Add
+            If Not m_Items.Contains(unk) Then m_Items.Add(unk)
         End Sub
     End Class
 
