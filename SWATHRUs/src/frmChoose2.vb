@@ -351,7 +351,6 @@ Public Class frmChoose2
             Next
             If intUse > 1 Then
                 usexist = True
-                Exit For
             End If
 
         Next

@@ -106,6 +106,18 @@ Partial Public Class HruAnalysisMenuTests
     End Sub
 
     <Fact>
+    Public Sub UserLookUpTableWithANameOutsideTheDatabaseIsRefusedAlsoAfterARepeatedName()
+        WithLandUse("landuse.asc", Sub(f)
+                                       m_User.On("Select the table (*.dbf , *.txt or PGDB tables)", Sub(d)
+                                                                                                         d.Controls.OfType(Of TextBox)().Single().Text = DataFile("lookupnone.txt")
+                                                                                                         d.AcceptButton.PerformClick()
+                                                                                                     End Sub)
+                                       LookUpLandUse(f, "optUser")
+                                   End Sub)
+        Assert.Equal("The land cover: NONE is not found in the crop or urban database. Please fix and try again.", m_User.Messages.Last())
+    End Sub
+
+    <Fact>
     Public Sub ClickOnALandUseCellSetsItFromTheUrbanTable()
         Dim sCell As String = Nothing
         m_User.On("SWAT Land Use", Sub(d)

@@ -102,7 +102,7 @@ Public Class frmIntegrateAPEX
         Dim q As OleDbCommand
         q = New OleDbCommand(strSQL, cnSwatInput)
         Dim n As Integer
-        For n = 0 To (dgApexSubs.VisibleRowCount - 2)
+        For n = 0 To (tbApexSubs.Rows.Count - 1)
             If dgApexSubs.CurrentRowIndex = n Then
                 ' The single ? placeholder is bound by position to the subbasin in column 0 of the
                 ' current grid row.

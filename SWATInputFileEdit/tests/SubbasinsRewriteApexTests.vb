@@ -221,16 +221,17 @@ Partial Public Class EditInputTests
         Dim sTxt As String = TxtInOut()
         File.WriteAllLines(Path.Combine(sTxt, "figSWAT.fig"), m_Fig)
         File.WriteAllText(Path.Combine(sTxt, "fig.fig"), "apex")
-        Sql(m_Db, "CREATE TABLE Apex_Subs (Subbasin INTEGER, ApexTxtInOut TEXT); INSERT INTO Apex_Subs VALUES (2, 'x');")
+        ' More links than the grid shows: the chosen one is scrolled to.
+        Sql(m_Db, "CREATE TABLE Apex_Subs (Subbasin INTEGER, ApexTxtInOut TEXT);" & String.Concat(Enumerable.Range(1, 40).Select(Function(i) "INSERT INTO Apex_Subs VALUES (" & i & ", 'x');")))
         m_User.On("Integrate APEX Model", Sub(f)
                                               Click(f, "cmdSwatFig")
-                                              CType(Ctl(f, "dgApexSubs"), DataGrid).CurrentRowIndex = 0
+                                              CType(Ctl(f, "dgApexSubs"), DataGrid).CurrentRowIndex = 35
                                               Click(f, "cmdDelSub")
                                               f.Close()
                                           End Sub)
         Command("SWAT_InputFileEdit.cmdIntegrateApex").OnClick()
         Assert.Equal(m_Fig, File.ReadAllLines(Path.Combine(sTxt, "fig.fig")))
-        Assert.Equal(0L, CLng(Sql(m_Db, "SELECT COUNT(*) FROM Apex_Subs")))
+        Assert.Equal("39|0", CStr(Sql(m_Db, "SELECT COUNT(*) || '|' || SUM(Subbasin = 36) FROM Apex_Subs")))
     End Sub
 
 

@@ -690,11 +690,11 @@ ErrorHandler:
                     pFeatureClass = pFeatureLayer.FeatureClass
                     If eShapeType = mCommon.mshDATATYPE_OPENLAYER.eALL_mshDATATYPE_OPENLAYER Then
                         FeatureLayers.Add(CType(pFeatureLayer, Object))
-                    ElseIf pFeatureClass.ShapeType = esriGeometryType.esriGeometryPolyline Then
+                    ElseIf eShapeType = mCommon.mshDATATYPE_OPENLAYER.eLINE_mshDATATYPE_OPENLAYER And pFeatureClass.ShapeType = esriGeometryType.esriGeometryPolyline Then
                         FeatureLayers.Add(CType(pFeatureLayer, Object))
-                    ElseIf pFeatureClass.ShapeType = esriGeometryType.esriGeometryPoint Then
+                    ElseIf eShapeType = mCommon.mshDATATYPE_OPENLAYER.ePOINT_mshDATATYPE_OPENLAYER And pFeatureClass.ShapeType = esriGeometryType.esriGeometryPoint Then
                         FeatureLayers.Add(CType(pFeatureLayer, Object))
-                    ElseIf pFeatureClass.ShapeType = esriGeometryType.esriGeometryPolygon Then
+                    ElseIf eShapeType = mCommon.mshDATATYPE_OPENLAYER.ePOLY_mshDATATYPE_OPENLAYER And pFeatureClass.ShapeType = esriGeometryType.esriGeometryPolygon Then
                         FeatureLayers.Add(CType(pFeatureLayer, Object))
                     End If
 

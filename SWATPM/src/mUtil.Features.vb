@@ -481,8 +481,8 @@ errHand:
 NextCode:
     End Function
 
-    Public Sub feature_sort(ByRef pSrceFL As IFeatureLayer, ByRef pSortQFlt As IQueryFilter, ByRef sSortFieldName As Object, ByRef bSortAscending As Boolean, _
-                            ByRef bSortSensitive As Boolean)
+    Public Function feature_sort(ByRef pSrceFL As IFeatureLayer, ByRef pSortQFlt As IQueryFilter, ByRef sSortFieldName As Object, ByRef bSortAscending As Boolean, _
+                            ByRef bSortSensitive As Boolean) As ICursor
         Dim pSort As ITableSort ' Instance of a table sort
 
         ' sSortFieldName is a single field name. It serves as the field list and as the key for
@@ -496,8 +496,9 @@ NextCode:
         pSort.QueryFilter = pSortQFlt
         pSort.Table = pSrceFL.FeatureClass
         pSort.Sort(Nothing) 'Enable sorting
+        feature_sort = pSort.Rows
 
-    End Sub
+    End Function
 
     Public Function feature_findSamePoint(ByRef pFL As IFeatureLayer, ByRef pSrcePnt As IPoint) As IFeature
         Dim pFcur As IFeatureCursor

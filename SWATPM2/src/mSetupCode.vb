@@ -96,12 +96,74 @@ Module mSetupCode
         strTablesOutDir = strNewFolderName & "\TablesOut"
         strTxtInOutDir = strNewFolderName & "\TxtInOut"
 
+        'trim extension off of spatialdb name and set full path name
+
+        If FileExtension(strSpatDBN) = "MDB" Then
+            strSpatDBN = RemoveExtension(strSpatDBN)
+        End If
+        strSWATAccessDB = strWorkDir & "\" & strSpatDBN & ".mdb"
+
+        If FileExtension(strRasterDBN) = "MDB" Then
+            strRasterDBN = RemoveExtension(strRasterDBN)
+        End If
+        ' strPropertyValue is reused as the raster database path, and strPropertyName below as
+        ' prompt text.
+        strPropertyValue = strWorkDir & "\" & strRasterDBN & ".mdb"
+
+        ' When both databases exist the prompt offers only Yes and No, and both files are deleted.
+        ' When just one exists, only that file is deleted before both are created.
+        If pFileSystemObject.FileExists(CStr(strPropertyValue)) And pFileSystemObject.FileExists(strSWATAccessDB) Then
+            'make sure mdb should be overwritten
+            strPropertyName = strSWATAccessDB & " and " & strPropertyValue & " already exist. Do you want to overwrite them?"
+            msgresult = MsgBox(strPropertyName, MsgBoxStyle.YesNo, "Spatial Database Files Already Exist")
+            Select Case msgresult
+                Case MsgBoxResult.Yes
+                    pFileSystemObject.DeleteFile(CStr(strPropertyValue))
+                    pFileSystemObject.DeleteFile(strSWATAccessDB)
+                    WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
+                    WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
+                Case MsgBoxResult.No
+                    SetupDirStruct = False
+                    Exit Function
+            End Select
+        ElseIf pFileSystemObject.FileExists(strSWATAccessDB) Then
+            'make sure mdb should be overwritten
+            strPropertyName = strSWATAccessDB & " already exists. Do you want to overwrite it?"
+            msgresult = MsgBox(strPropertyName, MsgBoxStyle.YesNoCancel, "Spatial Database File Exists")
+            Select Case msgresult
+                Case MsgBoxResult.Yes
+                    pFileSystemObject.DeleteFile(strSWATAccessDB, True)
+                    WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
+                    WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
+                Case MsgBoxResult.No, MsgBoxResult.Cancel
+                    SetupDirStruct = False
+                    Exit Function
+            End Select
+        ElseIf pFileSystemObject.FileExists(CStr(strPropertyValue)) Then
+            'make sure mdb should be overwritten
+            strPropertyName = strPropertyValue & " already exists. Do you want to overwrite it?"
+            msgresult = MsgBox(strPropertyName, MsgBoxStyle.YesNoCancel, "Spatial Database File Exists")
+            Select Case msgresult
+                Case MsgBoxResult.Yes
+                    pFileSystemObject.DeleteFile(CStr(strPropertyValue), True)
+                    WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
+                    WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
+                Case MsgBoxResult.No, MsgBoxResult.Cancel
+                    SetupDirStruct = False
+                    Exit Function
+            End Select
+        Else
+            'if mdb does not exist then write it
+            WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
+            WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
+        End If
+
         'Check if old project files exist
         'Delete everything that exists so don't get mixed up with different versions
         pFileIOPerm2 = New System.Security.Permissions.FileIOPermission(System.Security.Permissions.FileIOPermissionAccess.AllAccess, strWatershedDir)
         pFileIOPerm2.Assert()
-        ' This wipe runs before the database overwrite prompts. The Watershed and Scenarios trees
-        ' are emptied and rebuilt even when the user answers No there.
+        ' This wipe runs after the database overwrite prompts above, so an answer of No there
+        ' leaves the Watershed and Scenarios trees as they are.
         If pFileSystemObject.FolderExists(strWatershedDir) = True Then 'Check to see if the Watershed directory exists
             DeleteFolder((strWatershedDir)) 'Delete everything under Watershed directory
         End If
@@ -201,69 +263,6 @@ Module mSetupCode
             pFileSystemObject.CreateFolder(strTxtInOutDir)
             System.IO.File.SetAttributes(strTxtInOutDir, IO.FileAttributes.Normal)
         End If
-
-        'trim extension off of spatialdb name and set full path name
-
-        If FileExtension(strSpatDBN) = "MDB" Then
-            strSpatDBN = RemoveExtension(strSpatDBN)
-        End If
-        strSWATAccessDB = strWorkDir & "\" & strSpatDBN & ".mdb"
-
-        If FileExtension(strRasterDBN) = "MDB" Then
-            strRasterDBN = RemoveExtension(strRasterDBN)
-        End If
-        ' strPropertyValue is reused as the raster database path, and strPropertyName below as
-        ' prompt text.
-        strPropertyValue = strWorkDir & "\" & strRasterDBN & ".mdb"
-
-        ' When both databases exist the prompt offers only Yes and No, and both files are deleted.
-        ' When just one exists, only that file is deleted before both are created.
-        If pFileSystemObject.FileExists(CStr(strPropertyValue)) And pFileSystemObject.FileExists(strSWATAccessDB) Then
-            'make sure mdb should be overwritten
-            strPropertyName = strSWATAccessDB & " and " & strPropertyValue & " already exist. Do you want to overwrite them?"
-            msgresult = MsgBox(strPropertyName, MsgBoxStyle.YesNo, "Spatial Database Files Already Exist")
-            Select Case msgresult
-                Case MsgBoxResult.Yes
-                    pFileSystemObject.DeleteFile(CStr(strPropertyValue))
-                    pFileSystemObject.DeleteFile(strSWATAccessDB)
-                    WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
-                    WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
-                Case MsgBoxResult.No
-                    SetupDirStruct = False
-                    Exit Function
-            End Select
-        ElseIf pFileSystemObject.FileExists(strSWATAccessDB) Then
-            'make sure mdb should be overwritten
-            strPropertyName = strSWATAccessDB & " already exists. Do you want to overwrite it?"
-            msgresult = MsgBox(strPropertyName, MsgBoxStyle.YesNoCancel, "Spatial Database File Exists")
-            Select Case msgresult
-                Case MsgBoxResult.Yes
-                    pFileSystemObject.DeleteFile(strSWATAccessDB, True)
-                    WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
-                    WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
-                Case MsgBoxResult.No, MsgBoxResult.Cancel
-                    SetupDirStruct = False
-                    Exit Function
-            End Select
-        ElseIf pFileSystemObject.FileExists(CStr(strPropertyValue)) Then
-            'make sure mdb should be overwritten
-            strPropertyName = strPropertyValue & " already exists. Do you want to overwrite it?"
-            msgresult = MsgBox(strPropertyName, MsgBoxStyle.YesNoCancel, "Spatial Database File Exists")
-            Select Case msgresult
-                Case MsgBoxResult.Yes
-                    pFileSystemObject.DeleteFile(CStr(strPropertyValue), True)
-                    WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
-                    WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
-                Case MsgBoxResult.No, MsgBoxResult.Cancel
-                    SetupDirStruct = False
-                    Exit Function
-            End Select
-        Else
-            'if mdb does not exist then write it
-            WS_CreateAccessDatabase(strWorkDir, strRasterDBN, True)
-            WS_CreateAccessDatabase(strWorkDir, strSpatDBN, True)
-        End If
-
 
         'Copy the SWAT database to the project directory
         If strSwatDBN = strWorkDir & "\SWAT2012.mdb" Then 'Only if its the default

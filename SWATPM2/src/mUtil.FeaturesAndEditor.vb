@@ -27,15 +27,16 @@ Partial Module mUtil
 #Region "Features"
 
     '===========================================================================
-    ' feature_sort( pSrceFL, pSortQFlt, sSortFieldName, bSortAscending, bSortSensitive )
+    ' feature_sort( pSrceFL, pSortQFlt, sSortFieldName, bSortAscending, bSortSensitive ) As ICursor
     '---------------------------------------------------------------------------
     ' Sorts the feature class of the specified feature layer on the specified
-    ' field, using the given query filter, sort order and case sensitivity.
+    ' field, using the given query filter, sort order and case sensitivity,
+    ' and returns the sorted rows.
     '---------------------------------------------------------------------------
     ' NOTE: Make sure the field name is in the same case as stored in the
     ' spatial database.
     '===========================================================================
-    Public Sub feature_sort(ByRef pSrceFL As ESRI.ArcGIS.Carto.IFeatureLayer, ByRef pSortQFlt As ESRI.ArcGIS.Geodatabase.IQueryFilter, ByRef sSortFieldName As Object, ByRef bSortAscending As Boolean, ByRef bSortSensitive As Boolean)
+    Public Function feature_sort(ByRef pSrceFL As ESRI.ArcGIS.Carto.IFeatureLayer, ByRef pSortQFlt As ESRI.ArcGIS.Geodatabase.IQueryFilter, ByRef sSortFieldName As Object, ByRef bSortAscending As Boolean, ByRef bSortSensitive As Boolean) As ESRI.ArcGIS.Geodatabase.ICursor
         Dim pTableSort As ESRI.ArcGIS.Geodatabase.ITableSort
 
         pTableSort = New ESRI.ArcGIS.Geodatabase.TableSort
@@ -54,7 +55,8 @@ Partial Module mUtil
         'Call the sort method to sort the table based on the query filter and the field to
         ' sort by.
         pTableSort.Sort(Nothing)
-    End Sub
+        feature_sort = pTableSort.Rows
+    End Function
 
     '===========================================================================
     ' feature_findSamePoint( Layer, srce_point) As IFeature

@@ -295,15 +295,15 @@ ErrHandler:
                 TypeOf Map.Layer(i) Is ESRI.ArcGIS.Carto.IFeatureSelection) Then
                 pFeatLayer  = Map.Layer(i)
                 pFeatCls = pFeatLayer.FeatureClass
-                ' Any value other than eALL admits the same three geometry types, polyline, point
-                ' and polygon; every other geometry type is left out.
+                ' eLINE, ePOINT and ePOLY admit the layers of that geometry type alone; any other
+                ' value but eALL admits none.
                 If eShapeType = mshDATATYPE_OPENLAYER.eALL_mshDATATYPE_OPENLAYER Then
                     argArray.Add(pFeatLayer)
-                ElseIf pFeatCls.ShapeType = esriGeometryType.esriGeometryPolyline Then
+                ElseIf eShapeType = mshDATATYPE_OPENLAYER.eLINE_mshDATATYPE_OPENLAYER And pFeatCls.ShapeType = esriGeometryType.esriGeometryPolyline Then
                     argArray.Add(pFeatLayer)
-                ElseIf pFeatCls.ShapeType = esriGeometryType.esriGeometryPoint Then
+                ElseIf eShapeType = mshDATATYPE_OPENLAYER.ePOINT_mshDATATYPE_OPENLAYER And pFeatCls.ShapeType = esriGeometryType.esriGeometryPoint Then
                     argArray.Add(pFeatLayer)
-                ElseIf pFeatCls.ShapeType = esriGeometryType.esriGeometryPolygon Then
+                ElseIf eShapeType = mshDATATYPE_OPENLAYER.ePOLY_mshDATATYPE_OPENLAYER And pFeatCls.ShapeType = esriGeometryType.esriGeometryPolygon Then
                     argArray.Add(pFeatLayer)
                 End If
             End If

@@ -108,10 +108,12 @@ Public Class ProjectManagerTests
         Dim sWork As String = Folder("Kept")
         Assert.True(mSetupCode.SetupDirStruct(m_App, sWork, "Kept.mdb", "RasterStore.mdb", ""))
         Query(sWork & "\Kept.mdb", "UPDATE MasterProgress SET DoneWSDDel = 1")
+        File.WriteAllText(Local(sWork & "\Watershed\Grid\dem.txt"), "")
         m_User.Answers("No")
         Assert.False(mSetupCode.SetupDirStruct(m_App, sWork, "Kept.mdb", "RasterStore.mdb", ""))
         Assert.EndsWith("already exist. Do you want to overwrite them?", m_User.Messages.Last())
         Assert.Equal(1S, Query(sWork & "\Kept.mdb", "SELECT DoneWSDDel FROM MasterProgress")(0)(0))
+        Assert.True(File.Exists(Local(sWork & "\Watershed\Grid\dem.txt")))
     End Sub
 
     <Fact>

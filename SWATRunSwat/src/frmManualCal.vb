@@ -137,6 +137,11 @@ Public Class frmManualCal
             Exit Sub
         End If
 
+        If Not IsNumeric(txtVal.Text) Then
+            MsgBox("You must enter a numeric value.", MsgBoxStyle.Information, "ArcSWAT")
+            Exit Sub
+        End If
+
         'Find the table and field I want to update
         If cboParam.SelectedItem = "Slope" Then
             strField = "HRU_SLP"
@@ -152,11 +157,10 @@ Public Class frmManualCal
         If strTable <> "SOL" And strTable <> "CHM" Then
             strSQLCom = "UPDATE " & strTable & " SET " & strField & " = "
             If strOp = "=" Then
-                ' Val reads only the leading number of the text. Text with no leading number
-                ' becomes 0, so Replace would write 0 and Multiply By would set the field to 0.
-                strSQLCom = strSQLCom & Val(txtVal.Text)
+                ' Str writes the number with a point, whatever the user's locale.
+                strSQLCom = strSQLCom & Str(Val(txtVal.Text))
             Else
-                strSQLCom = strSQLCom & "[" & strField & "]" & strOp & " " & Val(txtVal.Text)
+                strSQLCom = strSQLCom & "[" & strField & "]" & strOp & " " & Str(Val(txtVal.Text))
             End If
 
         Else 'The SOL and the CHEM tables
@@ -168,16 +172,16 @@ Public Class frmManualCal
             Do While i <= 10
                 If i = 1 Then
                     If strOp = "=" Then
-                        strSQLCom = strSQLCom & Val(txtVal.Text)
+                        strSQLCom = strSQLCom & Str(Val(txtVal.Text))
                     Else
-                        strSQLCom = strSQLCom & "[" & strField & i & "]" & strOp & " " & Val(txtVal.Text)
+                        strSQLCom = strSQLCom & "[" & strField & i & "]" & strOp & " " & Str(Val(txtVal.Text))
                     End If
                 Else
                     strSQLCom = strSQLCom & ", " & strField & i & " = "
                     If strOp = "=" Then
-                        strSQLCom = strSQLCom & Val(txtVal.Text)
+                        strSQLCom = strSQLCom & Str(Val(txtVal.Text))
                     Else
-                        strSQLCom = strSQLCom & "[" & strField & i & "]" & strOp & " " & Val(txtVal.Text)
+                        strSQLCom = strSQLCom & "[" & strField & i & "]" & strOp & " " & Str(Val(txtVal.Text))
                     End If
                 End If
                 i = i + 1

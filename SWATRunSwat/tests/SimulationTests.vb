@@ -250,7 +250,7 @@ Public Class SimulationTests
                                                    Click(f, "cmdExit")
                                                End Sub)
         cmd.OnClick()
-        Assert.Equal("Parameter Successfully Changed!", m_User.Messages.Last())
+        Assert.Equal(If(IsNumeric(sValue), "Parameter Successfully Changed!", "You must enter a numeric value."), m_User.Messages.Last())
     End Sub
 
     <Theory>
@@ -263,6 +263,21 @@ Public Class SimulationTests
 
         Assert.Equal({dAgrl, dFrst, dAgrl, dFrst}, Column("SELECT CN2 FROM mgt1 ORDER BY SUBBASIN, HRU").Select(Function(v) Math.Round(CDbl(v), 3)))
         Assert.Matches(dFrst.ToString("0.0", Globalization.CultureInfo.InvariantCulture) & "\s+\| CN2", File.ReadAllText(InWork("Scenarios\Default\TxtInOut\000020002.mgt")))
+    End Sub
+
+    <Fact>
+    Public Sub ManualCalibrationRefusesTextAndTakesAPointInACommaLocale()
+        NewProject()
+        Calibrate("CN2", "Multiply By", "abc", "All", "All", "All", "All")
+        Assert.Equal({77.0, 55.0, 77.0, 55.0}, Column("SELECT CN2 FROM mgt1 ORDER BY SUBBASIN, HRU").Select(Function(v) CDbl(v)))
+        Dim ci As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Calibrate("CN2", "Multiply By", "1.1", "All", "All", "All", "All")
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = ci
+        End Try
+        Assert.Equal({84.7, 60.5, 84.7, 60.5}, Column("SELECT CN2 FROM mgt1 ORDER BY SUBBASIN, HRU").Select(Function(v) Math.Round(CDbl(v), 3)))
     End Sub
 
     <Fact>

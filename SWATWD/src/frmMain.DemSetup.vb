@@ -116,7 +116,7 @@ Partial Friend Class frmMain
 
             Call myGxdialog.DoModalOpen(frmMainForm.Handle.ToInt32, myEnumGx)
 
-            gxfilename = myEnumGx.Next
+            If Not myEnumGx Is Nothing Then gxfilename = myEnumGx.Next
 
             ' Nothing here means the user cancelled the file dialog.
             If gxfilename Is Nothing Then
@@ -204,10 +204,13 @@ Partial Friend Class frmMain
                 Exit Sub
             End If
             If Not GetDEMParams(m_sdemrl) Then
+                m_pMxDoc.FocusMap.DeleteLayer(m_sdemrl)
+                m_pMxDoc.FocusMap.SpatialReference = Nothing
                 Call frmMainForm.Show()
                 Exit Sub
             End If
         Else
+            Call frmMainForm.Show()
             Exit Sub
         End If
 

@@ -109,7 +109,7 @@ ErrHandler:
         ' The form handle makes the dialog modal to this form. A cancelled dialog yields no object
         ' and the import ends.
         pGxDialog.DoModalOpen(frmMainForm.Handle.ToInt32(), pEnumGx)
-        pGxObject = pEnumGx.Next
+        If Not pEnumGx Is Nothing Then pGxObject = pEnumGx.Next
         If pGxObject Is Nothing Then Exit Sub
         strTableDir = pGxObject.Parent.FullName
         strTableName = pGxObject.Name
@@ -146,8 +146,8 @@ ErrHandler:
             bProjected = True
             'It is projected
         ElseIf Not (Latfield = -1) And Not (Longfield = -1) Then
-            TXTI = Latfield
-            TXTJ = Longfield
+            TXTI = Longfield
+            TXTJ = Latfield
             bProjected = False
             'Lat and Long
         Else
@@ -211,6 +211,7 @@ ErrHandler:
                 pPCSPnt.Y = dblY1
                 ' Geographic input is projected into the monitoring-point layer's coordinate
                 ' system, so X and Y end up in map units.
+                pPCSPnt.SpatialReference = pProjectedCoordinateSystem.GeographicCoordinateSystem
                 pPCSPnt.Project(pProjectedCoordinateSystem)
                 X = pPCSPnt.X
                 Y = pPCSPnt.Y

@@ -91,7 +91,7 @@ Partial Friend Class frmMain
             Dim lyrStr As String
 
             pGxDialog.DoModalOpen(frmMainForm.Handle.ToInt32, pEnum)
-            pGxObj = pEnum.Next
+            If Not pEnum Is Nothing Then pGxObj = pEnum.Next
             ' The form comes back once the dialog is closed, also when a check below refuses the
             ' dataset.
             frmMainForm.Show()
@@ -322,6 +322,8 @@ Partial Friend Class frmMain
                 ' After the copy, gx_pSelLayer is removed from the map.
                 m_pMap.DeleteLayer(gx_pSelLayer)
             End If
+            frmMainForm.Show()
+        Else
             frmMainForm.Show()
         End If
         gxe_btnIDClicked = mxeBTN.mxeBTN_flowdirAcc

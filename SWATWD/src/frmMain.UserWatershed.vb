@@ -54,7 +54,7 @@ Partial Friend Class frmMain
         ' A non-empty path means a user watershed was loaded before. Only then is the layer name
         ' set that the removal loop below matches.
         If Me.txtUserWs.Text <> "" Then
-            strfName = "WDWATERSHED"
+            strfName = "Watershed"
         End If
 
 
@@ -117,7 +117,7 @@ Partial Friend Class frmMain
         lblSubs.Text = "Number of Subbasins: "
         'end here
 
-        'Delete existing WDWATERSHED layers
+        'Delete existing Watershed layers
         pEnumLyr = m_pMap.Layers(Nothing, True)
         ' Layers(Nothing, True) enumerates recursively, so matching layers inside group layers are
         ' removed too.
@@ -154,7 +154,7 @@ Partial Friend Class frmMain
             ' Only the first selected object is used.
             Call pGxDialog.DoModalOpen(frmMainForm.Handle.ToInt32, pEnumGxObject)
 
-            pGxObject = pEnumGxObject.Next
+            If Not pEnumGxObject Is Nothing Then pGxObject = pEnumGxObject.Next
             ' The form comes back once the dialog is closed, also when a check below refuses the
             ' dataset.
             Call frmMainForm.Show()
@@ -249,7 +249,7 @@ Partial Friend Class frmMain
             Call Rend_ApplyLyrFile(m_pApp, m_pWSDFL, "Type", strAppPath & "LayerFiles\Watershed.lyr")
 
             ' The source path is stored without the .shp extension. Once persisted, it makes the
-            ' next call remove WDWATERSHED layers.
+            ' next call remove Watershed layers.
             txtUserWs.Text = pGxDataset.DatasetName.WorkspaceName.PathName & "\" & pGxDataset.DatasetName.Name
 
             pGxDialog = Nothing
@@ -355,6 +355,8 @@ Partial Friend Class frmMain
                 Call m_pMap.DeleteLayer(gx_pSelLayer)
             End If
 
+            Call frmMainForm.Show()
+        Else
             Call frmMainForm.Show()
         End If
 

@@ -625,9 +625,9 @@ ErrHandler:
                 End If
             Case Is = mxeDTNameType.mxeDTNameTypeName : DS_DataSource = pDatasetName.Name
             Case Is = mxeDTNameType.mxeDTNameTypeDataType
-                If TypeOf pDS Is IRasterLayer Then
+                If TypeOf pDS Is IRasterDataset Then
                     DS_DataSource = "RasterLayer"
-                ElseIf TypeOf pDS Is IFeatureLayer Then
+                ElseIf TypeOf pDS Is IFeatureClass Then
                     DS_DataSource = "FeatureLayer"
                 End If
         End Select

@@ -313,15 +313,15 @@ errHand:
         pTopoOp = pFeature.Shape
         If eFType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint Then
             pPointGeo = New Point
-            pPointGeo = pTopoOp.Buffer(dblBufferValue)
-            pFeature.Shape = pPointGeo
+            pPolygonGeo = pTopoOp.Buffer(dblBufferValue)
+            pFeature.Shape = pPolygonGeo
         ElseIf eFType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon Then
             pPolygonGeo = New Polygon
             pPolygonGeo = pTopoOp.Buffer(dblBufferValue)
             pFeature.Shape = pPolygonGeo
         ElseIf eFType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline Then
             pPolylineGeo = New Polyline
-            pPolylineGeo = pTopoOp.Buffer(dblBufferValue)
+            pPolylineGeo = CType(pTopoOp.Buffer(dblBufferValue), ITopologicalOperator).Boundary
             pFeature.Shape = pPolylineGeo
         End If
         pFeature.Store()

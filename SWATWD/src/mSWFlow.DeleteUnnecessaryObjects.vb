@@ -115,51 +115,53 @@ Partial Module mSWFlow
 
                         pTempFilter = New ESRI.ArcGIS.Geodatabase.QueryFilter
                         ' The downstream stream is the one whose FROM_NODE equals this stream's
-                        ' TO_NODE. One must exist, because pTempF is read without a check.
+                        ' TO_NODE. The most downstream stream has none and is left as it is.
                         pTempFilter.WhereClause = "FROM_NODE = " & to_node
 
                         pTemp = pHEFL.Search(pTempFilter, False)
                         pTempF = pTemp.NextFeature
                         If Marshal.IsComObject(pTemp) Then Marshal.ReleaseComObject(pTemp)
-                        Dim from_node_1, arc_value_1 As Integer
-                        Dim to_node_1 As Integer
-                        Dim Code_Value_1 As Integer
-                        ' from_node_1 holds the downstream stream's ArcID, not a node.
-                        from_node_1 = pTempF.Value(Arc_Field)
+                        If Not pTempF Is Nothing Then
+                            Dim from_node_1, arc_value_1 As Integer
+                            Dim to_node_1 As Integer
+                            Dim Code_Value_1 As Integer
+                            ' from_node_1 holds the downstream stream's ArcID, not a node.
+                            from_node_1 = pTempF.Value(Arc_Field)
 
-                        to_node_1 = pTempF.Value(To_Field)
-                        Code_Value_1 = pTempF.Value(Code_Field)
+                            to_node_1 = pTempF.Value(To_Field)
+                            Code_Value_1 = pTempF.Value(Code_Field)
 
-                        Dim bEditValid As Boolean
-                        Dim pEditor As ESRI.ArcGIS.Editor.IEditor
-                        pEditor = Editor_GetEditor(pApp)
-                        bEditValid = Editor_StartEditing(pHEFL, ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline, pEditor, pApp)
-                        If bEditValid = False Then
-                            ' If an edit session cannot start, the whole routine stops, and any
-                            ' later streams are left unprocessed.
-                            Exit Sub
+                            Dim bEditValid As Boolean
+                            Dim pEditor As ESRI.ArcGIS.Editor.IEditor
+                            pEditor = Editor_GetEditor(pApp)
+                            bEditValid = Editor_StartEditing(pHEFL, ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline, pEditor, pApp)
+                            If bEditValid = False Then
+                                ' If an edit session cannot start, the whole routine stops, and any
+                                ' later streams are left unprocessed.
+                                Exit Sub
+                            End If
+                            Dim pTopo As ESRI.ArcGIS.Geometry.ITopologicalOperator
+                            Dim pTopogeo As ESRI.ArcGIS.Geometry.IGeometry
+                            pTopo = pHEF.ShapeCopy
+                            ' Example: stream 5 runs from node 10 to node 11, and stream 6 runs from
+                            ' node 11 to node 12 with GRID_CODE 6. The merged line gets ArcID 6,
+                            ' FROM_NODE 10, TO_NODE 12 and GRID_CODE 6.
+                            pTopogeo = pTopo.Union(pTempF.ShapeCopy)
+                            Dim pNewFeature As IFeature
+                            pNewFeature = pHEFL.FeatureClass.CreateFeature()
+                            pNewFeature.Shape = pTopogeo
+                            pNewFeature.Value(Arc_Field) = from_node_1
+                            pNewFeature.Value(From_Field) = from_node
+                            pNewFeature.Value(To_Field) = to_node_1
+                            pNewFeature.Value(Code_Field) = Code_Value_1
+                            pNewFeature.Store()
+                            pHEF.Delete()
+                            pTempF.Delete()
+                            pEditor.StopEditing(True)
+                            ' Forces another pass, because this pass's cursor was opened before the
+                            ' merge.
+                            bvalid = False
                         End If
-                        Dim pTopo As ESRI.ArcGIS.Geometry.ITopologicalOperator
-                        Dim pTopogeo As ESRI.ArcGIS.Geometry.IGeometry
-                        pTopo = pHEF.ShapeCopy
-                        ' Example: stream 5 runs from node 10 to node 11, and stream 6 runs from
-                        ' node 11 to node 12 with GRID_CODE 6. The merged line gets ArcID 6,
-                        ' FROM_NODE 10, TO_NODE 12 and GRID_CODE 6.
-                        pTopogeo = pTopo.Union(pTempF.ShapeCopy)
-                        Dim pNewFeature As IFeature
-                        pNewFeature = pHEFL.FeatureClass.CreateFeature()
-                        pNewFeature.Shape = pTopogeo
-                        pNewFeature.Value(Arc_Field) = from_node_1
-                        pNewFeature.Value(From_Field) = from_node
-                        pNewFeature.Value(To_Field) = to_node_1
-                        pNewFeature.Value(Code_Field) = Code_Value_1
-                        pNewFeature.Store()
-                        pHEF.Delete()
-                        pTempF.Delete()
-                        pEditor.StopEditing(True)
-                        ' Forces another pass, because this pass's cursor was opened before the
-                        ' merge.
-                        bvalid = False
 
                     End If
 

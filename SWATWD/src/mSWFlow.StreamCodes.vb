@@ -378,6 +378,10 @@ Partial Module mSWFlow
                     j = j + 1
                     k = k - 1
 
+                Case Else
+                    ' A sink or an undefined direction leads nowhere, so the walk ends.
+                    Exit Do
+
             End Select
 
             m = m + 1

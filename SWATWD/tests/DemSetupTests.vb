@@ -55,6 +55,31 @@ Partial Public Class WatershedDelineationTests
     End Sub
 
     <Fact>
+    Public Sub UnprojectedDemFromTheMapIsTakenOffTheMapAgain()
+        Dim sWork As String = Nothing
+        Dim frm As Form = OpenForm(sWork)
+        m_App.AddData(Data("demgeo.asc"))
+        Choices("Open DEM", 1)
+        Choices("DEM", 0)
+        Press(frm, "cmdOpenDem")
+        Assert.StartsWith("Dataset must have a projected coordinate system.", m_User.Messages.Last())
+        Assert.DoesNotContain("SourceDEM", LayerNames())
+        Assert.True(frm.Visible)
+    End Sub
+
+    ''' <summary>The DEM's, the user watersheds' and the user streams' load-source dialog.</summary>
+    <Fact>
+    Public Sub ClosingTheLoadSourceDialogBringsTheFormBack()
+        Dim sWork As String = Nothing
+        Dim frm As Form = PredefinedChosen(sWork)
+        For Each pair As String() In {({"cmdOpenDem", "Open DEM"}), ({"cmdOpenWs", "Open User Watersheds"}), ({"cmdOpenSt", "Open User Streams"})}
+            m_User.On(pair(1), Sub(f) f.Close())
+            Press(frm, pair(0))
+            Assert.True(frm.Visible, pair(0))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub DemUnitsSetTheZFactorKeptInTheDocument()
         Dim sWork As String = Nothing
         Dim frm As Form = OpenForm(sWork)

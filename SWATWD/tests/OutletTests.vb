@@ -111,6 +111,19 @@ Partial Public Class WatershedDelineationTests
     End Sub
 
     <Fact>
+    Public Sub AnOutletTableInLatLongIsProjectedIntoTheMap()
+        Dim sWork As String = Nothing
+        Dim frm As Form = StreamsDefined(sWork)
+        ' Its outlet O has the WGS 84 Lat and Long of 500465 4000315 in the DEM's UTM zone 17N.
+        Browse(Data("outletsll.dbf"))
+        Press(frm, "cmdOpenTable")
+        Dim sOutlet As String() = Outlets(sWork)(1).Split(" "c)
+        Assert.Equal("O", sOutlet(0))
+        Assert.Equal(500465.0, CDbl(sOutlet(1)), 2)
+        Assert.Equal(4000315.0, CDbl(sOutlet(2)), 2)
+    End Sub
+
+    <Fact>
     Public Sub RedefineSwitchesTheBoxedOutletsToInlets()
         Dim sWork As String = Nothing
         Dim frm As Form = StreamsDefined(sWork)

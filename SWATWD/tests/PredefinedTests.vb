@@ -18,6 +18,9 @@ Partial Public Class WatershedDelineationTests
         Assert.True(frm.Visible)
         Assert.True(Ctl(frm, "cmdOpenSt").Enabled)
         Assert.False(Ctl(frm, "cmdStream").Enabled)
+        ' Opened again, they replace the first layer.
+        OpenUserData(frm, "cmdOpenWs", "Open User Watersheds", "userws.shp")
+        Assert.Single(LayerNames().Where(Function(s) s = "Watershed"))
     End Sub
 
     <Fact>
