@@ -406,9 +406,8 @@ ERR1:
         pCursor = pTable.Search(pQlt, False)
         pRow = pCursor.NextRow
 
-        ' The field index is read from the first matching row, so the filter must match at least
-        ' one row; with none, pRow is Nothing here and the error goes to the caller.
-        lFldIndex = pRow.Fields.FindField(strFldName)
+        ' The field index is read from the table, so a filter that matches no row updates nothing.
+        lFldIndex = pTable.FindField(strFldName)
 
         While Not pRow Is Nothing
             pRow.Value(lFldIndex) = vVal

@@ -430,13 +430,13 @@ eh:
             End If
 
             pFLayer = pLayer
-            ' The feature layer is used through its ITable interface so that the same AddField
-            ' call serves both layer kinds.
+            ' The feature layer is used through its ITable interface, and a raster layer through
+            ' its band's attribute table, so that the same AddField call serves both layer kinds.
             pTable = pFLayer
             pTable.AddField(pField)
         ElseIf TypeOf pLayer Is IRasterLayer Then
             pRLayer = pLayer
-            pTable = pRLayer
+            pTable = CType(pRLayer.Raster, ESRI.ArcGIS.DataSourcesRaster.IRasterBandCollection).Item(0).AttributeTable
             pTable.AddField(pField)
         Else
             Exit Sub

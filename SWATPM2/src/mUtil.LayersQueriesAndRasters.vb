@@ -742,10 +742,9 @@ ErrHandler:
         ' Every row matched by pQlt is updated; a Nothing filter matches all rows.
         pCursor = pTable.Search(pQlt, False)
 
-        ' The field index is taken from the first row, so the query must return at least one row;
-        ' with none, pRow is Nothing and the next line raises.
+        ' The field index is taken from the table, so a query that matches no row updates nothing.
         pRow = pCursor.NextRow
-        iField = pRow.Fields.FindField(strFldName)
+        iField = pTable.FindField(strFldName)
 
         While Not pRow Is Nothing 'Attribute Table
             ' Every matched row gets the same vVal, and Store writes each row as it goes.

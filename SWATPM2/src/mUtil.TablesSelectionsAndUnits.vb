@@ -47,7 +47,7 @@ Partial Module mUtil
             pTable.AddField(pField)
         ElseIf TypeOf pLayer Is ESRI.ArcGIS.Carto.IRasterLayer Then
             Dim rLayer As ESRI.ArcGIS.Carto.IRasterLayer = pLayer
-            Dim pTable As ESRI.ArcGIS.Geodatabase.ITable = rLayer
+            Dim pTable As ESRI.ArcGIS.Geodatabase.ITable = CType(rLayer.Raster, ESRI.ArcGIS.DataSourcesRaster.IRasterBandCollection).Item(0).AttributeTable
             pTable.AddField(pField)
         Else
             ' Layers that are neither feature nor raster layers are left unchanged, with no

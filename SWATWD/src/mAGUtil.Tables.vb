@@ -370,7 +370,7 @@ errHandler:
 			pTab.AddField(pField)
 		ElseIf TypeOf pLayer Is IRasterLayer Then
 			pRstL = pLayer
-			Dim pTable As ITable = pRstL
+			Dim pTable As ITable = CType(pRstL.Raster, IRasterBandCollection).Item(0).AttributeTable
 			pTable.AddField(pField)
 		Else
 			Exit Sub
